@@ -1,0 +1,194 @@
+#Region "Namespaces"
+
+Imports System.ComponentModel
+Imports System.Data.SqlClient
+
+#End Region
+
+
+Public Class LoginForm
+
+    'This call is required by the Windows Form Designer.
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+    End Sub
+
+#Region " Login Dialog Code "
+
+    Private isLoggedIn As Boolean
+    Private isUserFound As Boolean
+
+    Private Sub btnLogin_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim PassWord As String
+        Dim tableCreated As Boolean = False
+
+        Try
+            LibraryConfig.Command = New SqlCommand("SELECT [Password], [Rights] FROM [CodeUsers] WHERE [Username] = @Username", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.AddWithValue("@Username", Me.txtLogin.Text.Trim().ToLower())
+
+            LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+
+        Catch ex As Exception
+            Dim Query As String
+
+            Query = _
+            "CREATE TABLE [CodeUsers] (" & _
+            "[ID] [int] IDENTITY (1, 1) NOT NULL PRIMARY KEY ," & _
+            "[Username] [nvarchar] (30) COLLATE Chinese_Taiwan_Stroke_CI_AS NOT NULL," & _
+            "[Password] [nvarchar] (30) COLLATE Chinese_Taiwan_Stroke_CI_AS," & _
+            "[Rights] [int] NOT NULL DEFAULT 0," & _
+            "[Logged] [bit] NOT NULL DEFAULT 0," & _
+            "[Accessed] [datetime] NOT NULL DEFAULT GETDATE()," & _
+            "[DateAdded] [datetime] NOT NULL DEFAULT GETDATE()" & _
+            ")"
+
+            LibraryConfig.Command = New SqlCommand(Query, LibraryConfig.Connection)
+            LibraryConfig.Command.ExecuteNonQuery()
+
+            If Not LibraryConfig.Command Is Nothing Then
+                LibraryConfig.Command.Dispose()
+            End If
+
+            Query = "CREATE INDEX [CodeUsers_Username] ON [CodeUsers] (Username)"
+
+            LibraryConfig.Command = New SqlCommand(Query, LibraryConfig.Connection)
+            LibraryConfig.Command.ExecuteNonQuery()
+
+            LibraryConfig.LastError = "Admin"
+            PassWord = ""
+            LibraryConfig.Counter = 13
+
+
+            Query = "INSERT [CodeUsers] (" & _
+                    "[Username], [Password], [Rights]" & _
+                        ") VALUES (" & _
+                    "@Username, @Password, @Rights)"
+
+            LibraryConfig.Command = New SqlCommand(Query, LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.AddWithValue("@Username", LibraryConfig.LastError)
+            LibraryConfig.Command.Parameters.AddWithValue("@Password", LibraryConfig.EncryptString(PassWord, LibraryConfig.AppLabel))
+            LibraryConfig.Command.Parameters.AddWithValue("@Rights", LibraryConfig.Counter)
+            LibraryConfig.Command.ExecuteNonQuery()
+
+            If Not LibraryConfig.Command Is Nothing Then
+                LibraryConfig.Command.Dispose()
+            End If
+
+            If (Me.txtLogin.Text.Trim().ToLower() = LibraryConfig.LastError.ToLower()) Then
+                isUserFound = True
+
+                If (Me.txtPassword.Text.Trim().ToLower() = PassWord) Then
+                    isLoggedIn = True
+                End If
+            End If
+
+            tableCreated = True
+        End Try
+
+        If (Not tableCreated AndAlso LibraryConfig.Reader.Read()) Then
+            LibraryConfig.LastError = Me.txtLogin.Text.Trim().ToLower()
+            PassWord = LibraryConfig.DecryptString(LibraryConfig.Reader("Password").ToString().Trim(), LibraryConfig.AppLabel)
+            LibraryConfig.Counter = CInt(LibraryConfig.Reader("Rights"))
+
+            If ((LibraryConfig.Counter And 2) <= 0) Then
+                isUserFound = True
+            End If
+
+            If (Me.txtPassword.Text.Trim().ToLower() = PassWord) Then
+                isLoggedIn = True
+            End If
+        End If
+
+        If (Not LibraryConfig.Reader Is Nothing) Then
+            LibraryConfig.Reader.Close()
+        End If
+
+        If (Not isUserFound) Then
+            MessageBox.Show("User " & Me.txtLogin.Text & " not found", "Code Library for .NET", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Me.txtLogin.Focus()
+            isLoggedIn = False
+            Exit Sub
+        End If
+
+        If (isLoggedIn) Then
+            SaveSetting(LibraryConfig.Passphrase, "Settings", "Login", Me.txtLogin.Text.Trim())
+            Me.Close()
+            Exit Sub
+        End If
+
+        MessageBox.Show("Invalid password", "Code Library for .NET", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Me.txtPassword.Text = ""
+        Me.txtPassword.Focus()
+
+        isUserFound = False
+
+    End Sub
+
+
+#End Region
+
+#Region " Other Events "
+
+    Private Sub frmLogin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Me.txtLogin.Text = GetSetting(LibraryConfig.Passphrase, "Settings", "Login", "Admin")
+    End Sub
+
+    Private Sub ExitApplication(ByVal sender As Object, ByVal e As EventArgs)
+        If (isUserFound) Then
+            If (isLoggedIn) Then
+                Dim Query As String
+
+                Query = "UPDATE [CodeUsers] SET [Accessed] = @Accessed, [Logged] = 1 WHERE [Username] = @Username"
+
+                LibraryConfig.Command = New SqlCommand(Query, LibraryConfig.Connection)
+                LibraryConfig.Command.Parameters.AddWithValue("@Accessed", DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                LibraryConfig.Command.Parameters.AddWithValue("@Username", LibraryConfig.LastError)
+                LibraryConfig.Command.ExecuteNonQuery()
+
+                If Not LibraryConfig.Command Is Nothing Then
+                    LibraryConfig.Command.Dispose()
+                End If
+
+                Return
+            End If
+        End If
+
+        If Not LibraryConfig.Command Is Nothing Then
+            LibraryConfig.Command.Dispose()
+        End If
+
+        If Not LibraryConfig.Reader Is Nothing Then
+            LibraryConfig.Reader.Close()
+        End If
+
+        If Not LibraryConfig.Connection Is Nothing Then
+            LibraryConfig.Connection.Close()
+        End If
+
+        Application.Exit()
+        End
+
+    End Sub
+
+    Private Sub frmLogin_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtLogin.KeyUp
+        If (Me.txtLogin.Text.Trim().Length > 0) Then
+            Me.btnOK.Enabled = True
+        Else
+            Me.btnOK.Enabled = False
+        End If
+
+    End Sub
+
+    Private Sub frmLogin_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
+        ExitApplication(Me, Nothing)
+
+    End Sub
+
+#End Region
+
+End Class
