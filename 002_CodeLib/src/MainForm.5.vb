@@ -219,7 +219,7 @@ Partial Public Class MainForm
                     ' A corrupt archive can throw here. The error is shown, the loop stops and
                     ' entries already written stay on disk.
                     objZipEntry = strmZipInputStream.GetNextEntry
-                Catch ex As ICSharpCode.SharpZipLib.ZipException
+                Catch ex As ICSharpCode.SharpZipLib.Zip.ZipException
                     Cursor.Current = Cursors.Default
                     Dim result As DialogResult = MessageBox.Show(ex.Message.ToString)
                     Cursor.Current = Cursors.WaitCursor
