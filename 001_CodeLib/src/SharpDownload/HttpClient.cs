@@ -43,7 +43,7 @@ namespace SharpDownload {
 
         /// <summary>
         /// Sends a HEAD request for only the first byte (bytes=0-0). A server that honours ranges
-        /// answers 206, while one that ignores them answers 200, and both count as true here. Logs
+        /// answers 206, while one that ignores them answers 200, which counts as false. Logs
         /// in first if needed, and always closes the connection afterwards because the request asks
         /// for Connection: close.
         /// </summary>
@@ -66,7 +66,7 @@ namespace SharpDownload {
 
             // The non-short-circuit | evaluates both comparisons, which gives the same result as
             // || here.
-            if ((this.resultCode == 200 | this.resultCode == 206)) { // If server returns 206 it means the server supports resuming
+            if (this.resultCode == 206) { // If server returns 206 it means the server supports resuming
                 return true;
             } else {
                 return false;
@@ -229,7 +229,7 @@ namespace SharpDownload {
                         requestString += "Range: bytes=" + startPos + "-" + CRLF;
                     } else {
 						// HTTP ranges include both ends, so bytes=6000-6100 asks for 101 bytes.
-						requestString += "Range: bytes=" + startPos + "-" + (startPos + byteStopDownload) + CRLF;
+						requestString += "Range: bytes=" + startPos + "-" + (startPos + byteStopDownload - 1) + CRLF;
                     }
 
                     requestString += "Connection: close\x0D\x0A";
@@ -266,13 +266,12 @@ namespace SharpDownload {
                     }
 
                     // The first chunk must contain the status line and all headers; anything other
-                    // than 206 aborts, even when a plain 200 came back for a request without a
-                    // range.
+                    // than 206 aborts, except a plain 200 to a request without a range.
                     if (!isHeader) {			
                         message = ASCII.GetString(buffer, 0, bytes);
                         // Characters 9 to 11 of "HTTP/1.1 206 ..." are the status code.
                         resultCode = int.Parse(message.Substring(9, 3));
-                        if(resultCode == 206) {
+                        if(resultCode == 206 || (resultCode == 200 && !resume)) {
                             byte[] Seperator = ASCII.GetBytes("\r\n\r\n");
                             for (int i = 0; i < buffer.Length - 4; i++) {
                                 if(buffer[i] == Seperator[0] && buffer[i + 1] == Seperator[1] && buffer[i + 2] == Seperator[2] && buffer[i + 3] == Seperator[3]) {

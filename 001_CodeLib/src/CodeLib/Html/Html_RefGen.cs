@@ -129,7 +129,7 @@ namespace CodeLib.Html
         /// </summary>
         string accessKey
         {
-            [DispId(-2147416107), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147416107)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147416107)]
             set;
@@ -141,19 +141,19 @@ namespace CodeLib.Html
         /// </summary>
         object all
         {
-            [DispId(-2147417074), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417074)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
         object attributes
         {
-            [DispId(-2147417062), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417062)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
         object behaviorUrns
         {
-            [DispId(-2147417030), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417030)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
@@ -175,7 +175,7 @@ namespace CodeLib.Html
         /// </summary>
         string charset
         {
-            [DispId(1010), MarshalAs(UnmanagedType.BStr)]
+            [DispId(1010)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(1010)]
             set;
@@ -183,19 +183,19 @@ namespace CodeLib.Html
 
         object childNodes
         {
-            [DispId(-2147417063), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417063)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
         object children
         {
-            [DispId(-2147417075), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417075)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
         string className
         {
-            [DispId(-2147417111), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417111)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417111)]
             set;
@@ -231,7 +231,7 @@ namespace CodeLib.Html
 
         string contentEditable
         {
-            [DispId(-2147412950), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147412950)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147412950)]
             set;
@@ -251,7 +251,7 @@ namespace CodeLib.Html
 
         string dir
         {
-            [DispId(-2147412995), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147412995)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147412995)]
             set;
@@ -267,7 +267,7 @@ namespace CodeLib.Html
 
         object document
         {
-            [DispId(-2147417094), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417094)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
@@ -287,7 +287,7 @@ namespace CodeLib.Html
 
         string htmlFor
         {
-            [DispId(1004), MarshalAs(UnmanagedType.BStr)]
+            [DispId(1004)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(1004)]
             set;
@@ -295,7 +295,7 @@ namespace CodeLib.Html
 
         string id
         {
-            [DispId(-2147417110), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417110)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417110)]
             set;
@@ -311,7 +311,7 @@ namespace CodeLib.Html
 
         string innerHTML
         {
-            [DispId(-2147417086), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417086)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417086)]
             set;
@@ -319,7 +319,7 @@ namespace CodeLib.Html
 
         string innerText
         {
-            [DispId(-2147417085), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417085)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417085)]
             set;
@@ -351,7 +351,7 @@ namespace CodeLib.Html
 
         string lang
         {
-            [DispId(-2147413103), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147413103)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147413103)]
             set;
@@ -359,7 +359,7 @@ namespace CodeLib.Html
 
         string language
         {
-            [DispId(-2147413012), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147413012)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147413012)]
             set;
@@ -379,7 +379,7 @@ namespace CodeLib.Html
 
         string nodeName
         {
-            [DispId(-2147417038), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417038)][return: MarshalAs(UnmanagedType.BStr)]
             get;
         }
 
@@ -432,7 +432,7 @@ namespace CodeLib.Html
 
         string outerHTML
         {
-            [DispId(-2147417084), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417084)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417084)]
             set;
@@ -440,7 +440,7 @@ namespace CodeLib.Html
 
         string outerText
         {
-            [DispId(-2147417083), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417083)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417083)]
             set;
@@ -448,7 +448,7 @@ namespace CodeLib.Html
 
         object ownerDocument
         {
-            [DispId(-2147416999), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147416999)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
 
@@ -500,7 +500,7 @@ namespace CodeLib.Html
 
         string scopeName
         {
-            [DispId(-2147417073), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417073)][return: MarshalAs(UnmanagedType.BStr)]
             get;
         }
 
@@ -544,7 +544,7 @@ namespace CodeLib.Html
         /// </summary>
         string src
         {
-            [DispId(1001), MarshalAs(UnmanagedType.BStr)]
+            [DispId(1001)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(1001)]
             set;
@@ -563,13 +563,13 @@ namespace CodeLib.Html
 
         string tagName
         {
-            [DispId(-2147417108), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417108)][return: MarshalAs(UnmanagedType.BStr)]
             get;
         }
 
         string tagUrn
         {
-            [DispId(-2147417029), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417029)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147417029)]
             set;
@@ -580,7 +580,7 @@ namespace CodeLib.Html
         /// </summary>
         string text
         {
-            [DispId(1006), MarshalAs(UnmanagedType.BStr)]
+            [DispId(1006)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(1006)]
             set;
@@ -588,7 +588,7 @@ namespace CodeLib.Html
 
         string title
         {
-            [DispId(-2147418043), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147418043)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147418043)]
             set;
@@ -596,7 +596,7 @@ namespace CodeLib.Html
 
         string type
         {
-            [DispId(1009), MarshalAs(UnmanagedType.BStr)]
+            [DispId(1009)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(1009)]
             set;
@@ -608,7 +608,7 @@ namespace CodeLib.Html
         /// </summary>
         string uniqueID
         {
-            [DispId(-2147417057), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417057)][return: MarshalAs(UnmanagedType.BStr)]
             get;
         }
 
@@ -629,7 +629,7 @@ namespace CodeLib.Html
         /// </summary>
         string background
         {
-            [DispId(-2147413111), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147413111)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(-2147413111)]
             set;
@@ -655,7 +655,7 @@ namespace CodeLib.Html
         /// </summary>
         string src
         {
-            [DispId(2011), MarshalAs(UnmanagedType.BStr)]
+            [DispId(2011)][return: MarshalAs(UnmanagedType.BStr)]
             get;
             [DispId(2011)]
             set;
@@ -695,12 +695,12 @@ namespace CodeLib.Html
         IHTMLDOMNode appendChild([In] IHTMLDOMNode newChild);
         object attributes
         {
-            [DispId(-2147417062), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417062)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
         object childNodes
         {
-            [DispId(-2147417063), MarshalAs(UnmanagedType.IDispatch)]
+            [DispId(-2147417063)][return: MarshalAs(UnmanagedType.IDispatch)]
             get;
         }
         /// <summary>
@@ -723,7 +723,7 @@ namespace CodeLib.Html
         }
         string nodeName
         {
-            [DispId(-2147417038), MarshalAs(UnmanagedType.BStr)]
+            [DispId(-2147417038)][return: MarshalAs(UnmanagedType.BStr)]
             get;
         }
         /// <summary>
