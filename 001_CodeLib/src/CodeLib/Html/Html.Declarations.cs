@@ -71,10 +71,10 @@ namespace CodeLib.Html
 		IHTMLElement body { get; }
 		IHTMLElementCollection all { get; }
 		IHTMLElementCollection images { get; }
-		string title { get; set; }
-		string charset { get; set; }
-		string domain { get; set; }
-		string url { get; set; }
+		string title { get; }
+		string charset { get; }
+		string domain { get; }
+		string url { get; }
 		string designMode { get; set; }
 	}
 
