@@ -25,15 +25,15 @@ Public Class BlogStore2
     ''' </summary>
     Public Overloads Shared Function LoadBlogs(ByVal XMLFile As String, ByVal WebPageID As Integer, ByVal WebPageDB As String) As Boolean
         Try
-            AppSettings.Doc.Load(XMLFile)
-            AppSettings.RootX = AppSettings.Doc.DocumentElement
+            LibraryConfig.ConfigDocument.Load(XMLFile)
+            LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
             ' Only BLOG elements whose WebPageID and WebPageDB both match are read. Entries of
             ' other pages stay in the file.
-            AppSettings.Sel = AppSettings.RootX.SelectNodes("/CodeLib/BLOG[@WebPageID='" & WebPageID & "' and @WebPageDB='" & WebPageDB & "']")
+            LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG[@WebPageID='" & WebPageID & "' and @WebPageDB='" & WebPageDB & "']")
             Tool = New ArrayList
             Dim Z As XmlElement
             Dim C As BlogEntry
-            For Each Z In AppSettings.Sel
+            For Each Z In LibraryConfig.ConfigNodes
                 C = New BlogEntry(Z)
                 C.WebPageID = WebPageID
                 C.WebPageDB = WebPageDB
@@ -63,21 +63,21 @@ Public Class BlogStore2
     Public Overloads Shared Sub SaveBlogs(ByVal XMLFile As String, ByVal WebPageID As Integer, ByVal WebPageDB As String)
         ' The file is read again from disk so that entries of other pages are kept. Errors
         ' here are not caught and reach the caller.
-        AppSettings.Doc.Load(XMLFile)
-        AppSettings.RootX = AppSettings.Doc.DocumentElement
-        AppSettings.Sel = AppSettings.RootX.SelectNodes("/CodeLib/BLOG[@WebPageID='" & WebPageID & "' and @WebPageDB='" & WebPageDB & "']")
+        LibraryConfig.ConfigDocument.Load(XMLFile)
+        LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG[@WebPageID='" & WebPageID & "' and @WebPageDB='" & WebPageDB & "']")
         ' Removing this page's old elements first makes saving replace the entries rather than
         ' add duplicates.
-        For A As Integer = 0 To AppSettings.Sel.Count - 1
-            AppSettings.Sel.Item(A).ParentNode.RemoveChild(AppSettings.Sel(A))
+        For A As Integer = 0 To LibraryConfig.ConfigNodes.Count - 1
+            LibraryConfig.ConfigNodes.Item(A).ParentNode.RemoveChild(LibraryConfig.ConfigNodes(A))
         Next
         Dim D As BlogEntry
         For Each D In Tool
             D.WebPageID = WebPageID
             D.WebPageDB = WebPageDB
-            AppSettings.Doc.DocumentElement.AppendChild(D.ToNode(AppSettings.Doc, "BLOG"))
+            LibraryConfig.ConfigDocument.DocumentElement.AppendChild(D.ToNode(LibraryConfig.ConfigDocument, "BLOG"))
         Next
-        AppSettings.Doc.Save(XMLFile)
+        LibraryConfig.ConfigDocument.Save(XMLFile)
     End Sub
 #End Region
 

@@ -56,7 +56,7 @@ Public Class BugReportForm
 
     End Sub
 
-    Private Sub rtbBug_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub rtbBug_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rtbBug.TextChanged
         If Me.rtbBug.Text = "" Then
             Me.btnSend.Enabled = False
         Else
@@ -64,7 +64,7 @@ Public Class BugReportForm
         End If
     End Sub
 
-    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSend.Click
         ' Both buttons stay disabled until this finishes, so a second report cannot start.
         Me.btnCancel.Enabled = False
         Me.btnSend.Enabled = False
@@ -95,7 +95,7 @@ Public Class BugReportForm
 
             strMailTo = Mailer.MailFolder
             ' A missing setting or 0 writes a .eml file, and any other number writes a .msg file.
-            If CInt(GetSetting(AppSettings.ApplicationConfigFile, "Settings", "Email", "0")) = 0 Then
+            If CInt(GetSetting(LibraryConfig.Passphrase, "Settings", "Email", "0")) = 0 Then
                 strMailTo &= "t.eml"
             Else
                 strMailTo = strMailTo & "t.msg"
@@ -121,13 +121,35 @@ Public Class BugReportForm
                     ' Report the error to the user.
                     MessageBox.Show(ex.Message.ToString)
                 End Try
-
-
+            Else
+                ' No mail file could be written: send the report by SMTP instead.
+                SendBySmtp(Subject, MessageBody)
             End If
             Me.Cursor = Cursors.Default
         End If
         Me.btnCancel.Enabled = True
         Me.btnSend.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Sends the report through the SMTP server; when that fails, hands it to the mail program as
+    ''' a mailto: link. EscapeDataString percent-encodes line breaks, "&amp;" and "?" so they cannot
+    ''' break the query.
+    ''' </summary>
+    Private Sub SendBySmtp(ByVal Subject As String, ByVal body As String)
+        Try
+            Dim objMail As New System.Web.Mail.MailMessage
+            objMail.Body = body
+            objMail.To = "bugreports@support.example"
+            objMail.Subject = Subject
+
+            System.Web.Mail.SmtpMail.Send(objMail)
+        Catch ex As Exception
+            System.Diagnostics.Process.Start( _
+             String.Concat("mailto:bugreports@support.example?subject=", _
+             Uri.EscapeDataString(Subject), "&body=", Uri.EscapeDataString(body)) _
+            )
+        End Try
     End Sub
 
     Private Sub btnAttach_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAttach.Click

@@ -325,11 +325,11 @@ Public Class BlogStore
         ' Any failure returns False. If the file fails to load, Tool keeps its previous list. If a
         ' failure happens during the loop, Tool holds only the blogs read so far.
         Try
-            AppSettings.BlogXmlObject.Load(AppSettings.CodeLibBlogXmlPath)
-            AppSettings.CodeLibBlogRoot = AppSettings.BlogXmlObject.DocumentElement
-            AppSettings.CodeLibBlogNode = AppSettings.CodeLibBlogRoot.SelectNodes("/CodeLib/BLOG")
+            LibraryConfig.ConfigDocument.Load(LibraryConfig.BlogPath)
+            LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
+            LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG")
             _C_Tool = New ArrayList
-            For Each a As XmlElement In AppSettings.CodeLibBlogNode
+            For Each a As XmlElement In LibraryConfig.ConfigNodes
                 _C_Tool.Add(New Blog(a))
             Next
         Catch ex As Exception
@@ -345,20 +345,20 @@ Public Class BlogStore
     Public Shared Sub SaveBlogs()
         ' The file is read again from disk, so only BLOG elements are replaced and every other
         ' content in it is kept.
-        AppSettings.BlogXmlObject.Load(AppSettings.CodeLibBlogXmlPath)
-        AppSettings.CodeLibBlogRoot = AppSettings.BlogXmlObject.DocumentElement
-        AppSettings.CodeLibBlogNode = AppSettings.CodeLibBlogRoot.SelectNodes("/CodeLib/BLOG")
-        For index As Integer = 0 To AppSettings.CodeLibBlogNode.Count - 1
-            Dim y As XmlNode = AppSettings.CodeLibBlogNode.Item(index).ParentNode
-            y.RemoveChild(AppSettings.CodeLibBlogNode(index))
+        LibraryConfig.ConfigDocument.Load(LibraryConfig.BlogPath)
+        LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG")
+        For index As Integer = 0 To LibraryConfig.ConfigNodes.Count - 1
+            Dim y As XmlNode = LibraryConfig.ConfigNodes.Item(index).ParentNode
+            y.RemoveChild(LibraryConfig.ConfigNodes(index))
         Next
 
 
         ' Every entry in Tool must be a Blog, or the cast in this loop throws.
         For Each a As Blog In _C_Tool
-            AppSettings.BlogXmlObject.DocumentElement.AppendChild(a.ToXmlElement(AppSettings.BlogXmlObject, "BLOG"))
+            LibraryConfig.ConfigDocument.DocumentElement.AppendChild(a.ToXmlElement(LibraryConfig.ConfigDocument, "BLOG"))
         Next
-        AppSettings.BlogXmlObject.Save(AppSettings.CodeLibBlogXmlPath)
+        LibraryConfig.ConfigDocument.Save(LibraryConfig.BlogPath)
     End Sub
 
 End Class

@@ -36,10 +36,10 @@ Public Class DatabaseInfoForm
         Next
     End Sub
     Private Sub About_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim fi As New FileInfo(AppState.mdbPath)
+        Dim fi As New FileInfo(LibraryConfig.DatabaseFile)
         Dim lv As ListViewItem
         ' A missing file leaves the list empty; the form still shows.
-        If File.Exists(AppState.mdbPath) Then
+        If File.Exists(LibraryConfig.DatabaseFile) Then
             With Me.ListView1.Items
                 lv = .Add("Path")
                 lv.SubItems.Add(fi.DirectoryName)

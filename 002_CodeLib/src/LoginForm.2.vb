@@ -23,7 +23,7 @@ Public Class LoginForm
     Private isLoggedIn As Boolean
     Private isUserFound As Boolean
 
-    Private Sub btnLogin_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnLogin_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         Dim PassWord As String
         Dim tableCreated As Boolean = False
 

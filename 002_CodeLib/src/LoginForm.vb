@@ -27,41 +27,41 @@ Public Class LoginForm
         End If
 
         Dim profile As ProfileEntry = CType(cbProfileName.SelectedItem, ProfileEntry)
-        AppSettings.xmlLoadedConnectionProfileList = AppSettings.xmlConfig.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & profile.ProfileName & "']")
-        If AppSettings.xmlLoadedConnectionProfileList.Count > 0 Then
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & profile.ProfileName & "']")
+        If LibraryConfig.ConfigNodes.Count > 0 Then
             mstrConnectionString = "initial catalog=CodeLib;Connect Timeout=20;"
-            mstrConnectionString = mstrConnectionString & "data source=" & AppSettings.xmlLoadedConnectionProfileList(0)("ServerName").InnerText & ";"
-            If CBool(AppSettings.xmlLoadedConnectionProfileList(0)("UseTrusted").InnerText) Then
+            mstrConnectionString = mstrConnectionString & "data source=" & LibraryConfig.ConfigNodes(0)("ServerName").InnerText & ";"
+            If CBool(LibraryConfig.ConfigNodes(0)("UseTrusted").InnerText) Then
                 mstrConnectionString &= "integrated security=SSPI;persist security info=False;"
             Else
-                mstrConnectionString = mstrConnectionString & "user id=" & AppSettings.xmlLoadedConnectionProfileList(0)("UserName").InnerText & ";"
-                mstrConnectionString = mstrConnectionString & "password=" & AppSettings.Decrypt(AppSettings.xmlLoadedConnectionProfileList(0)("Password").InnerText, AppSettings.EncryptionKey) & ";"
+                mstrConnectionString = mstrConnectionString & "user id=" & LibraryConfig.ConfigNodes(0)("UserName").InnerText & ";"
+                mstrConnectionString = mstrConnectionString & "password=" & LibraryConfig.DecryptString(LibraryConfig.ConfigNodes(0)("Password").InnerText, LibraryConfig.AppLabel) & ";"
             End If
-            ProfileName = AppSettings.xmlLoadedConnectionProfileList(0).Attributes("name").InnerText
+            ProfileName = LibraryConfig.ConfigNodes(0).Attributes("name").InnerText
         End If
 
         Try
-            AppSettings.dbconn = New SqlConnection(mstrConnectionString)
-            AppSettings.dbconn.Open()
+            LibraryConfig.Connection = New SqlConnection(mstrConnectionString)
+            LibraryConfig.Connection.Open()
         Catch ex As Exception
             MessageBox.Show(ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End Try
 
-        mcmd = New SqlCommand("SET DATEFORMAT ymd", AppSettings.dbconn)
+        mcmd = New SqlCommand("SET DATEFORMAT ymd", LibraryConfig.Connection)
         mcmd.ExecuteNonQuery()
         mcmd.Dispose()
 
         Try
-            mcmd = New SqlCommand("SELECT [Password], [Rights] FROM [CodeUsers] WHERE [Username] = @Username", AppSettings.dbconn)
+            mcmd = New SqlCommand("SELECT [Password], [Rights] FROM [CodeUsers] WHERE [Username] = @Username", LibraryConfig.Connection)
             mcmd.Parameters.AddWithValue("@Username", txtLogin.Text.Trim.ToLower)
             mdrUser = mcmd.ExecuteReader
         Catch ex As Exception
         End Try
 
         If mdrUser.Read Then
-            AppSettings.StrUserName = txtLogin.Text.Trim.ToLower
-            msProfilePass = AppSettings.Decrypt(mdrUser("Password").ToString.Trim, AppSettings.EncryptionKey)
+            LibraryConfig.LastError = txtLogin.Text.Trim.ToLower
+            msProfilePass = LibraryConfig.DecryptString(mdrUser("Password").ToString.Trim, LibraryConfig.AppLabel)
             mintUserRights = CInt(mdrUser("Rights"))
             If (mintUserRights And 2) <= 0 Then
                 mflgCancel = True
@@ -99,19 +99,19 @@ Public Class LoginForm
     Private Sub LoadProfile(Optional ByVal sProfileName As String = "")
         cbProfileName.BeginUpdate()
 
-        AppSettings.xmlLoadedConnectionProfileList = AppSettings.xmlConfig.SelectNodes("/CodeLib/ConnectionProfileList/item")
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item")
         cbProfileName.Items.Clear()
 
         Dim i As Integer
 
-        For i = 0 To AppSettings.xmlLoadedConnectionProfileList.Count - 1
-            If AppSettings.xmlLoadedConnectionProfileList(i).Attributes("name").InnerText.Trim <> "" Then
+        For i = 0 To LibraryConfig.ConfigNodes.Count - 1
+            If LibraryConfig.ConfigNodes(i).Attributes("name").InnerText.Trim <> "" Then
                 Dim item As ProfileEntry = Nothing
                 With item
-                    .ProfileName = AppSettings.xmlLoadedConnectionProfileList(i).Attributes("name").InnerText
+                    .ProfileName = LibraryConfig.ConfigNodes(i).Attributes("name").InnerText
 
-                    .ServerName = AppSettings.xmlLoadedConnectionProfileList(i)("ServerName").InnerText
-                    .UserName = AppSettings.xmlLoadedConnectionProfileList(i)("UserName").InnerText
+                    .ServerName = LibraryConfig.ConfigNodes(i)("ServerName").InnerText
+                    .UserName = LibraryConfig.ConfigNodes(i)("UserName").InnerText
 
                     cbProfileName.Items.Add(item)
                 End With
@@ -131,19 +131,19 @@ Public Class LoginForm
 
     Private Sub frmDownLogin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        lblUsername.Text = AppSettings.objStrings.GetString("user")
-        lblPassword.Text = AppSettings.objStrings.GetString("pass")
-        btnOK.Text = AppSettings.objStrings.GetString("ok")
-        btnCancel.Text = AppSettings.objStrings.GetString("cancel")
+        lblUsername.Text = LibraryConfig.Store.GetText("user")
+        lblPassword.Text = LibraryConfig.Store.GetText("pass")
+        btnOK.Text = LibraryConfig.Store.GetText("ok")
+        btnCancel.Text = LibraryConfig.Store.GetText("cancel")
 
-        If AppSettings.StrUserName = "" Then
-            AppSettings.StrUserName = txtLogin.Text
+        If LibraryConfig.LastError = "" Then
+            LibraryConfig.LastError = txtLogin.Text
         Else
             With Me
-                .txtLogin.Text = AppSettings.StrUserName
+                .txtLogin.Text = LibraryConfig.LastError
             End With
         End If
-        If AppSettings.StrUserName <> "" AndAlso msProfilePass IsNot Nothing Then txtPassword.Text = msProfilePass
+        If LibraryConfig.LastError <> "" AndAlso msProfilePass IsNot Nothing Then txtPassword.Text = msProfilePass
 
         With Me
             .LoadProfile()
@@ -162,8 +162,8 @@ Public Class LoginForm
         If mflgCancel AndAlso mflgCodesentOK Then
             Me.DialogResult = DialogResult.OK
         Else
-            If Not AppSettings.dbconn Is Nothing Then
-                AppSettings.dbconn.Close()
+            If Not LibraryConfig.Connection Is Nothing Then
+                LibraryConfig.Connection.Close()
             End If
         End If
     End Sub

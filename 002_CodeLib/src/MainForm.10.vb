@@ -59,12 +59,12 @@ Partial Class MainForm
           _bookmarkMenu.TrackPopup(tvCodeItems.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
         ElseIf Not (SelectedNode Is Nothing) AndAlso CInt(SelectedNode.Tag) = 0 Then
           If SelectedNode.IsExpanded Then
-            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetString("collapse")
+            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("collapse")
             With _groupMenu.MenuCommands(0)
               .Image = GetBitmap("Collapse")
             End With
           Else
-            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetString("expand")
+            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("expand")
             With _groupMenu.MenuCommands(0)
               .Image = GetBitmap("Expand")
             End With

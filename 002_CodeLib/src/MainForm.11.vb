@@ -286,10 +286,10 @@ Partial Public Class MainForm
 
                 End If
 
-                _statusReporter.HideWait()
+                _statusReporter.Closer()
 
             Catch ex As Exception
-                _statusReporter.HideWait()
+                _statusReporter.Closer()
                 MessageBox.Show(ex.Message, String.Concat("[", ex.Source, "] Error! :-("), MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Finally
@@ -411,7 +411,7 @@ NextLoop:
             LibraryConfig.Command.Dispose()
         End If
 
-        _statusReporter.HideWait(Me)
+        _statusReporter.Closer(Me)
 
     End Sub
 

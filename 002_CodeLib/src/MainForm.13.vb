@@ -46,10 +46,10 @@ Partial Public Class MainForm
             bm = Nothing
             GC.Collect()
         Catch ex As Exception
-            _statusReporter.HideWait()
+            _statusReporter.Closer()
             MessageBox.Show(Me, ex.Message.ToString, "Error")
         End Try
-        _statusReporter.HideWait()
+        _statusReporter.Closer()
     End Sub
 
     Private Sub ImportFiles(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -96,11 +96,11 @@ Partial Public Class MainForm
                     br = Nothing
                     GC.Collect()
                 Catch ex As Exception
-                    _statusReporter.HideWait()
+                    _statusReporter.Closer()
                     Dim dr As DialogResult = MessageBox.Show(Me, ex.Message.ToString, "Error")
                 End Try
             Next
-            _statusReporter.HideWait()
+            _statusReporter.Closer()
             _currentItem.lvRoot.EndUpdate()
             tvCodeItems.EndUpdate()
             ' Only the last imported node ends up selected.
@@ -127,7 +127,7 @@ Partial Public Class MainForm
             _statusReporter.ShowWait(LibraryConfig.ConnectionPrefix & " Closing...")
             CloseDocument(True, LibraryConfig.ConnectionPrefix, False)
         Next
-        _statusReporter.HideWait()
+        _statusReporter.Closer()
     End Sub
 
     Private Sub LoadCodeTables()
@@ -165,7 +165,7 @@ Partial Public Class MainForm
                 If Not LibraryConfig.Connection Is Nothing Then
                     LibraryConfig.Connection.Close()
                 End If
-                Me._statusReporter.HideWait()
+                Me._statusReporter.Closer()
                 MessageBox.Show(Me, connectEx.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ConnectClick(Me, Nothing)
                 Exit Sub
@@ -175,7 +175,7 @@ Partial Public Class MainForm
                 End If
             End Try
         End Try
-        _statusReporter.HideWait()
+        _statusReporter.Closer()
         login = New LoginForm
         Me.AddOwnedForm(login)
         login.Icon = Me.Icon
@@ -280,7 +280,7 @@ Partial Public Class MainForm
             IsDirty = False
         End If
         _mainToolBar.Enabled = True
-        _statusReporter.HideWait()
+        _statusReporter.Closer()
         If Not _currentItem Is Nothing Then
             Me._currentItem.lvRoot.Invalidate()
         End If

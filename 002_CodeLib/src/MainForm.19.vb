@@ -156,9 +156,9 @@ Partial Public Class MainForm
                 If LibraryConfig.Reader IsNot Nothing Then LibraryConfig.Reader.Close()
                 If LibraryConfig.Command IsNot Nothing Then LibraryConfig.Command.Dispose()
             Next
-            _browserContent.FullTitle = LibraryConfig.Store.LoadString("search") & " : " & sCriteria & " - " & ii & " found"
+            _browserContent.FullTitle = LibraryConfig.Store.GetText("search") & " : " & sCriteria & " - " & ii & " found"
             lvSearch.EndUpdate()
-            Me._statusReporter.ClearText(Me)
+            Me._statusReporter.Closer(Me)
             tcbSearch.Focus()
         End If
     End Sub

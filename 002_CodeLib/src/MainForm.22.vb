@@ -229,7 +229,7 @@ Partial Public Class MainForm
                         AddFileItem(filenameString.Replace("'", "''"), TempCint, Now.ToString, Now.ToString, bytSource.Length)
                     End If
                 End If
-                _statusReporter.dz(Me)
+                _statusReporter.Closer(Me)
             Case Else
                 If e.Data.GetDataPresent(DataFormats.FileDrop) Then
                     Dim dropFiles As Array = CType(e.Data.GetData(DataFormats.FileDrop), Array)

@@ -35,7 +35,7 @@ Partial Public Class MainForm
         ' When there is no row, the method goes straight to the cleanup at the end and shows
         ' no viewer.
         If LibraryConfig.Reader.Read() Then
-            _statusReporter.ShowStatus("Please Wait...")
+            _statusReporter.ShowWait("Please Wait...")
 
             ' Extensions are compared in lower case, so "A.ZIP" counts as a zip. Only
             ' ".tar.gz" is recognised for tar; ".tgz" goes to the viewer branch.
@@ -155,7 +155,7 @@ Partial Public Class MainForm
                 If errorMessage <> "" Then
                     MessageBox.Show(errorMessage, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
-                _statusReporter.ClearStatus()
+                _statusReporter.Closer()
 
             Else
                 ' The extension, including its dot, selects ViewMode. A name with no dot makes
@@ -420,7 +420,7 @@ Partial Public Class MainForm
                     zipExtractEntry = Nothing
                 End If
 
-                _statusReporter.ClearStatus()
+                _statusReporter.Closer()
                 ' The viewer is shown only when no step recorded an error. It is disposed in
                 ' both cases.
                 If errorMessage = "" Then

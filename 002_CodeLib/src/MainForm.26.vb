@@ -61,7 +61,7 @@ Partial Public Class MainForm
         End If
         ' Leftover ".." segments or rooted parts could resolve outside the files folder, and such
         ' resources are skipped.
-        If Not IsInsideFolder(localPath, saveDir & filesFolder) Then
+        If Not IsInsideFolder(saveDir & filesFolder, localPath) Then
             Exit Function
         End If
         If Not Directory.Exists(Path.GetDirectoryName(localPath)) Then
@@ -148,23 +148,6 @@ Partial Public Class MainForm
 
         WindowsAPI.URLDownloadToFile(0, url, localPath, 0, 0)
         Return localPath
-    End Function
-
-    ''' <summary>
-    ''' Both paths are made absolute first so ".." segments are resolved before comparing. A path
-    ''' that cannot be resolved counts as outside.
-    ''' </summary>
-    Private Shared Function IsInsideFolder(ByVal candidate As String, ByVal folder As String) As Boolean
-        Try
-            Dim root As String = Path.GetFullPath(folder)
-            ' The trailing separator keeps "x_files2" from matching the root "x_files".
-            If Not root.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                root &= Path.DirectorySeparatorChar
-            End If
-            Return Path.GetFullPath(candidate).StartsWith(root, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return False
-        End Try
     End Function
 
     Private Function SavePageAsMhtml(ByVal currenturl As String) As String

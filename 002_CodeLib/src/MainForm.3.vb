@@ -186,7 +186,7 @@ Partial Public Class MainForm
         For Each objNE As CodeDocument In NodeRegistry
             SaveDoc(objNE.Title, False)
         Next objNE
-        _statusReporter.ClearMessage()
+        _statusReporter.Closer()
     End Sub
 
     Private Sub OpenCurrentItemClick(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -244,9 +244,11 @@ Partial Public Class MainForm
     End Sub
     ''' <summary>
     ''' Both paths get a trailing separator before comparing, so "C:\T\Zip" does not count as
-    ''' containing "C:\T\ZipOther\". The case-insensitive match suits Windows paths.
+    ''' containing "C:\T\ZipOther\". The case-insensitive match suits Windows paths. A path that
+    ''' cannot be resolved counts as outside.
     ''' </summary>
     Private Shared Function IsInsideFolder(ByVal baseFolder As String, ByVal candidate As String) As Boolean
+        Try
         Dim basePath As String = Path.GetFullPath(baseFolder)
         If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
             basePath &= Path.DirectorySeparatorChar
@@ -256,6 +258,9 @@ Partial Public Class MainForm
             fullPath &= Path.DirectorySeparatorChar
         End If
         Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
     Private Sub OnListKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyCode

@@ -191,16 +191,6 @@ Partial Public Class MainForm
         Return ReturnFileName
     End Function
 
-    ''' <summary>
-    ''' Both paths go through GetFullPath, so "." and ".." are resolved before the prefix test. The
-    ''' added trailing separator stops "C:\out" from matching "C:\output\x". The test ignores case.
-    ''' </summary>
-    Private Shared Function IsInsideFolder(ByVal baseFolder As String, ByVal targetPath As String) As Boolean
-        Dim fullBase As String = System.IO.Path.GetFullPath(baseFolder)
-        If Not fullBase.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) Then fullBase &= System.IO.Path.DirectorySeparatorChar
-        Dim fullTarget As String = System.IO.Path.GetFullPath(targetPath)
-        Return fullTarget.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase)
-    End Function
 
 
 #Region " Explorer Related "

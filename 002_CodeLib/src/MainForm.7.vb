@@ -63,7 +63,7 @@ Partial Public Class MainForm
         ' No profile has selected='1'. If the user cancels the dialog, the tray icon is
         ' disposed first so it does not linger, and then the process ends.
         If LibraryConfig.ConfigNodes.Count <= 0 Then
-            _statusReporter.HideWait()
+            _statusReporter.Closer()
             Dim frmProfiles As New ConnectionProfilesForm
             If frmProfiles.ShowDialog() = DialogResult.Cancel Then
                 niSysTray.Dispose()
@@ -174,7 +174,7 @@ Partial Public Class MainForm
         Catch ex As Exception
         End Try
 
-        _statusReporter.HideWait()
+        _statusReporter.Closer()
         _statusReporter.Close()
     End Sub
 
@@ -220,7 +220,7 @@ Partial Public Class MainForm
     ''' A database counts as already open when any registered document has the same file name,
     ''' so equal names in different folders are also refused.
     ''' </summary>
-    Public Sub OpenMRUFile(ByVal fileName As String)
+    Public Sub OpenMRUFile(ByVal fileName As String) Implements IMruFileOpener.OpenMRUFile
         Dim fileTitle As String = Path.GetFileName(fileName)
 
         ' Every entry in NodeRegistry is cast to CodeDocument, so any other type there throws.

@@ -15,7 +15,7 @@ Public Class SyntaxList
 
     '''<summary>数据类型转换关键字列表</summary>
     Public Overrides Function GetStandardValues(ByVal h As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
-        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(SyntaxKeywords._Syntax)
+        Return New System.ComponentModel.TypeConverter.StandardValuesCollection(LibraryConfig.Names)
     End Function
 
     '''<summary>数据类型转换关键字列表</summary>

@@ -148,6 +148,7 @@ Public Class TooltipListView
                 MyBase.Owner = mParent.FindForm()
                 mOwnerTopMost = MyBase.Owner.TopMost
             End If
+            Try
             If Not mOwnerTopMost Then
                 ' SW_SHOWNA shows the window without activating it, so focus stays on the owner
                 ' form.
@@ -158,6 +159,11 @@ Public Class TooltipListView
                 ' Places the owner directly below the tip, so a topmost owner cannot cover it.
                 SetWindowPos(MyBase.Owner.Handle.ToInt32(), MyBase.Handle.ToInt32(), 0, 0, 0, 0, SWP_NOACTIVATE Or SWP_NOMOVE Or SWP_NOSIZE)
             End If
+            Catch ex As TypeLoadException
+                ' No user32 here (DllNotFound/EntryPointNotFound): show the tip through Windows Forms.
+                MyBase.TopMost = mOwnerTopMost
+                If Not MyBase.Visible Then MyBase.Show()
+            End Try
         End Sub
 
 
@@ -166,7 +172,11 @@ Public Class TooltipListView
             If mOwnerTopMost Then
                 Dim ownerHandle As System.IntPtr = MyBase.Owner.Handle
                 ' Restores the owner's topmost state after the tip is hidden.
+                Try
                 SetWindowPos(ownerHandle.ToInt32(), HWND_TOPMOST, 0, 0, 0, 0, SWP_NOACTIVATE Or SWP_NOMOVE Or SWP_NOSIZE)
+                Catch ex As TypeLoadException
+                    ' No user32 here; the owner's TopMost was never changed, so there is nothing to restore.
+                End Try
             End If
         End Sub
 

@@ -1,7 +1,7 @@
 Partial Public Class WaitForm
     Inherits System.Windows.Forms.Form
 
-    Private store As FileStore
+    Private store As New FileStore()
 
     Public Sub ShowWait(Optional ByVal a As String = "Please Wait...")
         MyBase.Show()
