@@ -36,10 +36,11 @@ Public Class DatabaseInfoForm
         Next
     End Sub
     Private Sub About_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim fi As New FileInfo(LibraryConfig.DatabaseFile)
+        Dim fi As FileInfo
         Dim lv As ListViewItem
         ' A missing file leaves the list empty; the form still shows.
         If File.Exists(LibraryConfig.DatabaseFile) Then
+            fi = New FileInfo(LibraryConfig.DatabaseFile)
             With Me.ListView1.Items
                 lv = .Add("Path")
                 lv.SubItems.Add(fi.DirectoryName)
