@@ -35,18 +35,42 @@ Public Class CaptureForm
     Public Enum CaptureKind
         Region 'Region capture
         Window 'Window capture
+        FULL 'Full screen capture: a click takes the whole screen
     End Enum
     Private m_CaptureMode As CaptureKind
     Private pickerForm As ColorPickerForm
     Private labelBackup As Bitmap
     Private labelRect As Rectangle
     Private zoomFactor As Integer
+    Public Sub New(ByVal owner As MainForm)
+        MyBase.New()
+        InitializeComponent()
+        mainWindow = owner
+        zoomFactor = 4
+        borderWidth = 3
+        windowList = New ArrayList
+        backBrush = New SolidBrush(Color.FromArgb(200, Color.LightYellow))
+        textBrush = New SolidBrush(Color.Black)
+        textFont = New Font("Tahoma", 8.25!)
+        textFormat = New StringFormat
+        ' The whole screen, and its inner edge, is the fallback highlight of a window capture.
+        screenRect = New Rectangle(0, 0, Screen.PrimaryScreen.Bounds.Width, Screen.PrimaryScreen.Bounds.Height)
+        oldScreenRect = Rectangle.Inflate(screenRect, -borderWidth, -borderWidth)
+        AddHandler Me.Load, AddressOf CaptureForm_Load
+        AddHandler Me.KeyDown, AddressOf CaptureForm_KeyDown
+        AddHandler Me.MouseDown, AddressOf CaptureForm_MouseDown
+        AddHandler Me.MouseMove, AddressOf CaptureForm_MouseMove
+        AddHandler Me.MouseUp, AddressOf CaptureForm_MouseUp
+    End Sub
+
     Public Property CaptureMode() As CaptureKind
         Get
             Return m_CaptureMode
         End Get
         Set(ByVal value As CaptureKind)
             m_CaptureMode = value
+            ' A full-screen capture takes the whole screen on the first click.
+            If value = CaptureKind.FULL Then selRect = screenRect
         End Set
     End Property
 

@@ -330,7 +330,7 @@ Public Class BlogStore
             AppSettings.CodeLibBlogNode = AppSettings.CodeLibBlogRoot.SelectNodes("/CodeLib/BLOG")
             _C_Tool = New ArrayList
             For Each a As XmlElement In AppSettings.CodeLibBlogNode
-                _C_Tool.Add(New Blog(a))
+                _C_Tool.Add(New BlogEntry(a))
             Next
         Catch ex As Exception
             Return False
@@ -354,9 +354,9 @@ Public Class BlogStore
         Next
 
 
-        ' Every entry in Tool must be a Blog, or the cast in this loop throws.
-        For Each a As Blog In _C_Tool
-            AppSettings.BlogXmlObject.DocumentElement.AppendChild(a.ToXmlElement(AppSettings.BlogXmlObject, "BLOG"))
+        ' Every entry in Tool must be a BlogEntry, or the cast in this loop throws.
+        For Each a As BlogEntry In _C_Tool
+            AppSettings.BlogXmlObject.DocumentElement.AppendChild(a.ToNode(AppSettings.BlogXmlObject, "BLOG"))
         Next
         AppSettings.BlogXmlObject.Save(AppSettings.CodeLibBlogXmlPath)
     End Sub
