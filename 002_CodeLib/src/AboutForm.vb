@@ -37,7 +37,7 @@ Public Class AboutForm
             CType(Attribute.GetCustomAttribute(Assembly.GetExecutingAssembly, GetType(AssemblyCopyrightAttribute)), AssemblyCopyrightAttribute)
         ' This expects the executing assembly to carry an AssemblyCopyrightAttribute.
         lblCopyright.Text = assemblyAttribute.Copyright
-        lblVersion.Text = String.Format("Version {0}", (New VersionInfo).Version)
+        lblVersion.Text = String.Format("Version {0}", (New AssemblyInfo).Version)
 
         Dim lvItem As ListViewItem
 
@@ -51,10 +51,10 @@ Public Class AboutForm
         rkCPU.Close()
 
         lvItem = ListView1.Items.Add("OS Version")
-        lvItem.SubItems.Add(SystemInfo.getVersion())
+        lvItem.SubItems.Add(SystemInfo.GetOSFromRegistry())
 
         lvItem = ListView1.Items.Add("OS ServicePack")
-        lvItem.SubItems.Add(SystemInfo.getServicePack())
+        lvItem.SubItems.Add(SystemInfo.GetSPNumberFromRegistry())
 
         lvItem = ListView1.Items.Add(".NET Framework")
 

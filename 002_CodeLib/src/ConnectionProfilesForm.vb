@@ -19,6 +19,30 @@ Public Class ConnectionProfilesForm
         AddHandler Me.Load, AddressOf ConnectionProfilesForm_Load
     End Sub
 
+    ''' <summary>
+    ''' Fills the list from the config and builds the list's shortcut menu. The commands at the even
+    ''' indexes need a profile under the mouse (ListView1_MouseDown enables them); New and the
+    ''' separators stay as they are.
+    ''' </summary>
+    Private Sub ConnectionProfilesForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        fillList()
+
+        _popupMenu = New PopupMenu()
+        Dim captions() As String = {"Open", "New", "Edit", "-", "Delete", "-", "Default"}
+        Dim handlers() As EventHandler = {AddressOf btnOpen_Click, AddressOf btnNew_Click, AddressOf btnEdit_Click, Nothing, AddressOf btnDelete_Click, Nothing, AddressOf btnDefault_Click}
+        For i As Integer = 0 To captions.Length - 1
+            Dim cmd As New MenuCommand(captions(i))
+            If handlers(i) IsNot Nothing Then AddHandler cmd.Click, handlers(i)
+            _popupMenu.MenuCommands.Add(cmd)
+        Next
+
+        AddHandler btnNew.Click, AddressOf btnNew_Click
+        AddHandler btnEdit.Click, AddressOf btnEdit_Click
+        AddHandler btnDelete.Click, AddressOf btnDelete_Click
+        AddHandler btnDefault.Click, AddressOf btnDefault_Click
+        AddHandler ListView1.MouseDown, AddressOf ListView1_MouseDown
+    End Sub
+
     Public ReadOnly Property connString() As String
         Get
             Return _connString

@@ -31,6 +31,41 @@ Public Class DependencyForm
 
 #Region " Form Events " 'frmDependency
 
+    ''' <summary>
+    ''' Shows the copied library tree with the current dependencies already checked, builds the
+    ''' toolbar (OK, Cancel, expand/collapse, select/deselect all) and wires the tree events.
+    ''' </summary>
+    Private Sub frmDependency_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        toolbar = New ToolBarEx()
+        toolbar.Name = "toolbar"
+        AddToolItem(AddressOf Button1_Click, "tbbOK", "OK")
+        AddToolItem(AddressOf Button2_Click, "tbbCancel", "Cancel")
+        AddToolItem(AddressOf btnExpandAll_Click, "tbbExpandAll", "Expand all")
+        AddToolItem(AddressOf btnCollapseAll_Click, "tbbCollapseAll", "Collapse all")
+        AddToolItem(AddressOf btnSelectAll_Click, "tbbSelectAll", "Select all")
+        AddToolItem(AddressOf btnDeselectAll_Click, "tbbDeselectAll", "Deselect all")
+        rebar.Bands.Add(toolbar)
+        rebar.Dock = DockStyle.Top
+        Me.Controls.Add(rebar)
+
+        ' The nodes arrive checked already, so the check handlers are attached afterwards.
+        tvDependencies.Nodes.Add(_tnCode)
+        _tnCode.Expand()
+        If _tnCode.Nodes.Count > 0 Then _tnCode.Nodes(0).Expand()
+        AddHandler tvDependencies.AfterSelect, AddressOf tvDependencies_AfterSelect
+        AddHandler tvDependencies.AfterExpand, AddressOf tvDependencies_AfterExpand
+        AddHandler tvDependencies.AfterCollapse, AddressOf tvDependencies_AfterCollapse
+        AddHandler tvDependencies.BeforeCheck, AddressOf tvDependencies_BeforeCheck
+        AddHandler tvDependencies.AfterCheck, AddressOf tvDependencies_AfterCheck
+        StatusBarPanel1.Text = _checkedCount.ToString + " / " + (_tnCode.GetNodeCount(True) - 2).ToString
+    End Sub
+
+    Private Sub AddToolItem(ByVal handler As EventHandler, ByVal tag As String, ByVal caption As String)
+        Dim item As ToolBarItem = MainForm.CreateToolBarItem(New ToolBarItem(), ToolBarItemStyle.PushButton, handler, tag, caption)
+        item.Text = caption
+        toolbar.Items.Add(item)
+    End Sub
+
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.DialogResult = DialogResult.OK
         Me.Close()

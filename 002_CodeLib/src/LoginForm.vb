@@ -170,10 +170,10 @@ Public Class LoginForm
 
 
     Private Sub btnProfile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfile.Click
-        Dim f As New ProfileForm
+        Dim f As New ConnectionProfilesForm
         AddOwnedForm(f)
         If f.ShowDialog = DialogResult.OK Then
-            LoadProfile(f.ProfileName)
+            LoadProfile(LibraryConfig.DefaultSetting)
         End If
         f.Dispose()
     End Sub

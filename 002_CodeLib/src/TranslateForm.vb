@@ -20,7 +20,7 @@ Public Class TranslateForm
 
         ' Input shorter than three characters never reaches a service.
         If rtbSource.Text.Length > 2 Then
-            Dim progress As New ProgressForm
+            Dim progress As New WaitForm
             progress.Label1.Text = "Converting..."
             progress.Show()
 
@@ -58,7 +58,7 @@ Public Class TranslateForm
             End Try
 
             ' This sits outside the Try, so the progress window also closes after a failure.
-            progress.Close(CType(parentForm, MainForm))
+            progress.Closer(CType(parentForm, MainForm))
         Else
             MessageBox.Show("You need to place some C# source in the first TextArea.", "Information " & Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If

@@ -9,7 +9,7 @@ Partial Public Class UserManagerForm
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        AddHandler MyBase.Load, AddressOf UserManagerForm_Load
+        AddHandler MyBase.Load, AddressOf frmUserMgr_Load
     End Sub
 
     Friend _popupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing

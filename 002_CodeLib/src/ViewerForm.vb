@@ -42,6 +42,50 @@ Public Class ViewerForm
 #End Region
 
     ''' <summary>
+    ''' Picture files open in the image view (0), text and source files in the text view (1), any
+    ''' other file in the byte viewer. extension is the lower-case extension with its dot.
+    ''' </summary>
+    Private Shared ReadOnly ImageExtensions() As String = {".bmp", ".gif", ".jpg", ".jpeg", ".png", ".ico", ".tif", ".tiff", ".emf", ".wmf"}
+    Private Shared ReadOnly TextExtensions() As String = {".txt", ".log", ".ini", ".inf", ".cfg", ".config", ".xml", ".xsl", ".xsd", ".xslt", ".htm", ".html", ".css", ".js", ".vbs", ".asp", ".aspx", ".ascx", ".asmx", ".php", ".sql", ".bat", ".cmd", ".reg", ".cs", ".vb", ".c", ".cpp", ".h", ".hpp", ".java", ".pas", ".py", ".pl", ".resx", ".csproj", ".vbproj", ".sln", ".rtf", ".csv"}
+
+    Public Sub New(ByVal extension As String)
+        MyBase.New()
+        InitializeComponent()
+
+        If Array.IndexOf(ImageExtensions, extension) >= 0 Then
+            ViewMode = 0
+        ElseIf Array.IndexOf(TextExtensions, extension) >= 0 Then
+            ViewMode = 1
+        Else
+            ViewMode = 2
+        End If
+
+        ' The caller fills pbViewer, tacCode or bvViewer before the form is shown, so all three
+        ' exist from here on; Load places the one that ViewMode uses.
+        pbViewer = New PictureBoxEx
+        pbViewer.Name = "pbViewer"
+        tacCode = New ICSharpCode.TextEditor.TextEditorControl
+        tacCode.Name = "tacCode"
+        bvViewer = New ByteViewer
+        rebTools = New ReBar
+        StatusBar1 = New ThemedStatusBar
+        StatusBar1.Name = "StatusBar1"
+        StatusBar1.ShowPanels = True
+        StatusBar1.SizingGrip = False
+        PositionPanel = New OwnerDrawPanel
+        SizePanel = New OwnerDrawPanel
+        TypePanel = New OwnerDrawPanel
+        InfoPanel = New OwnerDrawPanel
+        ZoomPanel = New OwnerDrawPanel
+        TypePanel.Width = 150
+        InfoPanel.Width = 100
+        ZoomPanel.Width = 80
+
+        AddHandler Me.Load, AddressOf frmViewer_Load
+        AddHandler Me.Closing, AddressOf frmViewer_Closing
+    End Sub
+
+    ''' <summary>
     ''' Set this before the form loads. View mode 0 pages through this list, and each item's Tag
     ''' holds the record ID.
     ''' </summary>
@@ -159,6 +203,80 @@ Public Class ViewerForm
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Image view: the picture fills the form, with a toolbar for previous/next (enabled by Load
+    ''' when there are neighbours), the fit mode menu and rotation, and a status bar with the
+    ''' position, size, type, dimensions and fit mode.
+    ''' </summary>
+    Private Sub SetupImageView()
+        pbViewer.Dock = DockStyle.Fill
+        Me.Controls.Add(pbViewer)
+
+        viewToolBar = New ToolBarEx()
+        viewToolBar.Name = "viewToolBar"
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf PictureBox1_Click, "tbbPrevious", "<", "Previous picture").Enabled = False
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf PictureBox2_Click, "tbbNext", ">", "Next picture").Enabled = False
+        AddToolItem(ToolBarItemStyle.DropDownButton, AddressOf ShowPopup, "tbbPicMode", "Fit", "Fit mode")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage1, "tbbRotateLeft", "Rotate left", "Rotate left")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage2, "tbbRotateRight", "Rotate right", "Rotate right")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage3, "tbbFlipX", "Flip horizontal", "Flip horizontal")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage4, "tbbFlipY", "Flip vertical", "Flip vertical")
+        rebTools.Bands.Add(viewToolBar)
+        rebTools.Dock = DockStyle.Top
+        Me.Controls.Add(rebTools)
+
+        ' The Tag of each command is its index, which ChangeViewMode1 checks; the order is that of
+        ' PictureBoxEx.SizeModeEx.
+        _viewMenu = New PopupMenu()
+        Dim captions() As String = {"Normal", "Stretch", "Keep ratio"}
+        For i As Integer = 0 To captions.Length - 1
+            Dim cmd As New MenuCommand(captions(i))
+            cmd.Tag = i
+            cmd.Checked = (i = CInt(pbViewer.SizeMode))
+            AddHandler cmd.Click, AddressOf ChangeViewMode1
+            _viewMenu.MenuCommands.Add(cmd)
+        Next
+        ' A double-click steps to the next fit mode; resizing refits the picture.
+        AddHandler pbViewer.DoubleClicked, AddressOf ChangeViewMode
+        AddHandler Me.Resize, AddressOf ResetImg
+
+        StatusBar1.Panels.AddRange(New StatusBarPanel() {PositionPanel, SizePanel, TypePanel, InfoPanel, ZoomPanel})
+    End Sub
+
+    ''' <summary>
+    ''' Text view: the editor fills the form, with a Find toolbar and shortcut menu (also Ctrl+F);
+    ''' the caret position and insert mode go to TypePanel and InfoPanel. Load adds the panels.
+    ''' </summary>
+    Private Sub SetupFileView()
+        tacCode.Dock = DockStyle.Fill
+        Me.Controls.Add(tacCode)
+
+        viewToolBar = New ToolBarEx()
+        viewToolBar.Name = "viewToolBar"
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf Serif1_Click, "tbbFind", "Find...", "Find and replace (Ctrl+F)")
+        rebTools.Bands.Add(viewToolBar)
+        rebTools.Dock = DockStyle.Top
+        Me.Controls.Add(rebTools)
+
+        _shortcutMenu = New PopupMenu()
+        Dim findCommand As New MenuCommand("Find...")
+        AddHandler findCommand.Click, AddressOf Serif1_Click
+        _shortcutMenu.MenuCommands.Add(findCommand)
+
+        AddHandler tacCode.MouseUp, AddressOf tacCode_MouseUP
+        AddHandler tacCode.KeyDown, AddressOf tacCode_HideKey
+        AddHandler tacCode.ActiveTextAreaControl.Caret.PositionChanged, AddressOf SbRowCol1_Click
+        AddHandler tacCode.ActiveTextAreaControl.Caret.CaretModeChanged, AddressOf SbIns_Click
+        StatusBarbtnCount_Click(Me, EventArgs.Empty)
+    End Sub
+
+    Private Function AddToolItem(ByVal style As ToolBarItemStyle, ByVal handler As EventHandler, ByVal tag As String, ByVal caption As String, ByVal tip As String) As ToolBarItem
+        Dim item As ToolBarItem = MainForm.CreateToolBarItem(New ToolBarItem(), style, handler, tag, tip)
+        item.Text = caption
+        viewToolBar.Items.Add(item)
+        Return item
+    End Function
 
     Private Sub CreateToolBar()
         Dim myDispSize As Size

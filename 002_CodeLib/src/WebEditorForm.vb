@@ -16,6 +16,43 @@ Public Class WebEditorForm
         AddHandler MyBase.Load, AddressOf WebEditorForm_Load
     End Sub
 
+    ''' <summary>
+    ''' Places the editor, builds the toolbar (OK, Cancel, Find) and the editor's shortcut menu,
+    ''' and wires the editor's events to the status bar handlers.
+    ''' </summary>
+    Private Sub WebEditorForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        tacCode.Dock = DockStyle.Fill
+        Me.Controls.Add(tacCode)
+        tacCode.BringToFront()
+
+        MainToolBar = New UtilityLibrary.CommandBars.ToolBarEx()
+        MainToolBar.Name = "MainToolBar"
+        AddToolItem(AddressOf btnOK_Click, "tbbOK", "OK")
+        AddToolItem(AddressOf btnCancel_Click, "tbbCancel", "Cancel")
+        AddToolItem(AddressOf NewHTMOpen, "tbbFind", "Find...")
+        ReBar.Bands.Add(MainToolBar)
+        ReBar.Dock = DockStyle.Top
+        Me.Controls.Add(ReBar)
+
+        ContextMenu = New Crownwood.Magic.Menus.PopupMenu()
+        Dim findCommand As New Crownwood.Magic.Menus.MenuCommand("Find...")
+        AddHandler findCommand.Click, AddressOf NewHTMOpen
+        ContextMenu.MenuCommands.Add(findCommand)
+
+        AddHandler tacCode.MouseUp, AddressOf tacCode_MouseUp
+        AddHandler tacCode.KeyDown, AddressOf TacCode_KeyDown
+        AddHandler tacCode.ActiveTextAreaControl.Caret.PositionChanged, AddressOf CaretChanged
+        AddHandler tacCode.ActiveTextAreaControl.Caret.CaretModeChanged, AddressOf CaretModeChanged
+        AddHandler tacCode.TextChanged, AddressOf EditorTextChanged
+        EditorTextChanged(Nothing, Nothing)
+    End Sub
+
+    Private Sub AddToolItem(ByVal handler As EventHandler, ByVal tag As String, ByVal caption As String)
+        Dim item As UtilityLibrary.CommandBars.ToolBarItem = MainForm.CreateToolBarItem(New UtilityLibrary.CommandBars.ToolBarItem(), UtilityLibrary.CommandBars.ToolBarItemStyle.PushButton, handler, tag, caption)
+        item.Text = caption
+        MainToolBar.Items.Add(item)
+    End Sub
+
     Private Sub btnOK_Click(ByVal sender As Object, _
     ByVal e As EventArgs)
         Me.DialogResult = DialogResult.OK
