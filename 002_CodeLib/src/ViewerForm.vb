@@ -231,7 +231,7 @@ Public Class ViewerForm
         _viewMenu = New PopupMenu()
         Dim captions() As String = {"Normal", "Stretch", "Keep ratio"}
         For i As Integer = 0 To captions.Length - 1
-            Dim cmd As New MenuCommand(captions(i))
+            Dim cmd As New Crownwood.Magic.Menus.MenuCommand(captions(i))
             cmd.Tag = i
             cmd.Checked = (i = CInt(pbViewer.SizeMode))
             AddHandler cmd.Click, AddressOf ChangeViewMode1
@@ -260,7 +260,7 @@ Public Class ViewerForm
         Me.Controls.Add(rebTools)
 
         _shortcutMenu = New PopupMenu()
-        Dim findCommand As New MenuCommand("Find...")
+        Dim findCommand As New Crownwood.Magic.Menus.MenuCommand("Find...")
         AddHandler findCommand.Click, AddressOf Serif1_Click
         _shortcutMenu.MenuCommands.Add(findCommand)
 
