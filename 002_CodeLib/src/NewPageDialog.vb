@@ -14,7 +14,7 @@ Partial Public Class NewPageDialog
     Private Sub NewPageDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim charsets As New ArrayList(Encoding.GetEncodings())
         charsets.Sort(New EncodingInfoComparer)
-        cbCharSet.DisplayMember = "DisplayName"
+        cbCharSet.DisplayMember = "Name"
         cbCharSet.ValueMember = "Name"
         cbCharSet.DataSource = charsets
         cbCharSet.SelectedValue = Encoding.UTF8.WebName
@@ -23,7 +23,7 @@ Partial Public Class NewPageDialog
     Private Class EncodingInfoComparer
         Implements IComparer
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            Return String.Compare(CType(x, EncodingInfo).DisplayName, CType(y, EncodingInfo).DisplayName)
+            Return String.Compare(CType(x, EncodingInfo).Name, CType(y, EncodingInfo).Name)
         End Function
     End Class
 
