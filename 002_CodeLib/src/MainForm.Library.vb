@@ -1,0 +1,691 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports ICSharpCode.SharpZipLib.Zip
+
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+    Implements ICodeLibraryView
+
+#Region " Libraries "
+
+    ''' <summary>
+    ''' Opens a library: its items become a branch under the tree root (the library node has Tag 0
+    ''' and key "0"), its list goes into a tab of tbRoot and its bookmarks into lvBookmarks. A
+    ''' library that is already open is closed and loaded again.
+    ''' </summary>
+    Friend Sub OpenDatabase(ByVal title As String, ByVal selectIt As Boolean)
+        If NodeRegistry.Contains(title) Then CloseDocument(False, title, False)
+        Dim doc As New CodeDocument(title)
+        doc.syntax = DefaultSyntax(title)
+        doc.lvRoot.SmallImageList = imageList2
+        AddColumns(doc.lvRoot, "Node", "Class", "Date Added")
+        doc.lvRoot.Dock = DockStyle.Fill
+        doc.Page.Title = title
+        doc.Page.Controls.Add(doc.lvRoot)
+        tbRoot.TabPages.AddRange(New Crownwood.Magic.Controls.TabPage() {doc.Page})
+
+        tvCodeItems.BeginUpdate()
+        Dim root As TreeNode = tvCodeItems.Nodes(0).Nodes.Add(title)
+        root.Tag = 0
+        root.ImageIndex = 1
+        root.SelectedImageIndex = 1
+        doc.collNodeKeys.Add(root, "0")
+        NodeRegistry.Add(doc, title)
+
+        ' Parents come before their children in iSort order; rows whose parent is not in the tree
+        ' yet (copies keep iSort 99999998) wait for a later pass.
+        Dim rows As New ArrayList
+        Dim command As New SqlCommand("SELECT ID, Description, bChild, ParentID, DateAdded FROM [Items" & title & "] ORDER BY iSort, ID", LibraryConfig.Connection)
+        Dim reader As SqlDataReader = command.ExecuteReader()
+        While reader.Read()
+            rows.Add(New Object() {reader("ID"), reader("Description").ToString(), CBool(reader("bChild")), reader("ParentID"), reader("DateAdded").ToString()})
+        End While
+        reader.Close()
+        command.Dispose()
+        Dim added As Boolean = True
+        While rows.Count > 0 AndAlso added
+            added = False
+            Dim i As Integer = 0
+            While i < rows.Count
+                Dim row() As Object = CType(rows(i), Object())
+                If doc.collNodeKeys.Contains(CStr(row(3))) Then
+                    Dim node As TreeNode = CType(doc.collNodeKeys(CStr(row(3))), TreeNode).Nodes.Add(CStr(row(1)))
+                    node.Tag = CStr(row(0))
+                    If CBool(row(2)) Then
+                        node.ImageIndex = 5
+                        node.SelectedImageIndex = 6
+                    Else
+                        node.ImageIndex = 2
+                        node.SelectedImageIndex = 2
+                    End If
+                    doc.collNodeKeys.Add(node, CStr(row(0)))
+                    PopulateListFromNode(doc, node, CBool(row(2)), CStr(row(4)))
+                    rows.RemoveAt(i)
+                    added = True
+                Else
+                    i += 1
+                End If
+            End While
+        End While
+        tvCodeItems.EndUpdate()
+
+        command = New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & title & "] WHERE Bookmark = @Bookmark ORDER BY iSort, ID", LibraryConfig.Connection)
+        command.Parameters.Add("@Bookmark", SqlDbType.Bit).Value = True
+        reader = command.ExecuteReader()
+        While reader.Read()
+            AddListItem(lvBookmarks, reader("Description").ToString(), title, reader("DateAdded").ToString(), CInt(reader("ID")), CBool(reader("bChild")))
+        End While
+        reader.Close()
+        command.Dispose()
+        _menuControl.MenuCommands(1).MenuCommands(9).Enabled = lvBookmarks.Items.Count > 0
+
+        SetLibraryChecked(title, True)
+        DataLoader.AddTable(title)
+        ClearDatabaseMenu(_menuControl.MenuCommands(4))
+        PopulateDatabaseMenu(_menuControl.MenuCommands(4))
+        With _menuControl.MenuCommands(0)
+            .MenuCommands(1).Enabled = True
+            .MenuCommands(4).Enabled = True
+            .MenuCommands(5).Enabled = True
+        End With
+        tcbSearch.Enabled = True
+        _mainToolBar.Items(18).Enabled = True
+        tvCodeItems.Nodes(0).Expand()
+        If selectIt Then
+            _currentItem = doc
+            LibraryConfig.ConnectionPrefix = title
+            tvCodeItems.SelectedNode = root
+            root.Expand()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closes one open library; an empty title means the current one. saveChanges saves pending
+    ''' notes and code first, and rememberClosed clears its bCheck so it stays closed at the next
+    ''' start.
+    ''' </summary>
+    Private Sub CloseDocument(ByVal saveChanges As Boolean, ByVal title As String, ByVal rememberClosed As Boolean)
+        If title = "" Then title = LibraryConfig.ConnectionPrefix
+        If title = "" OrElse Not NodeRegistry.Contains(title) Then Return
+        Dim doc As CodeDocument = CType(NodeRegistry(title), CodeDocument)
+        If Not saveChanges Then
+            rtbNotes.Modified = False
+            _codeModified = False
+        End If
+        ' Selecting the root first lets the view save and leave the item that was shown.
+        If Not tvCodeItems.SelectedNode Is Nothing AndAlso Not tvCodeItems.SelectedNode Is tvCodeItems.Nodes(0) Then
+            tvCodeItems.SelectedNode = tvCodeItems.Nodes(0)
+        End If
+        CType(doc.collNodeKeys("0"), TreeNode).Remove()
+        tbRoot.TabPages.Remove(doc.Page)
+        NodeRegistry.Remove(title)
+        For Each list As ListView In New ListView() {lvSearch, lvBookmarks}
+            For i As Integer = list.Items.Count - 1 To 0 Step -1
+                If list.Items(i).SubItems(1).Text = title Then list.Items(i).Remove()
+            Next
+        Next
+        For i As Integer = OpenItemsList.Count - 1 To 0 Step -1
+            If OpenItemsList(i).ToString().StartsWith(title & "|") Then OpenItemsList.RemoveAt(i)
+        Next
+        CurrentIndex = OpenItemsList.Count - 1
+        If rememberClosed Then SetLibraryChecked(title, False)
+        ClearDatabaseMenu(_menuControl.MenuCommands(4))
+        PopulateDatabaseMenu(_menuControl.MenuCommands(4))
+        If doc Is _currentItem Then
+            _currentItem = Nothing
+            LibraryConfig.ConnectionPrefix = ""
+            If NodeRegistry.Count > 0 Then
+                _currentItem = CType(NodeRegistry(1), CodeDocument)
+                LibraryConfig.ConnectionPrefix = _currentItem.Title
+            End If
+        End If
+        If NodeRegistry.Count = 0 Then
+            With _menuControl.MenuCommands(0)
+                .MenuCommands(1).Enabled = False
+                .MenuCommands(4).Enabled = False
+                .MenuCommands(5).Enabled = False
+            End With
+            tcbSearch.Enabled = False
+            _mainToolBar.Items(18).Enabled = False
+            ClearContentViews()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' True when the library is registered in CodeTable.
+    ''' </summary>
+    Private Function ValidateDatabase(ByVal title As String, ByVal showMessage As Boolean) As Boolean
+        Dim command As New SqlCommand("SELECT bCheck FROM [CodeTable] WHERE TableName = @TableName", LibraryConfig.Connection)
+        command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
+        Dim found As Boolean = Not command.ExecuteScalar() Is Nothing
+        command.Dispose()
+        If Not found AndAlso showMessage Then
+            MessageBox.Show("The library " & title & " does not exist.", "Open Library", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End If
+        Return found
+    End Function
+
+    ''' <summary>
+    ''' Opens a library marked in CodeTable at start; a library whose tables cannot be read is
+    ''' reported and left closed.
+    ''' </summary>
+    Private Sub CheckTable(ByVal title As String, ByVal selectIt As Boolean)
+        Try
+            OpenDatabase(title, selectIt)
+        Catch ex As Exception
+            If NodeRegistry.Contains(title) Then CloseDocument(False, title, False)
+            MessageBox.Show(Me, title & ": " & ex.Message, "Open Library", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    Private Sub SaveDoc(ByVal title As String, ByVal showMessage As Boolean)
+        If rtbNotes.Modified Then SaveNotes(rtbNotes, Nothing)
+        If _codeModified Then SaveCodeToDatabase(tacCode, Nothing)
+        BackupTable(title, showMessage)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the five tables of a library, with their schema, to Backup\&lt;library&gt;.xml beside
+    ''' the program.
+    ''' </summary>
+    Private Sub BackupTable(ByVal title As String, ByVal showMessage As Boolean)
+        Dim folder As String = Path.Combine(Application.StartupPath, "Backup")
+        Dim fileName As String = Path.Combine(folder, InvalidCharPattern.Replace(title, "_") & ".xml")
+        Try
+            Directory.CreateDirectory(folder)
+            Dim data As New DataSet(title)
+            For Each table As String In New String() {"Items", "Files", "Pics", "Web", "Depend"}
+                Dim adapter As New SqlDataAdapter("SELECT * FROM [" & table & title & "]", LibraryConfig.Connection)
+                adapter.Fill(data, table)
+                adapter.Dispose()
+            Next
+            data.WriteXml(fileName, XmlWriteMode.WriteSchema)
+            If showMessage Then
+                MessageBox.Show(Me, title & " was saved to " & fileName, "Backup", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        Catch ex As Exception
+            MessageBox.Show(Me, title & ": " & ex.Message, "Backup", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Called at the end of ResetUI: the content views are emptied and every library that is
+    ''' still registered is loaded again into the rebuilt tree.
+    ''' </summary>
+    Private Sub RefreshView()
+        ClearContentViews()
+        Dim titles As New ArrayList
+        For Each doc As CodeDocument In NodeRegistry
+            titles.Add(doc.Title)
+        Next
+        _currentItem = Nothing
+        For Each title As String In titles
+            CheckTable(title, False)
+        Next
+        If NodeRegistry.Count > 0 Then _currentItem = CType(NodeRegistry(1), CodeDocument)
+    End Sub
+
+    Private Sub ClearContentViews()
+        _currentNode = Nothing
+        tacCode.Text = ""
+        _codeModified = False
+        rtbNotes.Clear()
+        rtbNotes.Modified = False
+        rtbNotesText.Clear()
+        lvFile.Items.Clear()
+        FileList.Items.Clear()
+        lvDependencies.Items.Clear()
+        lvChildParent.Items.Clear()
+        lblDescription.Text = ""
+        sbpTreeNode.Text = ""
+        Me.Text = LibraryConfig.Title
+        ApplyPanelVisibility("panelMain")
+    End Sub
+
+    Private Sub SetLibraryChecked(ByVal title As String, ByVal isOpen As Boolean)
+        Dim command As New SqlCommand("UPDATE [CodeTable] SET bCheck = @bCheck WHERE TableName = @TableName", LibraryConfig.Connection)
+        command.Parameters.Add("@bCheck", SqlDbType.Bit).Value = isOpen
+        command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
+        command.ExecuteNonQuery()
+        command.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The library's syntax from /CodeLib/DB[@name]/Syntax in the configuration, else the
+    ''' column default (index 2).
+    ''' </summary>
+    Private Function DefaultSyntax(ByVal title As String) As String
+        Dim node As Xml.XmlNode = Nothing
+        Try
+            node = LibraryConfig.ConfigDocument.SelectSingleNode("/CodeLib/DB[@name='" & title & "']/Syntax")
+        Catch ex As Exception
+        End Try
+        If Not node Is Nothing Then Return node.InnerText
+        If LibraryConfig.Names.Length > 2 Then Return CStr(LibraryConfig.Names(2))
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' The open library a node belongs to, found through its library node; Nothing for the tree
+    ''' root.
+    ''' </summary>
+    Private Function LibraryOf(ByVal node As TreeNode) As CodeDocument
+        If node Is Nothing OrElse node.Tag Is Nothing Then Return Nothing
+        While Not node.Parent Is Nothing AndAlso Not node.Parent.Tag Is Nothing
+            node = node.Parent
+        End While
+        For Each doc As CodeDocument In NodeRegistry
+            If doc.collNodeKeys("0") Is node Then Return doc
+        Next
+        Return Nothing
+    End Function
+
+#End Region
+
+#Region " Selected node "
+
+    ''' <summary>
+    ''' Shows the selected node: the root shows the main panel, a library node its item list in
+    ''' tbRoot, an item its code, notes, pictures, files, web page, dependencies and child items
+    ''' in tbContent. Pending edits of the item being left are saved first, and the selection
+    ''' goes into the back/forward history.
+    ''' </summary>
+    Private Sub ToggleExpandCollapseView()
+        Dim node As TreeNode = tvCodeItems.SelectedNode
+        If node Is Nothing Then Return
+        Dim isNewSelection As Boolean = Not node Is _currentNode
+        Dim previous As CodeDocument = LibraryOf(_currentNode)
+        If isNewSelection AndAlso Not previous Is Nothing AndAlso CInt(_currentNode.Tag) > 0 Then
+            Dim prefix As String = LibraryConfig.ConnectionPrefix
+            LibraryConfig.ConnectionPrefix = previous.Title
+            If rtbNotes.Modified Then SaveNotes(rtbNotes, Nothing)
+            If _codeModified Then SaveCodeToDatabase(tacCode, Nothing)
+            LibraryConfig.ConnectionPrefix = prefix
+        End If
+        _currentNode = node
+        SelectedNode = node
+        lblDescription.Text = node.Text
+        sbpTreeNode.Text = node.FullPath
+        Me.Text = LibraryConfig.Title & " - " & node.FullPath
+        Dim doc As CodeDocument = LibraryOf(node)
+        If Not doc Is Nothing Then
+            _currentItem = doc
+            LibraryConfig.ConnectionPrefix = doc.Title
+            If IsDirty Then
+                IsDirty = False
+            ElseIf isNewSelection Then
+                If CurrentIndex < OpenItemsList.Count - 1 Then OpenItemsList.RemoveRange(CurrentIndex + 1, OpenItemsList.Count - CurrentIndex - 1)
+                OpenItemsList.Add(doc.Title & "|" & node.Tag.ToString())
+                If OpenItemsList.Count > _historyLimit Then OpenItemsList.RemoveAt(0)
+                CurrentIndex = OpenItemsList.Count - 1
+            End If
+        End If
+
+        Dim isItem As Boolean = Not doc Is Nothing AndAlso CInt(node.Tag) > 0
+        If doc Is Nothing Then
+            ApplyPanelVisibility("panelMain")
+        ElseIf Not isItem Then
+            tbRoot.SelectedTab = doc.Page
+            ApplyPanelVisibility("tbRoot")
+        Else
+            Dim code As String = ""
+            Dim notes As String = ""
+            Dim syntax As Integer = -1
+            Dim command As New SqlCommand("SELECT Code, Notes, Syntax FROM [Items" & doc.Title & "] WHERE ID = @ID", LibraryConfig.Connection)
+            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(node.Tag)
+            Dim reader As SqlDataReader = command.ExecuteReader()
+            If reader.Read() Then
+                code = reader("Code").ToString()
+                notes = reader("Notes").ToString()
+                syntax = CInt(reader("Syntax"))
+            End If
+            reader.Close()
+            command.Dispose()
+
+            If syntax >= 0 AndAlso syntax < tcbCodeType.Items.Count Then
+                tcbCodeType.SelectedIndex = syntax
+                tacCode.Document.HighlightingStrategy = ICSharpCode.TextEditor.Document.HighlightingStrategyFactory.CreateHighlightingStrategy(LibraryConfig.Names(syntax))
+            End If
+            tacCode.Text = code
+            tacCode.Document.UndoStack.ClearAll()
+            _codeModified = False
+            tpCode.Disabled = code.Length = 0
+            If notes.StartsWith("{\rtf") Then
+                rtbNotes.Rtf = notes
+            Else
+                rtbNotes.Text = notes
+            End If
+            rtbNotes.Modified = False
+            rtbNotes.ClearUndo()
+            tpNotes.Disabled = rtbNotes.Text.Trim().Length = 0
+
+            LoadPictures(0)
+            LoadNotes(0)
+            FileList.Items.Clear()
+            pLoadItemsToTree("File")
+            ov("")
+            ReloadCodeItems()
+            tpWeb.Disabled = Not ExportPage()
+            ApplyPanelVisibility("tbContent")
+            UpdateMenuState2()
+            UpdateToolBarState()
+        End If
+
+        tbContent.Enabled = isItem
+        panelRight.Enabled = isItem
+        With _mainToolBar
+            .Items(1).Enabled = Not doc Is Nothing
+            .Items(2).Enabled = Not doc Is Nothing
+            .Items(5).Enabled = Not doc Is Nothing AndAlso LibraryConfig.IsEnabled
+            .Items(6).Enabled = Not doc Is Nothing AndAlso LibraryConfig.IsEnabled
+            .Items(12).Enabled = isItem
+            .Items(13).Enabled = isItem AndAlso LibraryConfig.IsEnabled
+            .Items(8).Enabled = Not node.PrevVisibleNode Is Nothing
+            .Items(9).Enabled = Not node.NextVisibleNode Is Nothing
+            .Items(10).Enabled = CurrentIndex > 0
+            .Items(11).Enabled = CurrentIndex < OpenItemsList.Count - 1
+        End With
+        _menuControl.MenuCommands(1).MenuCommands(2).Enabled = isItem AndAlso LibraryConfig.IsEnabled
+    End Sub
+
+    ''' <summary>
+    ''' Refreshes the child item list (tpChildParent) of the selected node.
+    ''' </summary>
+    Private Sub ReloadCodeItems()
+        lvChildParent.Items.Clear()
+        If _currentItem Is Nothing OrElse tvCodeItems.SelectedNode Is Nothing OrElse tvCodeItems.SelectedNode.Tag Is Nothing Then Return
+        Dim command As New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & _currentItem.Title & "] WHERE ParentID = @ParentID ORDER BY iSort, ID", LibraryConfig.Connection)
+        command.Parameters.Add("@ParentID", SqlDbType.Int).Value = CInt(tvCodeItems.SelectedNode.Tag)
+        Dim reader As SqlDataReader = command.ExecuteReader()
+        lvChildParent.BeginUpdate()
+        While reader.Read()
+            Dim item As ListViewItem = lvChildParent.Items.Add(reader("Description").ToString())
+            item.Tag = CInt(reader("ID"))
+            item.ImageIndex = If(CBool(reader("bChild")), 5, 2)
+            item.SubItems.Add(reader("DateAdded").ToString())
+        End While
+        lvChildParent.EndUpdate()
+        reader.Close()
+        command.Dispose()
+    End Sub
+
+    Private Sub RefreshCodeTree(ByVal sender As Object, ByVal e As System.EventArgs)
+        ToggleExpandCollapseView()
+    End Sub
+
+    ''' <summary>
+    ''' Reloads the Files tab list of the current item from Files&lt;library&gt;.
+    ''' </summary>
+    Private Sub pLoadItemsToTree(ByVal tableKind As String)
+        lvFile.Items.Clear()
+        If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing OrElse CInt(_currentNode.Tag) <= 0 Then Return
+        Dim command As New SqlCommand("SELECT ID, Description, OrigDateTime, DateAdded, [Size] FROM [" & tableKind & "s" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID ORDER BY ID", LibraryConfig.Connection)
+        command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+        Dim reader As SqlDataReader = command.ExecuteReader()
+        lvFile.BeginUpdate()
+        While reader.Read()
+            Dim size As Integer = 0
+            If Not reader("Size") Is DBNull.Value Then size = CInt(reader("Size"))
+            AddFileItem(reader("Description").ToString(), CInt(reader("ID")), reader("OrigDateTime").ToString(), reader("DateAdded").ToString(), size)
+        End While
+        lvFile.EndUpdate()
+        reader.Close()
+        command.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Reloads the dependency list of an item (the current item when the ID is empty).
+    ''' </summary>
+    Private Sub ov(ByVal codeId As String)
+        lvDependencies.Items.Clear()
+        If codeId = "" Then
+            If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing Then Return
+            codeId = _currentNode.Tag.ToString()
+        End If
+        Dim command As New SqlCommand("SELECT d.DepCodeID, i.Description FROM [Depend" & LibraryConfig.ConnectionPrefix & "] d INNER JOIN [Items" & LibraryConfig.ConnectionPrefix & "] i ON i.ID = d.DepCodeID WHERE d.CodeID = @CodeID ORDER BY i.iSort, i.ID", LibraryConfig.Connection)
+        command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(codeId)
+        Dim reader As SqlDataReader = command.ExecuteReader()
+        lvDependencies.BeginUpdate()
+        While reader.Read()
+            AddDependencyItem(reader("Description").ToString(), CInt(reader("DepCodeID")))
+        End While
+        lvDependencies.EndUpdate()
+        reader.Close()
+        command.Dispose()
+    End Sub
+
+#End Region
+
+#Region " Copy and move nodes "
+
+    ''' <summary>
+    ''' Drops or pastes a node with its subtree under the target node after asking whether to move
+    ''' or copy it. Within one library a move keeps the IDs (MoveNodes, then RefreshTree saves the
+    ''' order); copies and moves between libraries go through SaveNodes.
+    ''' </summary>
+    Private Sub CopyNodes(ByVal source As TreeNode, ByVal target As TreeNode)
+        If source Is Nothing OrElse target Is Nothing OrElse source.Tag Is Nothing OrElse target.Tag Is Nothing Then Return
+        If CInt(source.Tag) <= 0 OrElse Not IsOutsideBranch(source, target) OrElse source.Parent Is target Then Return
+        Dim sourceDoc As CodeDocument = LibraryOf(source)
+        Dim targetDoc As CodeDocument = LibraryOf(target)
+        If sourceDoc Is Nothing OrElse targetDoc Is Nothing Then Return
+        Mode = 2
+        _codeContextMenu2.TrackPopup(Cursor.Position)
+        If Mode = 2 Then Return
+
+        _currentItem = targetDoc
+        LibraryConfig.ConnectionPrefix = targetDoc.Title
+        tvCodeItems.BeginUpdate()
+        Try
+            If Mode = 0 AndAlso sourceDoc Is targetDoc Then
+                Dim newTag As String = MoveNodes(source, target, True)
+                If source.Nodes.Count > 0 Then MoveNodes(source.Nodes(0), CType(targetDoc.collNodeKeys(newTag), TreeNode), False)
+                source.Remove()
+                RefreshTree()
+            Else
+                ' The source library is read through a second connection while the copy is
+                ' written through the shared one.
+                Dim conn As New SqlConnection(LibraryConfig.ServerName)
+                conn.Open()
+                Dim newTag As String = SaveNodes(source, target, conn, sourceDoc.Title, True)
+                If source.Nodes.Count > 0 Then SaveNodes(source.Nodes(0), CType(targetDoc.collNodeKeys(newTag), TreeNode), conn, sourceDoc.Title, False)
+                conn.Close()
+                If Mode = 0 Then source.Remove()
+                RefreshTree()
+            End If
+            If CInt(target.Tag) > 0 Then
+                target.ImageIndex = 2
+                target.SelectedImageIndex = 2
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Copy", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            tvCodeItems.EndUpdate()
+            _statusReporter.HideWait()
+        End Try
+        target.Expand()
+    End Sub
+
+#End Region
+
+#Region " Pictures and files "
+
+    Private Sub ShowSelectedPicture(ByVal fitViewPort As Boolean)
+        If PictureList.SelectedItems.Count = 0 Then Return
+        LoadPicture(CInt(PictureList.SelectedItems(0).Tag))
+        ApplySizeMode(PictureBox1, fitViewPort)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the selected picture in the program registered for its type and, with saveBack set,
+    ''' stores the edited file again once that program has closed.
+    ''' </summary>
+    Private Sub EditAsText(ByVal saveBack As Boolean)
+        If PictureList.SelectedItems.Count = 0 Then Return
+        Dim picId As Integer = CInt(PictureList.SelectedItems(0).Tag)
+        Dim fileName As String = PrepareTempDirectory() & Path.DirectorySeparatorChar & InvalidCharPattern.Replace(PictureList.SelectedItems(0).Text, "_")
+        If DownloadFileBlob(fileName, picId, "Pics" & LibraryConfig.ConnectionPrefix) = "" Then Return
+        StartProcess(fileName)
+        If saveBack AndAlso LibraryConfig.IsEnabled Then
+            Dim command As New SqlCommand("UPDATE [Pics" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE WHERE ID = @ID", LibraryConfig.Connection)
+            Dim data() As Byte = File.ReadAllBytes(fileName)
+            command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
+            command.Parameters.Add("@ID", SqlDbType.Int).Value = picId
+            command.ExecuteNonQuery()
+            command.Dispose()
+            LoadPictures(0)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Opens the selected attachment: a linked disk path with its program, a stored file through
+    ''' PreviewItem (archives are listed in FileList).
+    ''' </summary>
+    Private Sub lvFile_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        If lvFile.SelectedItems.Count = 0 Then Return
+        _pendingItem = lvFile.SelectedItems(0)
+        If _pendingItem.Text.IndexOf(":"c) > 0 Then
+            Try
+                Process.Start(_pendingItem.Text)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, _pendingItem.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        Else
+            PreviewItem(_pendingItem)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Delete removes the selected entries from the zip archive stored for _pendingItem and
+    ''' writes the archive back.
+    ''' </summary>
+    Private Sub OnArchiveListKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        If e.KeyCode <> Keys.Delete OrElse FileList.SelectedItems.Count = 0 OrElse _pendingItem Is Nothing Then Return
+        If Not _pendingItem.Text.ToLower().EndsWith(".zip") OrElse Not LibraryConfig.IsEnabled Then Return
+        If MessageBox.Show("Are you sure you want to delete " & FileList.SelectedItems.Count & " file(s) from " & _pendingItem.Text & "?", "Confirm Archive Delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Return
+        Try
+            Dim command As New SqlCommand("SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = @ID", LibraryConfig.Connection)
+            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
+            Dim archive As New MemoryStream()
+            Dim data() As Byte = CType(command.ExecuteScalar(), Byte())
+            command.Dispose()
+            archive.Write(data, 0, data.Length)
+            Dim zip As New ZipFile(archive)
+            zip.IsStreamOwner = False
+            zip.BeginUpdate()
+            For Each item As ListViewItem In FileList.SelectedItems
+                Dim entryName As String = (item.SubItems(5).Text.TrimEnd("\"c, "/"c) & "/" & item.Text).TrimStart("/"c).Replace("\"c, "/"c)
+                Dim entry As ZipEntry = zip.GetEntry(entryName)
+                If Not entry Is Nothing Then zip.Delete(entry)
+            Next
+            zip.CommitUpdate()
+            zip.Close()
+            data = archive.ToArray()
+            command = New SqlCommand("UPDATE [Files" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE, [Size] = @Size WHERE ID = @ID", LibraryConfig.Connection)
+            command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
+            command.Parameters.Add("@Size", SqlDbType.Int).Value = data.Length
+            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
+            command.ExecuteNonQuery()
+            command.Dispose()
+            _pendingItem.SubItems(3).Text = FormatNumber(data.Length, 0).ToString()
+            PreviewItem(_pendingItem)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+#End Region
+
+#Region " Web page "
+
+    ''' <summary>
+    ''' Saves the page chosen in the save-mode popup; _parseState (set by OnPopupMenuClick) tells
+    ''' ProcessDocumentLinks whether to fetch the page's resources.
+    ''' </summary>
+    Private Sub ApplyParseState(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        For Each command As Crownwood.Magic.Menus.MenuCommand In New Crownwood.Magic.Menus.MenuCommand() {_childParentMenu.MenuCommands(0), _childParentMenu.MenuCommands(1)}
+            command.Checked = CInt(command.Tag) = _parseState
+        Next
+        SavePage(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Stores the page shown in the browser as the current item's web page: the page is written
+    ''' as .htm (PrepareDocumentForSave), packed into the item's .mht (SavePageAsMhtml) and saved
+    ''' in Web&lt;library&gt; with its source address and text.
+    ''' </summary>
+    Private Sub SavePage(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing OrElse CInt(_currentNode.Tag) <= 0 OrElse Not LibraryConfig.IsEnabled Then Return
+        If _currentUrl Is Nothing OrElse _currentUrl.Trim() = "" Then Return
+        Me.Cursor = Cursors.WaitCursor
+        Dim source As String = _currentUrl
+        _filePath = BasePath & InvalidCharPattern.Replace(LibraryConfig.ConnectionPrefix, "_") & "-" & _currentNode.Tag.ToString() _
+                    & "-" & InvalidCharPattern.Replace(lblDescription.Text, "_") & ".mht"
+        Dim htmlFile As String
+        If source.StartsWith("about:blank|") Then
+            ' A new page: "about:blank|title|charset".
+            Dim parts() As String = source.Split("|"c)
+            htmlFile = Path.ChangeExtension(_filePath, ".htm")
+            File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>")
+            source = "about:blank"
+        Else
+            htmlFile = PrepareDocumentForSave()
+        End If
+        Dim textBody As String = ""
+        If htmlFile <> "" Then textBody = SavePageAsMhtml("file://" & Path.GetFullPath(htmlFile))
+        If textBody Is Nothing Then textBody = ""
+        If File.Exists(_filePath) Then
+            Dim command As New SqlCommand("DELETE FROM [Web" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            command.ExecuteNonQuery()
+            command.Dispose()
+            If textBody = "" Then
+                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE]) VALUES (" & CInt(_currentNode.Tag) & ", @FILE)", _filePath, LibraryConfig.Connection)
+            Else
+                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (" & CInt(_currentNode.Tag) & ", @FILE, @TextBody)", _filePath, LibraryConfig.Connection, textBody)
+            End If
+            command = New SqlCommand("UPDATE [Web" & LibraryConfig.ConnectionPrefix & "] SET [Description] = @Description WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            command.Parameters.Add("@Description", SqlDbType.NVarChar, 255).Value = source
+            command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            command.ExecuteNonQuery()
+            command.Dispose()
+            tpWeb.Disabled = False
+            _currentUrl = _filePath
+            SetToolBarState(True)
+        End If
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' Points the resources a page refers to (src, href of style sheets, background) at local
+    ''' copies through LocalizeResource and collects them as attachments for the .mht. With
+    ''' _parseState 0 (HTML only) the links are left as they are.
+    ''' </summary>
+    Private Function ProcessDocumentLinks(ByVal document As CodeLib.Html.IHTMLDocument2, ByVal html As StringBuilder, ByVal isTopLevel As Boolean) As String
+        If _parseState <> 0 Then
+            Dim links As New ArrayList
+            Dim pattern As New Regex("(?:src|background|<link[^>]*href)\s*=\s*[""']?([^""'\s>]+)", RegexOptions.IgnoreCase)
+            For Each found As Match In pattern.Matches(html.ToString())
+                Dim url As String = System.Web.HttpUtility.HtmlDecode(found.Groups(1).Value)
+                If Not links.Contains(url) AndAlso Not url.StartsWith("javascript:") AndAlso Not url.StartsWith("data:") Then links.Add(url)
+            Next
+            For Each url As String In links
+                Dim localPath As String = LocalizeResource(url, html, document.url)
+                If Not localPath Is Nothing AndAlso File.Exists(localPath) AndAlso Not _attachments.Contains(localPath) Then _attachments.Add(localPath)
+            Next
+        End If
+        Return html.ToString()
+    End Function
+
+    ''' <summary>
+    ''' The code of the current item as HTML for the page export.
+    ''' </summary>
+    Private Function GetCodeHtml() As String
+        Return "<pre>" & System.Web.HttpUtility.HtmlEncode(tacCode.Document.TextContent) & "</pre>"
+    End Function
+
+#End Region
+
+End Class
