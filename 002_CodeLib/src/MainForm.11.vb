@@ -30,7 +30,7 @@ Partial Public Class MainForm
 
                 ' Open items are closed first, and the pause waits half a second before their page
                 ' files are deleted.
-                CloseOpenItems(True, "", True)
+                CloseDocument(True, "", True)
 
                 Thread.Sleep(500)
 

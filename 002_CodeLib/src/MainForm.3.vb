@@ -19,7 +19,7 @@ Partial Public Class MainForm
             For I = 0 To intCount - 1
                 ' Load Application Options
                 Try
-                    LoadOptions(False, "", True)
+                    CloseDocument(False, "", True)
                 Catch ex As Exception
                 End Try
             Next
@@ -53,7 +53,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ReloadClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbRoot.ClosePressed
-        LoadOptions(True, "", True)
+        CloseDocument(True, "", True)
     End Sub
 
     Private Sub SelectCurrentDatabaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -54,7 +54,7 @@ Partial Public Class MainForm
         Refresh()
     End Sub
 
-    Private Sub Startup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Startup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LibraryConfig.ConfigDocument.Load(LibraryConfig.ConfigPath)
         Dim configDoc As XmlDocument = LibraryConfig.ConfigDocument
         LibraryConfig.ConfigNode = configDoc.DocumentElement
