@@ -346,7 +346,7 @@ Partial Public Class MainForm
     ''' </summary>
     ''' <param name="sender">The sender.</param>
     ''' <param name="e">The <see cref="System.Windows.Forms.TreeViewEventArgs" /> instance containing the event data.</param>
-    Private Sub OnCodeItemsBeforeSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+    Private Sub OnCodeItemsBeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs)
         ' A node without a tag gets image 14 and a tag of 0 gets image 1. A node with a tag and no
         ' children gets 5, or 6 when selected. Any other tagged node gets 3. CInt requires the tag
         ' to be numeric.

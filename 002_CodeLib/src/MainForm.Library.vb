@@ -257,7 +257,7 @@ Partial Public Class MainForm
     ''' column default (index 2).
     ''' </summary>
     Private Function DefaultSyntax(ByVal title As String) As String
-        Dim node As Xml.XmlNode = Nothing
+        Dim node As System.Xml.XmlNode = Nothing
         Try
             node = LibraryConfig.ConfigDocument.SelectSingleNode("/CodeLib/DB[@name='" & title & "']/Syntax")
         Catch ex As Exception
