@@ -103,7 +103,8 @@ Partial Public Class MainForm
             NewCommand("Expand All", AddressOf ExpandAllNodes), _
             NewCommand("Collapse All", AddressOf CollapseAllNodes), _
             NewCommand("-", Nothing), _
-            NewCommand("Properties...", AddressOf ShowDatabasePropertiesClick))
+            NewCommand("Properties...", AddressOf ShowDatabasePropertiesClick), _
+            NewCommand("Reload", AddressOf ReloadItems))
         _groupMenu = NewPopup( _
             NewCommand("Expand", AddressOf ToggleRootNode), _
             NewCommand("-", Nothing), _
