@@ -206,7 +206,8 @@ class Session
     // A pooled connection taken again: back to the login database and a fresh session state.
     void Reset()
     {
-        if (!dbName.Equals(loginDb, OIC) && Open(loginDb)) Env(1, dbName, dbName);
+        string old = dbName;
+        if (!old.Equals(loginDb, OIC) && Open(loginDb)) Env(1, dbName, old);
         identity = DBNull.Value;
         dateFormat = "mdy";
         var b = new W(); b.B(18); b.B(0); b.B(0); Token(0xE3, b);
