@@ -282,6 +282,23 @@ Partial Public Class GradientPictureBox
 
 #Region " Private Private"
 
+	Private _Initialized As Boolean
+
+	''' <summary>
+	''' True while the strip stands still (after EndInit and StopAnimation): it is then drawn again
+	''' after each paint of the picture. While the timer runs (False), OnTick draws it.
+	''' </summary>
+	Private Sub SetInitialized(ByVal initialized As Boolean)
+		If initialized = _Initialized Then Return
+		_Initialized = initialized
+		If initialized Then
+			AddHandler PictureBox1.Paint, AddressOf PictureBox1_PaintAfter
+			PictureBox1.Invalidate()
+		Else
+			RemoveHandler PictureBox1.Paint, AddressOf PictureBox1_PaintAfter
+		End If
+	End Sub
+
 	Private Sub FixSize()
 
 		If PictureBox1.Image Is Nothing Then

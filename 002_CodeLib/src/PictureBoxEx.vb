@@ -33,6 +33,7 @@ Partial Public Class PictureBoxEx
 		Normal
 		Stretch
 		KeepRatio
+		Zoom = KeepRatio
 	End Enum
 
 	'---------------------------------------------------------------
@@ -41,10 +42,13 @@ Partial Public Class PictureBoxEx
 	''' <summary>
 	''' Neccessary evil to access the picturebox
 	''' </summary>
-	Public ReadOnly Property Image() As Image
+	Public Property Image() As Image
 		Get
 			Return Me.PictureBox1.Image
 		End Get
+		Set(ByVal Value As Image)
+			Me.PictureBox1.Image = Value
+		End Set
 	End Property
 
 	Dim mSizeMode As SizeModeEx
