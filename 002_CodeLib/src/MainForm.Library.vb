@@ -503,7 +503,7 @@ Partial Public Class MainForm
             MessageBox.Show(ex.Message, "Copy", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             tvCodeItems.EndUpdate()
-            _statusReporter.HideWait()
+            _statusReporter.Closer(Me)
         End Try
         target.Expand()
     End Sub

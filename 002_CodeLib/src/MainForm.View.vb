@@ -341,14 +341,10 @@ Partial Public Class MainForm
 
         ' ----- Docking panels; Contents order 0 picture, 1 contents, 2 search, 3 bookmark
         DockManager = New Crownwood.Magic.Docking.DockingManager(Me)
-        _codeContent = DockManager.Contents.Add(panelRight, "Picture")
-        _codeItemsContent = DockManager.Contents.Add(tvCodeItems, "Contents")
-        _browserContent = DockManager.Contents.Add(lvSearch, "Search")
-        _bookmarksPanel = DockManager.Contents.Add(lvBookmarks, "Bookmark")
-        DockManager.AddContentWithState(_codeItemsContent, Crownwood.Magic.Docking.State.DockLeft)
-        DockManager.AddContentWithState(_codeContent, Crownwood.Magic.Docking.State.DockRight)
-        DockManager.AddContentWithState(_browserContent, Crownwood.Magic.Docking.State.DockBottom)
-        DockManager.AddContentWithState(_bookmarksPanel, Crownwood.Magic.Docking.State.DockBottom)
+        _codeContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(panelRight, "Picture") With {.Dock = DockStyle.Right})
+        _codeItemsContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents") With {.Dock = DockStyle.Left})
+        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom})
+        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom})
         AddHandler _codeItemsContent.PropertyChanged, AddressOf OnContentPropertyChanged
 
         ' ----- Form, tray and printing
