@@ -98,7 +98,7 @@ Public Class ConnectionDialog
 
 #End Region
 
-    Private Sub CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbWindows.CheckedChanged, rbSQL.CheckedChanged
         If rbWindows.Checked Then
             txtLogin.Enabled = False
             txtPassword.Enabled = False
@@ -109,7 +109,7 @@ Public Class ConnectionDialog
         End If
     End Sub
 
-    Private Sub txtServer_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtServer_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtServer.TextChanged
         ' Whitespace only counts as blank; neither a test nor a save is offered without a server.
         If txtServer.Text.Trim = "" Then
             btnTest.Enabled = False
@@ -170,7 +170,7 @@ Public Class ConnectionDialog
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         '***************
         '** Windows Type Read Dom
