@@ -1,0 +1,124 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports System.Windows.Forms
+
+' Starts the program as a user does (profile in the config, login answered) and gives the tests
+' the program's private members, message-loop pumping with a deadline and dialog answering.
+Friend Module TestSupport
+
+    Friend ReadOnly Server As String = Environment.GetEnvironmentVariable("CODELIB_TEST_SERVER")
+    Friend ReadOnly User As String = Environment.GetEnvironmentVariable("CODELIB_TEST_USER")
+    Friend ReadOnly Password As String = Environment.GetEnvironmentVariable("CODELIB_TEST_PASSWORD")
+
+    Friend Function UniqueName(ByVal prefix As String) As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    Friend Function Connect(ByVal catalog As String) As SqlConnection
+        Dim conn As New SqlConnection("initial catalog=" & catalog & ";data source=" & Server & ";user id=" & User & ";password=" & Password & ";")
+        conn.Open()
+        Return conn
+    End Function
+
+    ' A copy of the shipped CodeLib.xml with one selected profile pointing at the test server.
+    Friend Sub UseTestProfile()
+        Dim doc As New System.Xml.XmlDocument()
+        doc.Load(Path.Combine(Application.StartupPath, "CodeLib.xml"))
+        Dim item = doc.CreateElement("item")
+        item.SetAttribute("name", "Test")
+        item.SetAttribute("selected", "1")
+        For Each pair In {({"UseTrusted", "False"}), ({"UserName", User}), ({"Password", LibraryConfig.EncryptString(Password, LibraryConfig.AppLabel)}), ({"ServerName", Server})}
+            item.AppendChild(doc.CreateElement(pair(0))).InnerText = pair(1)
+        Next
+        doc.SelectSingleNode("/CodeLib/ConnectionProfileList").AppendChild(item)
+        LibraryConfig.ConfigPath = Path.Combine(Path.GetTempPath(), UniqueName("CodeLib") & ".xml")
+        doc.Save(LibraryConfig.ConfigPath)
+    End Sub
+
+    ' Every tick, hands each open form but the main window to answer (login, message boxes).
+    Friend Function Answerer(ByVal answer As Action(Of Form)) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If Not TypeOf f Is MainForm AndAlso f.Visible Then answer(f)
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' Logs in as Admin with the empty password and says OK to any message box.
+    Friend Sub AnswerLoginAndMessages(ByVal f As Form)
+        If TypeOf f Is LoginForm Then
+            Dim login = CType(f, LoginForm)
+            login.txtLogin.Text = "Admin"
+            login.txtPassword.Text = ""
+            login.btnOK.Enabled = True
+            login.btnOK.PerformClick()
+        ElseIf f.GetType().FullName.Contains("MessageBox") Then
+            f.DialogResult = DialogResult.OK
+        End If
+    End Sub
+
+    ' The start as Sub Main runs it, up to the main window with the connection open.
+    Friend Function StartProgram() As MainForm
+        UseTestProfile()
+        Dim form As New MainForm()
+        Dim t = Answerer(AddressOf AnswerLoginAndMessages)
+        Try
+            form.Show()
+            Pump(Function() form.Visible, 30, "main window")
+        Finally
+            t.Dispose()
+        End Try
+        Return form
+    End Function
+
+    Friend Sub Pump(ByVal done As Func(Of Boolean), ByVal seconds As Integer, ByVal what As String)
+        Dim deadline = Date.Now.AddSeconds(seconds)
+        While Not done()
+            If Date.Now > deadline Then Throw New TimeoutException("Waited too long for " & what)
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ' Creates a library through NewTableForm: name typed, Enter in the name box.
+    Friend Sub CreateLibrary(ByVal name As String)
+        Dim dlg As New NewTableForm()
+        dlg.Show()
+        dlg.TextBox1.Text = name
+        PressKey(dlg.TextBox1, Keys.Enter)
+        dlg.Dispose()
+    End Sub
+
+    Friend Sub PressKey(ByVal c As Control, ByVal key As Keys)
+        Invoke(c, "OnKeyUp", New KeyEventArgs(key))
+    End Sub
+
+    Friend Function Invoke(ByVal target As Object, ByVal name As String, ParamArray args() As Object) As Object
+        Dim m = target.GetType().GetMethods(BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).
+            First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
+        Return m.Invoke(target, args)
+    End Function
+
+    Friend Function GetField(ByVal target As Object, ByVal name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+    End Function
+
+    Friend Sub SetField(ByVal target As Object, ByVal name As String, ByVal value As Object)
+        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
+    End Sub
+
+    ' Closes the main window as File > Close window does (FormClosing logs the user off).
+    Friend Sub CloseProgram(ByVal form As MainForm)
+        Dim t = Answerer(Sub(f) If f.GetType().FullName.Contains("MessageBox") Then f.DialogResult = DialogResult.OK)
+        Try
+            form.Close()
+            form.Dispose()
+        Finally
+            t.Dispose()
+        End Try
+    End Sub
+
+End Module
