@@ -101,8 +101,8 @@ Partial Public Class MainForm
             myPtr = CType(oPointer.Value, Byte())
 
             ' Doubling "]" keeps the prefix inside the bracketed table name. A delete length
-            ' of 0 makes each UPDATETEXT insert at @Offset without replacing stored bytes.
-            sStatement = "UPDATETEXT [Files" & Replace(LibraryConfig.ConnectionPrefix, "]", "]]") & "].[File] @Pointer @Offset 0 @Bytes"
+            ' of NULL makes each UPDATETEXT replace from @Offset on, so the 0x0 placeholder goes.
+            sStatement = "UPDATETEXT [Files" & Replace(LibraryConfig.ConnectionPrefix, "]", "]]") & "].[File] @Pointer @Offset NULL @Bytes"
 
             'create the command
             LibraryConfig.Command = New SqlCommand(sStatement, oConn)

@@ -121,4 +121,32 @@ Friend Module TestSupport
         End Try
     End Sub
 
+    ' A new library (NewTableForm) with one item, opened as the program opens it and the item
+    ' selected in the tree, so SaveFile and the file list work on it.
+    Friend Function OpenLibraryWithItem(ByVal form As MainForm) As TreeNode
+        Dim name = UniqueName("Lib")
+        CreateLibrary(name)
+        Using conn = Connect("CodeLib")
+            Call New SqlCommand("INSERT INTO [Items" & name & "] (Description, iSort, ParentID) VALUES ('item', 1, 0)", conn).ExecuteNonQuery()
+        End Using
+        form.OpenDatabase(name, True)
+        Dim node = form.tvCodeItems.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = name).Nodes(0)
+        form.tvCodeItems.SelectedNode = node
+        SetField(form, "_currentNode", node)
+        Return node
+    End Function
+
+    ' Stores a file on the selected item as a user's drop does (SaveFile) and selects its row.
+    Friend Function StoreFile(ByVal form As MainForm, ByVal file As String) As ListViewItem
+        Assert.True(CBool(Invoke(form, "SaveFile", file, False)))
+        Dim row As ListViewItem = form.lvFile.Items(form.lvFile.Items.Count - 1)
+        ' Mono's ListView keeps selections only once its window exists (a user sees the list).
+        form.lvFile.CreateControl()
+        Dim handle = form.lvFile.Handle
+        For Each other As ListViewItem In form.lvFile.Items
+            other.Selected = other Is row
+        Next
+        Return row
+    End Function
+
 End Module
