@@ -77,6 +77,7 @@ namespace CodeLib.CDO
 		{
 			BodyPart part = new BodyPart();
 			string contentType = null;
+			if (url.StartsWith("file:", StringComparison.OrdinalIgnoreCase)) url = new Uri(url).LocalPath;
 			if (File.Exists(url))
 			{
 				part.Data = File.ReadAllBytes(url);
