@@ -343,9 +343,13 @@ Partial Public Class MainForm
         DockManager = New Crownwood.Magic.Docking.DockingManager(Me)
         _codeContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(panelRight, "Picture") With {.Dock = DockStyle.Right})
         _codeItemsContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents") With {.Dock = DockStyle.Left})
-        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom})
-        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom})
+        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
+        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
         AddHandler _codeItemsContent.PropertyChanged, AddressOf OnContentPropertyChanged
+        ' The menu bar, the toolbar and the status bar keep the window's edges; the panels dock inside them.
+        _reBar.SendToBack()
+        _menuControl.SendToBack()
+        sbMain.SendToBack()
 
         ' ----- Form, tray and printing
         AddHandler Me.Closing, AddressOf OnFormClosing
