@@ -180,6 +180,7 @@ Partial Public Class MainForm
         Me.AddOwnedForm(login)
         login.Icon = Me.Icon
         login.ShowDialog()
+        login.Dispose()
         ' Counter is read as bit flags: bit 1 gates all editing below, and bits 8 and 4 each gate
         ' one menu command.
         LibraryConfig.IsEnabled = IIf((LibraryConfig.Counter And 1) > 0, True, False)
