@@ -1,0 +1,104 @@
+Imports System.Data.SqlClient
+
+' Issue 11: libraries and tree items as the user reaches them, on the SQL Server stand-in:
+' NewTableForm's Enter key, MainForm.OpenDatabase, selecting an item, the Window menu and the
+' tab's close button.
+Public Class JobsLibrariesTests
+    Implements IDisposable
+
+    Private ReadOnly form As New MainForm()
+
+    Public Sub New()
+        LibrarySqlTests.OpenCodeLib()
+        GetType(MainForm).GetMethod("InitializeMainView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
+        Dim handle As IntPtr = form.Handle
+        form.tvCodeItems.Nodes.Add("Code Library")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MainForm.NodeRegistry.Clear()
+        form.Dispose()
+    End Sub
+
+    Private Function Run(ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(MainForm).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, args)
+    End Function
+
+    Private Function Field(Of T)(ByVal name As String) As T
+        Return CType(GetType(MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(form), T)
+    End Function
+
+    Private Shared Function Scalar(ByVal sql As String) As Object
+        Using command As New SqlCommand(sql, LibraryConfig.Connection)
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+    ' Enter in the name box runs OK (TextBox1_KeyUp, wired with Handles).
+    Private Shared Function PressEnter(ByVal name As String) As String
+        Using dialog As New NewTableForm
+            dialog.TextBox1.Text = name
+            GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog.TextBox1, New Object() {New KeyEventArgs(Keys.Enter)})
+            Return dialog.dbName
+        End Using
+    End Function
+
+    Private Shared Function NewName() As String
+        Return "J" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    End Function
+
+    <Fact>
+    Public Sub EnterInTheNameBoxCreatesTheLibrary()
+        Dim name As String = NewName()
+        Assert.Equal(name, PressEnter(name))
+        Assert.NotNull(Scalar("SELECT bCheck FROM [CodeTable] WHERE TableName = '" & name & "'"))
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM [Depend" & name & "]")))
+    End Sub
+
+    <Fact>
+    Public Sub ABlankNameCreatesNothing()
+        Dim count As Integer = CInt(Scalar("SELECT COUNT(*) FROM [CodeTable]"))
+        Assert.True(String.IsNullOrEmpty(PressEnter("   ")))
+        Assert.Equal(count, CInt(Scalar("SELECT COUNT(*) FROM [CodeTable]")))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningALibraryShowsItsItemsAndSelectingOneShowsItsCode()
+        Dim name As String = NewName()
+        LibrarySqlTests.CreateLibrary(name)
+        Dim parentId As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Sort routines', '', 0, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
+        Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Quick sort', 'qsort(a)', 1, 2, " & parentId & ")")
+
+        Run("OpenDatabase", name, True)
+
+        Dim library As TreeNode = form.tvCodeItems.Nodes(0).Nodes(0)
+        Assert.Equal(name, library.Text)
+        Assert.Equal("Sort routines", library.Nodes(0).Text)
+        Dim item As TreeNode = library.Nodes(0).Nodes(0)
+        Assert.Equal("Quick sort", item.Text)
+        form.tvCodeItems.SelectedNode = item
+        Assert.Equal("qsort(a)", form.tacCode.Text)
+    End Sub
+
+    <Fact>
+    Public Sub WindowMenuSwitchesAndTheTabCloseButtonClosesTheLibrary()
+        Dim first As String = NewName()
+        Dim second As String = NewName()
+        LibrarySqlTests.CreateLibrary(first)
+        LibrarySqlTests.CreateLibrary(second)
+        Run("OpenDatabase", first, True)
+        Run("OpenDatabase", second, True)
+
+        Dim window As Crownwood.Magic.Menus.MenuCommand = Field(Of Crownwood.Magic.Menus.MenuControl)("_menuControl").MenuCommands(4)
+        Dim entry As Crownwood.Magic.Menus.MenuCommand = window.MenuCommands.Cast(Of Crownwood.Magic.Menus.MenuCommand)().First(Function(c) c.Text = first)
+        entry.OnClick(EventArgs.Empty)
+        Assert.Equal(first, LibraryConfig.ConnectionPrefix)
+        Assert.Equal(first, form.tvCodeItems.SelectedNode.Text)
+
+        Run("ReloadClick", form, EventArgs.Empty)
+        Assert.False(MainForm.NodeRegistry.Contains(first))
+        Assert.Equal(1, form.tbRoot.TabPages.Count)
+        Assert.False(CBool(Scalar("SELECT bCheck FROM [CodeTable] WHERE TableName = '" & first & "'")))
+    End Sub
+
+End Class
