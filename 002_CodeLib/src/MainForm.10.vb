@@ -24,6 +24,13 @@ Partial Class MainForm
         LibraryConfig.ConfigNode = .DocumentElement
         ' The prefix sits inside a quoted XPath literal and must not contain an apostrophe.
         LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name='" & LibraryConfig.ConnectionPrefix & "']")
+        ' A library without an entry gets one: <DB name="..."><Syntax/></DB>.
+        If LibraryConfig.ConfigNodes.Count = 0 Then
+          oChildElem = .CreateElement("DB")
+          oChildElem.SetAttribute("name", LibraryConfig.ConnectionPrefix)
+          LibraryConfig.ConfigNode.AppendChild(oChildElem).AppendChild(.CreateElement("Syntax"))
+          LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name='" & LibraryConfig.ConnectionPrefix & "']")
+        End If
         If LibraryConfig.ConfigNodes.Count > 0 Then
           ' A matched DB element needs a Syntax child, or the next line fails on Nothing.
           oChildElem = LibraryConfig.ConfigNodes(0).Item("Syntax")
