@@ -108,6 +108,8 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub CloseDocument(ByVal saveChanges As Boolean, ByVal title As String, ByVal rememberClosed As Boolean)
         If title = "" Then title = LibraryConfig.ConnectionPrefix
+        ' With none current (after the start), Close All begins with the first open library.
+        If title = "" AndAlso NodeRegistry.Count > 0 Then title = CType(NodeRegistry(1), CodeDocument).Title
         If title = "" OrElse Not NodeRegistry.Contains(title) Then Return
         Dim doc As CodeDocument = CType(NodeRegistry(title), CodeDocument)
         If Not saveChanges Then
