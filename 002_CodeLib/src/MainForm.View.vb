@@ -39,7 +39,8 @@ Partial Public Class MainForm
         _menuControl = New MenuControl()
         _menuControl.Dock = DockStyle.Top
         Dim recentMenu As MenuCommand = NewCommand("Recent Libraries", Nothing)
-        AddHandler recentMenu.Click, Sub(s As Object, ev As EventArgs) DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)
+        ' The popup opens once the menu bar has closed its drop-down (inside it the popup gets no input).
+        AddHandler recentMenu.Click, Sub(s As Object, ev As EventArgs) BeginInvoke(New MethodInvoker(Sub() DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)))
         _menuControl.MenuCommands.Add(NewMenu("&File", _
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
             NewCommand("&Close Library", AddressOf ReloadClick), _
