@@ -118,7 +118,11 @@ Implements ICodeLibraryView
 		End If
 		' ======================================================================================================
 
-		e.CancelEdit = True
+		Try
+			e.CancelEdit = True
+		Catch ex As NullReferenceException
+			' Mono ends the tree's label edit here and fails when none is open (Properties dialog).
+		End Try
 
 		' Update the Related files Node
 		If Not (isNew OrElse e.Node.LastNode Is Nothing) Then
