@@ -16,6 +16,9 @@ Public Class JobsLibrariesTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.OfType(Of WaitForm)().ToList()
+            f.Close()
+        Next
         MainForm.NodeRegistry.Clear()
         form.Dispose()
     End Sub
@@ -99,6 +102,38 @@ Public Class JobsLibrariesTests
         Assert.False(MainForm.NodeRegistry.Contains(first))
         Assert.Equal(1, form.tbRoot.TabPages.Count)
         Assert.False(CBool(Scalar("SELECT bCheck FROM [CodeTable] WHERE TableName = '" & first & "'")))
+    End Sub
+
+    ' After the start no library is current; Close All still closes every open one.
+    <Fact>
+    Public Sub CloseAllClosesLibrariesOpenedAtTheStart()
+        Dim first As String = NewName()
+        Dim second As String = NewName()
+        LibrarySqlTests.CreateLibrary(first)
+        LibrarySqlTests.CreateLibrary(second)
+        Run("OpenDatabase", first, False)
+        Run("OpenDatabase", second, False)
+        LibraryConfig.ConnectionPrefix = ""
+
+        Run("CloseAllDocuments", form, EventArgs.Empty)
+
+        Assert.Equal(0, MainForm.NodeRegistry.Count)
+        Assert.Equal(0, form.tvCodeItems.Nodes(0).Nodes.Count)
+    End Sub
+
+    ' The Properties dialog renames through ApplyNodeLabel with no label edit open in the tree.
+    <Fact>
+    Public Sub RenameWithoutAnOpenLabelEditUpdatesTheItem()
+        Dim name As String = NewName()
+        LibrarySqlTests.CreateLibrary(name)
+        Dim id As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Bubble sort', '', 1, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
+        Run("OpenDatabase", name, True)
+        Dim item As TreeNode = form.tvCodeItems.Nodes(0).Nodes(0).Nodes(0)
+        form.tvCodeItems.SelectedNode = item
+
+        Run("ApplyNodeLabel", False, "Bubble sort (slow)", New NodeLabelEditEventArgs(item))
+
+        Assert.Equal("Bubble sort (slow)", Scalar("SELECT Description FROM [Items" & name & "] WHERE ID = " & id).ToString())
     End Sub
 
 End Class
