@@ -247,7 +247,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SetLibraryChecked(ByVal title As String, ByVal isOpen As Boolean)
-        Dim command As New SqlCommand("UPDATE [CodeTable] SET bCheck = @bCheck WHERE TableName = @TableName", LibraryConfig.Connection)
+        Dim command As New SqlCommand("UPDATE [CodeTable] SET bCheck = @bCheck" & IIf(isOpen, ", LastOpenTime = GETDATE()", "").ToString() & " WHERE TableName = @TableName", LibraryConfig.Connection)
         command.Parameters.Add("@bCheck", SqlDbType.Bit).Value = isOpen
         command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
         command.ExecuteNonQuery()

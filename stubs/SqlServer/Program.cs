@@ -434,10 +434,13 @@ class Session
     List<Tok> Translate(List<Tok> t)
     {
         var r = new List<Tok>();
+        string top = null;
         for (int i = 0; i < t.Count; i++)
         {
             var k = t[i];
             bool call = Op(At(t, i + 1), "(");
+            // SELECT TOP n ... becomes SELECT ... LIMIT n.
+            if (Is(k, "TOP") && i == 1 && Is(t[0], "SELECT") && At(t, i + 1)?.K == 'n') { top = t[++i].T; continue; }
             bool empty = call && Op(At(t, i + 2), ")");
             if (Is(k, "GETDATE") && empty) { r.Add(Raw(Now)); i += 2; }
             else if ((k.K == 'g' && k.T.Equals("@@IDENTITY", OIC)) || (Is(k, "SCOPE_IDENTITY") && empty))
@@ -457,6 +460,7 @@ class Session
             else r.Add(k);
         }
         if (r.Count > 1 && Is(r[0], "INSERT") && !Is(r[1], "INTO")) r.Insert(1, Raw("INTO"));
+        if (top != null) r.Add(Raw("LIMIT " + top));
         return r;
     }
 
