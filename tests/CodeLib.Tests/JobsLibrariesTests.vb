@@ -136,4 +136,19 @@ Public Class JobsLibrariesTests
         Assert.Equal("Bubble sort (slow)", Scalar("SELECT Description FROM [Items" & name & "] WHERE ID = " & id).ToString())
     End Sub
 
+    ' File > Open, Recent: the ten libraries opened last, the newest first.
+    <Fact>
+    Public Sub ThePickersRecentListStartsWithTheLibraryOpenedLast()
+        Dim name As String = NewName()
+        LibrarySqlTests.CreateLibrary(name)
+        Scalar("UPDATE [CodeTable] SET LastOpenTime = '2000-01-01' WHERE TableName = '" & name & "'")
+        Run("OpenDatabase", name, True)
+
+        Using picker As New ItemPickerDialog
+            picker.rbRecent.Checked = True
+            Assert.InRange(picker.ListView1.Items.Count, 1, 10)
+            Assert.Equal(name, picker.ListView1.Items(0).Text)
+        End Using
+    End Sub
+
 End Class
