@@ -31,7 +31,7 @@ Public Class LibrarySqlTests
         End Try
     End Sub
 
-    ' NewTableForm.btnOK_Click is not wired to the button (first commit), so it is called by name.
+    ' NewTableForm's OK button (btnOK_Click), called by name.
     Friend Shared Sub CreateLibrary(ByVal name As String)
         Using form As New NewTableForm
             form.TextBox1.Text = name
