@@ -39,7 +39,8 @@ Partial Public Class MainForm
         _menuControl = New MenuControl()
         _menuControl.Dock = DockStyle.Top
         Dim recentMenu As MenuCommand = NewCommand("Recent Libraries", Nothing)
-        AddHandler recentMenu.Click, Sub(s As Object, ev As EventArgs) DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)
+        ' The popup opens once the menu bar has closed its drop-down (inside it the popup gets no input).
+        AddHandler recentMenu.Click, Sub(s As Object, ev As EventArgs) BeginInvoke(New MethodInvoker(Sub() DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)))
         _menuControl.MenuCommands.Add(NewMenu("&File", _
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
             NewCommand("&Close Library", AddressOf ReloadClick), _
@@ -343,9 +344,13 @@ Partial Public Class MainForm
         DockManager = New Crownwood.Magic.Docking.DockingManager(Me)
         _codeContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(panelRight, "Picture") With {.Dock = DockStyle.Right})
         _codeItemsContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents") With {.Dock = DockStyle.Left})
-        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom})
-        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom})
+        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
+        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
         AddHandler _codeItemsContent.PropertyChanged, AddressOf OnContentPropertyChanged
+        ' The menu bar, the toolbar and the status bar keep the window's edges; the panels dock inside them.
+        _reBar.SendToBack()
+        _menuControl.SendToBack()
+        sbMain.SendToBack()
 
         ' ----- Form, tray and printing
         AddHandler Me.Closing, AddressOf OnFormClosing
