@@ -659,6 +659,21 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
+    ''' The web tab's edit mode (toolbar item 10, checked while editing): the page's HTML opens in
+    ''' WebEditorForm, and OK shows the edited HTML and saves it as the item's page.
+    ''' </summary>
+    Private Sub EditPageSource(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim editor As New WebEditorForm
+        editor.tacCode.Text = AxWebBrowser1.webBrowser.Html
+        _toolBar.Items(10).Checked = True
+        If editor.ShowDialog(Me) = DialogResult.OK Then
+            AxWebBrowser1.webBrowser.Html = editor.tacCode.Text
+            SavePage(Me, Nothing)
+        End If
+        _toolBar.Items(10).Checked = False
+    End Sub
+
+    ''' <summary>
     ''' Points the resources a page refers to (src, href of style sheets, background) at local
     ''' copies through LocalizeResource and collects them as attachments for the .mht. With
     ''' _parseState 0 (HTML only) the links are left as they are.

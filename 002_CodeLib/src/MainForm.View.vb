@@ -294,7 +294,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf EditPageDetails, "tbbWebDetails", "Page Properties...", "Properties"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf PrintPage, "tbbWebPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.Separator, Nothing, "", ""))
+            NewItem(ToolBarItemStyle.PushButton, AddressOf EditPageSource, "tbbWebEdit", "Edit Page", "Edit"))
         _bottomReBar.Bands.Add(_toolBar)
         _bottomReBar.Dock = DockStyle.Top
         sbWeb.Dock = DockStyle.Bottom
