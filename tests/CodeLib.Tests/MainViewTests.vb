@@ -18,7 +18,7 @@ Public Class MainViewTests
     End Sub
 
     ' Clicks the toolbar item whose Tag is tag, as the user would.
-    Private Sub ClickToolBarItem(ByVal tag As String)
+    Friend Shared Sub ClickToolBarItem(ByVal form As Form, ByVal tag As String)
         For Each bar As UtilityLibrary.CommandBars.ToolBarEx In ControlsOf(form).OfType(Of UtilityLibrary.CommandBars.ToolBarEx)()
             For i As Integer = 0 To bar.Items.Count - 1
                 If CStr(bar.Items(i).Tag) = tag Then
@@ -30,7 +30,7 @@ Public Class MainViewTests
         Throw New ArgumentException("no toolbar item " & tag)
     End Sub
 
-    Private Shared Function ControlsOf(ByVal parent As Control) As IEnumerable(Of Control)
+    Friend Shared Function ControlsOf(ByVal parent As Control) As IEnumerable(Of Control)
         Dim all As New List(Of Control)
         For Each c As Control In parent.Controls
             all.Add(c)
@@ -74,7 +74,7 @@ Public Class MainViewTests
                                  shown = Texts(strip)
                                  strip.Close()
                              End Sub)
-            ClickToolBarItem("tbbOpen")
+            ClickToolBarItem(form, "tbbOpen")
         End Using
         Assert.Equal(New String() {"(none)"}, shown)
     End Sub
@@ -87,7 +87,7 @@ Public Class MainViewTests
                                  strip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Stretch").PerformClick()
                                  strip.Close()
                              End Sub)
-            ClickToolBarItem("tbbPicMode")
+            ClickToolBarItem(form, "tbbPicMode")
         End Using
         Assert.True(form._notesContextMenu.MenuCommands(1).Checked)
         Assert.False(form._notesContextMenu.MenuCommands(2).Checked)
