@@ -12,7 +12,7 @@ Public Class LibrarySqlTests
 
     ' Opens CodeLib as MainForm.LoadCodeTables does: through master with CREATE DATABASE when it is missing.
     Friend Shared Sub OpenCodeLib()
-        Dim login As String = "data source=" & Environment.GetEnvironmentVariable("CODELIB_TEST_SERVER") & ";user id=" & Environment.GetEnvironmentVariable("CODELIB_TEST_USER") & ";password=" & Environment.GetEnvironmentVariable("CODELIB_TEST_PASSWORD") & ";"
+        Dim login As String = "data source=" & Environment.GetEnvironmentVariable("CODELIB_TEST_SERVER") & ";user id=" & Environment.GetEnvironmentVariable("CODELIB_TEST_USER") & ";password=" & Environment.GetEnvironmentVariable("CODELIB_TEST_PASSWORD") & ";pooling=false;"
         Try
             LibraryConfig.Connection = New SqlConnection("initial catalog=CodeLib;" & login)
             LibraryConfig.Connection.Open()

@@ -17,8 +17,9 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub ConfigFileHasAProfileListWithNoSelectedItem()
+        ' Where ConfigPath points at start (other tests point it at a copy with a selected profile).
         Dim doc As New System.Xml.XmlDocument
-        doc.Load(LibraryConfig.ConfigPath)
+        doc.Load(Path.Combine(Application.StartupPath, "CodeLib.xml"))
         Assert.NotNull(doc.SelectSingleNode("/CodeLib/ConnectionProfileList"))
         Assert.Equal(0, doc.SelectNodes("/CodeLib/ConnectionProfileList/item[@selected='1']").Count)
     End Sub

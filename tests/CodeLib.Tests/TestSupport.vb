@@ -14,8 +14,9 @@ Friend Module TestSupport
         Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
 
+    ' Without pooling: a pool that saw a failed open (CodeLib not yet created) keeps failing for a while.
     Friend Function Connect(ByVal catalog As String) As SqlConnection
-        Dim conn As New SqlConnection("initial catalog=" & catalog & ";data source=" & Server & ";user id=" & User & ";password=" & Password & ";")
+        Dim conn As New SqlConnection("initial catalog=" & catalog & ";data source=" & Server & ";user id=" & User & ";password=" & Password & ";pooling=false;")
         conn.Open()
         Return conn
     End Function
