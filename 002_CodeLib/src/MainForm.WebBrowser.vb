@@ -136,9 +136,9 @@ Partial Public Class MainForm 'main form class
         Try
             ' Encoding.GetEncoding throws for a charset name it does not know, so the file falls
             ' back to UTF-8.
-            writer = New StreamWriter(fileName, False, Encoding.GetEncoding(document.charset))
+            writer = New StreamWriter(fullPath, False, Encoding.GetEncoding(document.charset))
         Catch ex As Exception
-            writer = New StreamWriter(fileName, False, Encoding.UTF8)
+            writer = New StreamWriter(fullPath, False, Encoding.UTF8)
         End Try
 
         writer.Write(content.ToString())

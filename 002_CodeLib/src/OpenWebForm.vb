@@ -36,7 +36,7 @@ Public Class OpenWebForm
         Me.Close()
     End Sub
 
-    Private Sub txtAddress_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtAddress_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAddress.TextChanged
         With Me
             If .txtAddress.Text.Trim() = "" Then
                 Me.btnOK.Enabled = False

@@ -69,7 +69,7 @@ namespace CodeLib.CDO
 
 		public string HTMLBody
 		{
-			get { return page == null ? "" : Encoding.GetEncoding(page.Charset).GetString(page.Data); }
+			get { return page == null ? "" : Encoding.GetEncoding(page.Charset).GetString(page.Data).TrimStart('\uFEFF'); }
 			set { throw new NotSupportedException(); }
 		}
 
@@ -77,10 +77,12 @@ namespace CodeLib.CDO
 		{
 			BodyPart part = new BodyPart();
 			string contentType = null;
-			if (File.Exists(url))
+			// A file: address is read as its path, so its type comes from its extension.
+			string path = url.StartsWith("file:", StringComparison.OrdinalIgnoreCase) ? new Uri(url).LocalPath : url;
+			if (File.Exists(path))
 			{
-				part.Data = File.ReadAllBytes(url);
-				part.Location = new Uri(Path.GetFullPath(url)).AbsoluteUri;
+				part.Data = File.ReadAllBytes(path);
+				part.Location = new Uri(Path.GetFullPath(path)).AbsoluteUri;
 			}
 			else
 			{

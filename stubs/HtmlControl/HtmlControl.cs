@@ -167,6 +167,13 @@ namespace CodeLib.Html
 			}
 		}
 
+		/// <summary>Mono's docking leaves the multi-line view one line high, so the view is sized here.</summary>
+		protected override void OnLayout(LayoutEventArgs e)
+		{
+			base.OnLayout(e);
+			view.Bounds = ClientRectangle;
+		}
+
 		void ISupportInitialize.BeginInit() { }
 		void ISupportInitialize.EndInit() { }
 

@@ -34,6 +34,7 @@ namespace CodeLib.Html
 		/// </summary>
 		public static PageDocument Load(string url)
 		{
+			if (url == "about:blank") return new PageDocument("<html><body></body></html>", url, "utf-8");
 			try
 			{
 				byte[] data;
