@@ -54,6 +54,10 @@ namespace CodeLib.Html
 					contentType = response.ContentType ?? "";
 					url = response.ResponseUri.AbsoluteUri;
 				}
+				if (Regex.IsMatch(Encoding.ASCII.GetString(data, 0, Math.Min(data.Length, 2048)), "^Content-Type:\\s*multipart/related", RegexOptions.Multiline | RegexOptions.IgnoreCase))
+				{
+					data = HtmlPartOf(data, ref contentType);
+				}
 				Match m = Regex.Match(contentType + " " + Encoding.ASCII.GetString(data, 0, Math.Min(data.Length, 2048)), "charset\\s*=\\s*[\"']?([\\w.:-]+)", RegexOptions.IgnoreCase);
 				Encoding enc;
 				try { enc = m.Success ? Encoding.GetEncoding(m.Groups[1].Value) : Encoding.UTF8; }
@@ -65,6 +69,34 @@ namespace CodeLib.Html
 				string text = System.Web.HttpUtility.HtmlEncode(ex.Message);
 				return new PageDocument("<html><head><title>" + text + "</title></head><body>" + text + "</body></html>", url, "utf-8");
 			}
+		}
+
+		/// <summary>
+		/// The page of a saved .mht (MHTML) file: its first text/html part, decoded from base64 or
+		/// quoted-printable; contentType becomes that part's type.
+		/// </summary>
+		private static byte[] HtmlPartOf(byte[] data, ref string contentType)
+		{
+			Encoding latin1 = Encoding.GetEncoding(28591);
+			string mime = latin1.GetString(data);
+			Match boundary = Regex.Match(mime, "boundary=\"?([^\";\r\n]+)", RegexOptions.IgnoreCase);
+			if (!boundary.Success) return data;
+			foreach (string part in mime.Split(new[] { "--" + boundary.Groups[1].Value }, StringSplitOptions.None))
+			{
+				int split = part.IndexOf("\r\n\r\n");
+				string headers = split < 0 ? "" : part.Substring(0, split);
+				Match type = Regex.Match(headers, "Content-Type:\\s*(text/html[^\r\n]*)", RegexOptions.IgnoreCase);
+				if (!type.Success) continue;
+				contentType = type.Groups[1].Value;
+				string body = part.Substring(split + 4);
+				if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*base64", RegexOptions.IgnoreCase)) return Convert.FromBase64String(body.Trim());
+				if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*quoted-printable", RegexOptions.IgnoreCase))
+				{
+					body = Regex.Replace(body.Replace("=\r\n", ""), "=([0-9A-Fa-f]{2})", q => ((char)Convert.ToInt32(q.Groups[1].Value, 16)).ToString());
+				}
+				return latin1.GetBytes(body);
+			}
+			return data;
 		}
 
 		public string Html { get { return source; } }
