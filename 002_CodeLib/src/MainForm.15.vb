@@ -104,7 +104,7 @@ Implements ICodeLibraryView
 
 		' ======================================================================================================
 		' update MHT file name
-		If File.Exists(_filePath) Then
+		If Not isNew AndAlso File.Exists(_filePath) Then
 			' Name is BasePath, cleaned prefix, "-", ID, "-", cleaned title, ".mht". For ID 42
 			' that is BasePath & prefix & "-42-" & title & ".mht".
 			newPath = BasePath & InvalidCharPattern.Replace(LibraryConfig.ConnectionPrefix, "_") & "-" & e.Node.Tag.ToString & "-" & InvalidCharPattern.Replace(lblDescription.Text, "_") & ".mht"

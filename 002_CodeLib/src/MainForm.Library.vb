@@ -672,7 +672,8 @@ Partial Public Class MainForm
                 If Not links.Contains(url) AndAlso Not url.StartsWith("javascript:") AndAlso Not url.StartsWith("data:") Then links.Add(url)
             Next
             For Each url As String In links
-                Dim localPath As String = LocalizeResource(url, html, document.url)
+                ' A saved frame is already a local file; it goes into the .mht as it is.
+                Dim localPath As String = If(Path.IsPathRooted(url) AndAlso File.Exists(url), url, LocalizeResource(url, html, document.url))
                 If Not localPath Is Nothing AndAlso File.Exists(localPath) AndAlso Not _attachments.Contains(localPath) Then _attachments.Add(localPath)
             Next
         End If

@@ -181,9 +181,21 @@ namespace CodeLib.Html
 		{
 			string oldTitle = page == null ? null : page.title;
 			page = document;
-			view.Text = page.body == null ? "" : page.body.innerText;
+			view.Text = page.body == null ? "" : ((PageElement)page.body).tagName != "FRAMESET" ? page.body.innerText : FramesText(page);
 			ReadyState = tagREADYSTATE.READYSTATE_COMPLETE;
 			if (TitleChange != null && page.title != oldTitle) TitleChange(this, new BrowserTitleChangeEventArgs(page.title));
+		}
+
+		/// <summary>A frameset shows the text of each of its frames, one after another.</summary>
+		private static string FramesText(PageDocument document)
+		{
+			StringBuilder text = new StringBuilder();
+			foreach (PageElement frame in ((PageElements)document.all).Tags("FRAME"))
+			{
+				IHTMLWindow2 window = frame.contentWindow;
+				if (window != null && window.document.body != null) text.Append(window.document.body.innerText + "\r\n\r\n");
+			}
+			return text.ToString().TrimEnd();
 		}
 
 		private PrintDocument CreatePrintDocument()

@@ -19,6 +19,7 @@ namespace CodeLib.Html
 		private readonly string source;
 		private readonly string address;
 		private readonly string encoding;
+		private Dictionary<string, byte[]> parts;
 
 		public PageDocument(string html, string url, string charset)
 		{
@@ -54,15 +55,13 @@ namespace CodeLib.Html
 					contentType = response.ContentType ?? "";
 					url = response.ResponseUri.AbsoluteUri;
 				}
+				Dictionary<string, byte[]> parts = null;
 				if (Regex.IsMatch(Encoding.ASCII.GetString(data, 0, Math.Min(data.Length, 2048)), "^Content-Type:\\s*multipart/related", RegexOptions.Multiline | RegexOptions.IgnoreCase))
 				{
-					data = HtmlPartOf(data, ref contentType);
+					parts = new Dictionary<string, byte[]>();
+					data = HtmlPartOf(data, ref contentType, parts);
 				}
-				Match m = Regex.Match(contentType + " " + Encoding.ASCII.GetString(data, 0, Math.Min(data.Length, 2048)), "charset\\s*=\\s*[\"']?([\\w.:-]+)", RegexOptions.IgnoreCase);
-				Encoding enc;
-				try { enc = m.Success ? Encoding.GetEncoding(m.Groups[1].Value) : Encoding.UTF8; }
-				catch (ArgumentException) { enc = Encoding.UTF8; }
-				return new PageDocument(enc.GetString(data), url, enc.WebName);
+				return FromBytes(data, contentType, url, parts);
 			}
 			catch (Exception ex)
 			{
@@ -71,32 +70,56 @@ namespace CodeLib.Html
 			}
 		}
 
+		private static PageDocument FromBytes(byte[] data, string contentType, string url, Dictionary<string, byte[]> parts)
+		{
+			Match m = Regex.Match(contentType + " " + Encoding.ASCII.GetString(data, 0, Math.Min(data.Length, 2048)), "charset\\s*=\\s*[\"']?([\\w.:-]+)", RegexOptions.IgnoreCase);
+			Encoding enc;
+			try { enc = m.Success ? Encoding.GetEncoding(m.Groups[1].Value) : Encoding.UTF8; }
+			catch (ArgumentException) { enc = Encoding.UTF8; }
+			return new PageDocument(enc.GetString(data), url, enc.WebName) { parts = parts };
+		}
+
 		/// <summary>
 		/// The page of a saved .mht (MHTML) file: its first text/html part, decoded from base64 or
-		/// quoted-printable; contentType becomes that part's type.
+		/// quoted-printable; contentType becomes that part's type. Each part with a
+		/// Content-Location goes into parts, where the page's frames are looked up.
 		/// </summary>
-		private static byte[] HtmlPartOf(byte[] data, ref string contentType)
+		private static byte[] HtmlPartOf(byte[] data, ref string contentType, Dictionary<string, byte[]> parts)
 		{
 			Encoding latin1 = Encoding.GetEncoding(28591);
 			string mime = latin1.GetString(data);
 			Match boundary = Regex.Match(mime, "boundary=\"?([^\";\r\n]+)", RegexOptions.IgnoreCase);
 			if (!boundary.Success) return data;
+			byte[] html = null;
 			foreach (string part in mime.Split(new[] { "--" + boundary.Groups[1].Value }, StringSplitOptions.None))
 			{
 				int split = part.IndexOf("\r\n\r\n");
-				string headers = split < 0 ? "" : part.Substring(0, split);
-				Match type = Regex.Match(headers, "Content-Type:\\s*(text/html[^\r\n]*)", RegexOptions.IgnoreCase);
-				if (!type.Success) continue;
-				contentType = type.Groups[1].Value;
+				if (split < 0) continue;
+				string headers = part.Substring(0, split);
 				string body = part.Substring(split + 4);
-				if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*base64", RegexOptions.IgnoreCase)) return Convert.FromBase64String(body.Trim());
-				if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*quoted-printable", RegexOptions.IgnoreCase))
+				byte[] bytes;
+				if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*base64", RegexOptions.IgnoreCase)) bytes = Convert.FromBase64String(body.Trim());
+				else if (Regex.IsMatch(headers, "Content-Transfer-Encoding:\\s*quoted-printable", RegexOptions.IgnoreCase))
+					bytes = latin1.GetBytes(Regex.Replace(body.Replace("=\r\n", ""), "=([0-9A-Fa-f]{2})", q => ((char)Convert.ToInt32(q.Groups[1].Value, 16)).ToString()));
+				else bytes = latin1.GetBytes(body);
+				Match location = Regex.Match(headers, "Content-Location:\\s*([^\r\n]+)", RegexOptions.IgnoreCase);
+				if (location.Success) parts[location.Groups[1].Value.Trim()] = bytes;
+				Match type = Regex.Match(headers, "Content-Type:\\s*(text/html[^\r\n]*)", RegexOptions.IgnoreCase);
+				if (html == null && type.Success)
 				{
-					body = Regex.Replace(body.Replace("=\r\n", ""), "=([0-9A-Fa-f]{2})", q => ((char)Convert.ToInt32(q.Groups[1].Value, 16)).ToString());
+					contentType = type.Groups[1].Value;
+					html = bytes;
 				}
-				return latin1.GetBytes(body);
 			}
-			return data;
+			return html ?? data;
+		}
+
+		/// <summary>A frame's page from the .mht this page came from, or Nothing.</summary>
+		internal PageDocument RelatedPage(string source, string target)
+		{
+			byte[] part;
+			if (parts == null || !(parts.TryGetValue(source, out part) || parts.TryGetValue(target, out part))) return null;
+			return FromBytes(part, "", target, parts);
 		}
 
 		public string Html { get { return source; } }
@@ -216,7 +239,7 @@ namespace CodeLib.Html
 				if (source.Length == 0) return null;
 				Uri baseUri;
 				string target = Uri.TryCreate(owner.url, UriKind.Absolute, out baseUri) ? new Uri(baseUri, source).AbsoluteUri : source;
-				return new PageWindow(PageDocument.Load(target));
+				return new PageWindow(owner.RelatedPage(source, target) ?? PageDocument.Load(target));
 			}
 		}
 	}
