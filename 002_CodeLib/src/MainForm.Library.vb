@@ -411,8 +411,12 @@ Partial Public Class MainForm
         command.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Repaints the tree after the item's page was deleted; the item is not shown again, so the
+    ''' page fetched anew stays in the browser.
+    ''' </summary>
     Private Sub RefreshCodeTree(ByVal sender As Object, ByVal e As System.EventArgs)
-        ToggleExpandCollapseView()
+        tvCodeItems.Refresh()
     End Sub
 
     ''' <summary>
@@ -628,7 +632,7 @@ Partial Public Class MainForm
             ' A new page: "about:blank|title|charset".
             Dim parts() As String = source.Split("|"c)
             htmlFile = Path.ChangeExtension(_filePath, ".htm")
-            File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>")
+            File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>", Encoding.GetEncoding(parts(2)))
             source = "about:blank"
         Else
             htmlFile = PrepareDocumentForSave()
