@@ -413,8 +413,12 @@ Partial Public Class MainForm
         command.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Repaints the tree after the item's page was deleted; the item is not shown again, so the
+    ''' page fetched anew stays in the browser.
+    ''' </summary>
     Private Sub RefreshCodeTree(ByVal sender As Object, ByVal e As System.EventArgs)
-        ToggleExpandCollapseView()
+        tvCodeItems.Refresh()
     End Sub
 
     ''' <summary>
@@ -630,7 +634,7 @@ Partial Public Class MainForm
             ' A new page: "about:blank|title|charset".
             Dim parts() As String = source.Split("|"c)
             htmlFile = Path.ChangeExtension(_filePath, ".htm")
-            File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>")
+            File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>", Encoding.GetEncoding(parts(2)))
             source = "about:blank"
         Else
             htmlFile = PrepareDocumentForSave()
@@ -689,7 +693,8 @@ Partial Public Class MainForm
                 If Not links.Contains(url) AndAlso Not url.StartsWith("javascript:") AndAlso Not url.StartsWith("data:") Then links.Add(url)
             Next
             For Each url As String In links
-                Dim localPath As String = LocalizeResource(url, html, document.url)
+                ' A saved frame is already a local file; it goes into the .mht as it is.
+                Dim localPath As String = If(Path.IsPathRooted(url) AndAlso File.Exists(url), url, LocalizeResource(url, html, document.url))
                 If Not localPath Is Nothing AndAlso File.Exists(localPath) AndAlso Not _attachments.Contains(localPath) Then _attachments.Add(localPath)
             Next
         End If
