@@ -96,6 +96,8 @@ Partial Public Class MainForm
         If selectIt Then
             _currentItem = doc
             LibraryConfig.ConnectionPrefix = title
+            ' Set here too: the tree raises AfterSelect only once it has a window.
+            _currentNode = root
             tvCodeItems.SelectedNode = root
             root.Expand()
         End If

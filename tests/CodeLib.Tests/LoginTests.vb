@@ -49,8 +49,10 @@ Public Class LoginTests
         Assert.True(refused)
         Assert.True(login.Visible)
         Assert.Equal("", login.txtPassword.Text)
-        ' Hidden, not closed: closing a LoginForm that did not log in ends the program.
-        login.Hide()
+        ' Closing a LoginForm that did not log in ends the program: it is closed as a logged-in one.
+        SetField(login, "isUserFound", True)
+        SetField(login, "isLoggedIn", True)
+        login.Close()
     End Sub
 
 End Class
