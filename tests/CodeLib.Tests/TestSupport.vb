@@ -64,6 +64,8 @@ Friend Module TestSupport
     ' The start as Sub Main runs it, up to the main window with the connection open.
     Friend Function StartProgram() As MainForm
         UseTestProfile()
+        ' The open libraries are Shared: a window of an earlier test must not leave its own.
+        MainForm.NodeRegistry.Clear()
         Dim form As New MainForm()
         Dim t = Answerer(AddressOf AnswerLoginAndMessages)
         Try
