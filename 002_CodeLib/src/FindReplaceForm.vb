@@ -78,7 +78,7 @@ Public Class FindReplaceForm
         Me.chkMatchWord.Visible = True
     End Sub
 
-    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
         If Me.txtFind.Text = "" Then
             MessageBox.Show("You must type in the text you want to find.", "Find?", _
                 MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -101,7 +101,7 @@ Public Class FindReplaceForm
         Me.btnReplaceAll.Enabled = True
     End Sub
 
-    Private Sub btnReplace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnReplace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReplace.Click
         If Me.txtFind.Text = "" Then
             MessageBox.Show("You must type in the text you want to find.", "Find?", _
                 MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -123,7 +123,7 @@ Public Class FindReplaceForm
         Me.btnReplaceAll.Enabled = True
     End Sub
 
-    Private Sub btnReplaceAll_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnReplaceAll_Click(sender As System.Object, e As System.EventArgs) Handles btnReplaceAll.Click
         If Me.txtFind.Text = "" Then
             MessageBox.Show("You must type in the text you want to find.", "Find?", _
                 MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -144,7 +144,7 @@ Public Class FindReplaceForm
         Me.btnReplaceAll.Enabled = True
     End Sub
 
-    Private Sub AscertainState(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AscertainState(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFind.TextChanged
         If Me.txtFind.Text = "" Then
             Me.btnFind.Enabled = False
             Me.btnReplace.Enabled = False
@@ -156,7 +156,7 @@ Public Class FindReplaceForm
         End If
     End Sub
 
-    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         ' Owner must be set when the form is shown, or this line throws.
         Me.Owner.Focus()
         Me.Close()

@@ -167,11 +167,15 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Select All", AddressOf SelectAllNotes))
         ' The code editor's popup keeps the notes popup's layout (ApplyLanguage and
-        ' UpdateMenuState2 address it by index); the program has no handlers for these commands.
+        ' UpdateMenuState2 address it by index); the editor's own commands serve it.
+        Dim codeEdit As ICSharpCode.TextEditor.TextAreaClipboardHandler = tacCode.ActiveTextAreaControl.TextArea.ClipboardHandler
+        Dim codeUndo As EventHandler = Sub(s As Object, ev As EventArgs) tacCode.Undo()
+        Dim codeRedo As EventHandler = Sub(s As Object, ev As EventArgs) tacCode.Redo()
         _codeContextMenu = NewPopup( _
-            NewCommand("Undo", Nothing), NewCommand("Redo", Nothing), NewCommand("-", Nothing), _
-            NewCommand("Cut", Nothing), NewCommand("Copy", Nothing), NewCommand("Paste", Nothing), _
-            NewCommand("Delete", Nothing), NewCommand("-", Nothing), NewCommand("Select All", Nothing))
+            NewCommand("Undo", codeUndo), NewCommand("Redo", codeRedo), NewCommand("-", Nothing), _
+            NewCommand("Cut", AddressOf codeEdit.Cut), NewCommand("Copy", AddressOf codeEdit.Copy), _
+            NewCommand("Paste", AddressOf codeEdit.Paste), NewCommand("Delete", AddressOf codeEdit.Delete), _
+            NewCommand("-", Nothing), NewCommand("Select All", AddressOf codeEdit.SelectAll))
         _dependencyMenu2 = NewPopup( _
             NewCommand("Add...", AddressOf AddDependencies), _
             NewCommand("Delete", AddressOf OnDeleteDependencyClick))
@@ -236,10 +240,17 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveCodeToDatabase, "tbbSaveCode", "Save", "Save"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewComboItem(tcbCodeType, "Syntax"))
-        ' Items 3 to 10 hold the places of undo, redo, cut, copy and delete, which have no
-        ' handler in the program.
-        For i As Integer = 3 To 10
-            EditToolBar.Items.Add(NewItem(ToolBarItemStyle.Separator, Nothing, "", ""))
+        ' Items 4 to 10: undo, redo, cut, copy, paste and delete, served by the editor's own commands.
+        For Each item As ToolBarItem In New ToolBarItem() { _
+            NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
+            NewItem(ToolBarItemStyle.PushButton, codeUndo, "tbbCodeUndo", "Undo", "Undo"), _
+            NewItem(ToolBarItemStyle.PushButton, codeRedo, "tbbCodeRedo", "Redo", "Redo"), _
+            NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Cut, "tbbCodeCut", "Cut", "Cut"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Copy, "tbbCodeCopy", "Copy", "Copy"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Paste, "tbbCodePaste", "Paste", "Paste"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Delete, "tbbCodeDelete", "Delete", "Delete")}
+            EditToolBar.Items.Add(item)
         Next
         _editReBar.Bands.Add(EditToolBar)
         _editReBar.Dock = DockStyle.Top

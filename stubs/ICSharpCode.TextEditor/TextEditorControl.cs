@@ -93,6 +93,7 @@ namespace ICSharpCode.TextEditor
         }
 
         public SelectionManager SelectionManager { get; internal set; }
+        public TextAreaClipboardHandler ClipboardHandler => new TextAreaClipboardHandler(this);
 
         // Ctrl+Z / Ctrl+Y go to the document's undo stack, not the TextBox's one-step undo.
         protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
@@ -136,5 +137,17 @@ namespace ICSharpCode.TextEditor
         public event EventHandler CaretModeChanged;
 
         internal void OnPositionChanged() => PositionChanged?.Invoke(this, EventArgs.Empty);
+    }
+
+    // The editor's edit commands, shaped as event handlers so a menu or toolbar can call them.
+    public class TextAreaClipboardHandler
+    {
+        readonly TextArea box;
+        internal TextAreaClipboardHandler(TextArea box) { this.box = box; }
+        public void Cut(object sender, EventArgs e) => box.Cut();
+        public void Copy(object sender, EventArgs e) => box.Copy();
+        public void Paste(object sender, EventArgs e) => box.Paste();
+        public void Delete(object sender, EventArgs e) => box.SelectionManager.RemoveSelectedText();
+        public void SelectAll(object sender, EventArgs e) => box.SelectAll();
     }
 }
