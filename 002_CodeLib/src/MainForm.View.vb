@@ -169,13 +169,18 @@ Partial Public Class MainForm
         ' The code editor's popup keeps the notes popup's layout (ApplyLanguage and
         ' UpdateMenuState2 address it by index); the editor's own commands serve it.
         Dim codeEdit As ICSharpCode.TextEditor.TextAreaClipboardHandler = tacCode.ActiveTextAreaControl.TextArea.ClipboardHandler
-        Dim codeUndo As EventHandler = Sub(s As Object, ev As EventArgs) tacCode.Undo()
-        Dim codeRedo As EventHandler = Sub(s As Object, ev As EventArgs) tacCode.Redo()
+        ' Each command is followed by UpdateMenuState2, so the buttons follow its result.
+        Dim codeCommand As Func(Of EventHandler, EventHandler) = Function(act As EventHandler) Sub(s As Object, ev As EventArgs)
+                                                                                                   act(s, ev)
+                                                                                                   UpdateMenuState2()
+                                                                                               End Sub
+        Dim codeUndo As EventHandler = codeCommand(Sub(s As Object, ev As EventArgs) tacCode.Undo())
+        Dim codeRedo As EventHandler = codeCommand(Sub(s As Object, ev As EventArgs) tacCode.Redo())
         _codeContextMenu = NewPopup( _
             NewCommand("Undo", codeUndo), NewCommand("Redo", codeRedo), NewCommand("-", Nothing), _
-            NewCommand("Cut", AddressOf codeEdit.Cut), NewCommand("Copy", AddressOf codeEdit.Copy), _
-            NewCommand("Paste", AddressOf codeEdit.Paste), NewCommand("Delete", AddressOf codeEdit.Delete), _
-            NewCommand("-", Nothing), NewCommand("Select All", AddressOf codeEdit.SelectAll))
+            NewCommand("Cut", codeCommand(AddressOf codeEdit.Cut)), NewCommand("Copy", codeCommand(AddressOf codeEdit.Copy)), _
+            NewCommand("Paste", codeCommand(AddressOf codeEdit.Paste)), NewCommand("Delete", codeCommand(AddressOf codeEdit.Delete)), _
+            NewCommand("-", Nothing), NewCommand("Select All", codeCommand(AddressOf codeEdit.SelectAll)))
         _dependencyMenu2 = NewPopup( _
             NewCommand("Add...", AddressOf AddDependencies), _
             NewCommand("Delete", AddressOf OnDeleteDependencyClick))
@@ -246,10 +251,10 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, codeUndo, "tbbCodeUndo", "Undo", "Undo"), _
             NewItem(ToolBarItemStyle.PushButton, codeRedo, "tbbCodeRedo", "Redo", "Redo"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Cut, "tbbCodeCut", "Cut", "Cut"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Copy, "tbbCodeCopy", "Copy", "Copy"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Paste, "tbbCodePaste", "Paste", "Paste"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf codeEdit.Delete, "tbbCodeDelete", "Delete", "Delete")}
+            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Cut), "tbbCodeCut", "Cut", "Cut"), _
+            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Copy), "tbbCodeCopy", "Copy", "Copy"), _
+            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Paste), "tbbCodePaste", "Paste", "Paste"), _
+            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Delete), "tbbCodeDelete", "Delete", "Delete")}
             EditToolBar.Items.Add(item)
         Next
         _editReBar.Bands.Add(EditToolBar)

@@ -169,6 +169,20 @@ Public Class NotesTextBox
 
 #End Region
 
+#Region " Find "
+
+    ''' <summary>
+    ''' Selects the match, as RichTextBox.Find does on Windows (Mono's finds without selecting), so
+    ''' FindReplaceForm can replace it through SelectedText.
+    ''' </summary>
+    Public Shadows Function Find(ByVal str As String, ByVal start As Integer, ByVal options As RichTextBoxFinds) As Integer
+        Dim index As Integer = MyBase.Find(str, start, options)
+        If index >= 0 Then [Select](index, str.Length)
+        Return index
+    End Function
+
+#End Region
+
 #Region " Clipboard and drops "
 
     Public Sub CutSelection()

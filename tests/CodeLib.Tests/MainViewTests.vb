@@ -19,6 +19,10 @@ Public Class MainViewTests
 
     ' Clicks the toolbar item whose Tag is tag, as the user would.
     Private Sub ClickToolBarItem(ByVal tag As String)
+        ClickToolBarItem(form, tag)
+    End Sub
+
+    Friend Shared Sub ClickToolBarItem(ByVal form As MainForm, ByVal tag As String)
         For Each bar As UtilityLibrary.CommandBars.ToolBarEx In ControlsOf(form).OfType(Of UtilityLibrary.CommandBars.ToolBarEx)()
             For i As Integer = 0 To bar.Items.Count - 1
                 If CStr(bar.Items(i).Tag) = tag Then
