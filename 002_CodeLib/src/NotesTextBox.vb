@@ -91,6 +91,24 @@ Public Class NotesTextBox
 #Region " Formatting "
 
     ''' <summary>
+    ''' Nothing where the selection's font can't be told: mixed fonts, or where Mono's
+    ''' RichTextBox throws reading it (seen after an undo), so the toolbar update does not end the
+    ''' program.
+    ''' </summary>
+    Public Shadows Property SelectionFont() As Font
+        Get
+            Try
+                Return MyBase.SelectionFont
+            Catch ex As NullReferenceException
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+        End Set
+    End Property
+
+    ''' <summary>
     ''' Gives the selection (or, with none, the text typed next) the font family name; sizes and
     ''' styles stay.
     ''' </summary>
