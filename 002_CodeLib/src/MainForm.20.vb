@@ -349,6 +349,8 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
             ' This puts the caret at the start with nothing selected.
             rtbNotes.Select(0, 0)
             rtbNotes.Refresh()
+            ' Loading resets Modified; the imported notes are unsaved.
+            rtbNotes.Modified = True
 
             file.Close()
 
