@@ -91,6 +91,24 @@ Public Class NotesTextBox
 #Region " Formatting "
 
     ''' <summary>
+    ''' Nothing where the selection's font can't be told: mixed fonts, or where Mono's
+    ''' RichTextBox throws reading it (seen after an undo), so the toolbar update does not end the
+    ''' program.
+    ''' </summary>
+    Public Shadows Property SelectionFont() As Font
+        Get
+            Try
+                Return MyBase.SelectionFont
+            Catch ex As NullReferenceException
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+        End Set
+    End Property
+
+    ''' <summary>
     ''' Gives the selection (or, with none, the text typed next) the font family name; sizes and
     ''' styles stay.
     ''' </summary>
@@ -166,6 +184,20 @@ Public Class NotesTextBox
             _busy = False
         End Try
     End Sub
+
+#End Region
+
+#Region " Find "
+
+    ''' <summary>
+    ''' Selects the match, as RichTextBox.Find does on Windows (Mono's finds without selecting), so
+    ''' FindReplaceForm can replace it through SelectedText.
+    ''' </summary>
+    Public Shadows Function Find(ByVal str As String, ByVal start As Integer, ByVal options As RichTextBoxFinds) As Integer
+        Dim index As Integer = MyBase.Find(str, start, options)
+        If index >= 0 Then [Select](index, str.Length)
+        Return index
+    End Function
 
 #End Region
 

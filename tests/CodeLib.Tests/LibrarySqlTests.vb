@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 ' item under the chosen parent, in a library made by NewTableForm, on the SQL Server stand-in.
 Public Class LibrarySqlTests
 
-    Private Shared Sub Execute(ByVal sql As String)
+    Friend Shared Sub Execute(ByVal sql As String)
         Using command As New SqlCommand(sql, LibraryConfig.Connection)
             command.ExecuteNonQuery()
         End Using
