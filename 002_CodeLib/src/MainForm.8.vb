@@ -100,9 +100,10 @@ Partial Public Class MainForm
             'get the binary pointer back
             myPtr = CType(oPointer.Value, Byte())
 
-            ' Doubling "]" keeps the prefix inside the bracketed table name. A delete length
-            ' of 0 makes each UPDATETEXT insert at @Offset without replacing stored bytes.
-            sStatement = "UPDATETEXT [Files" & Replace(LibraryConfig.ConnectionPrefix, "]", "]]") & "].[File] @Pointer @Offset 0 @Bytes"
+            ' Doubling "]" keeps the prefix inside the bracketed table name. A NULL delete
+            ' length replaces everything from @Offset on, so the first chunk overwrites the
+            ' 0x0 placeholder and later chunks append.
+            sStatement = "UPDATETEXT [Files" & Replace(LibraryConfig.ConnectionPrefix, "]", "]]") & "].[File] @Pointer @Offset NULL @Bytes"
 
             'create the command
             LibraryConfig.Command = New SqlCommand(sStatement, oConn)
