@@ -83,7 +83,7 @@ Partial Public Class MainForm
                         entryFile = Path.GetFileName(tarEntry.Name)
                         entryFolder = entryFolder.Replace("/", "\")
                         If Not entryFolder.EndsWith("\") And entryFolder <> "" Then
-                            entryFolder &= Path.DirectorySeparatorChar
+                            entryFolder &= "\"
                         End If
                         ' Directory entries have an empty file name and are not listed.
                         If entryFile <> "" Then
@@ -128,7 +128,7 @@ Partial Public Class MainForm
                         zipFile = Path.GetFileName(zipEntry.Name)
                         zipFolder = zipFolder.Replace("/", "\")
                         If Not zipFolder.EndsWith("\") And zipFolder <> "" Then
-                            zipFolder = zipFolder & Path.DirectorySeparatorChar
+                            zipFolder = zipFolder & "\"
                         End If
                         If zipFile <> "" Then
                             Me.AddProgressRow(zipFile, zipEntry.Size, zipEntry.CompressedSize, zipEntry.DateTime.ToString(), zipFolder)
