@@ -512,10 +512,24 @@ Partial Public Class MainForm
 
 #Region " Pictures and files "
 
+    ''' <summary>
+    ''' Shows the selected picture large in a ViewerForm, which pages through PictureList.
+    ''' </summary>
     Private Sub ShowSelectedPicture(ByVal fitViewPort As Boolean)
         If PictureList.SelectedItems.Count = 0 Then Return
+        Dim viewer As New ViewerForm(Path.GetExtension(PictureList.SelectedItems(0).Text).ToLower())
+        viewer.lvPic = PictureList
+        viewer.ShowDialog()
+        viewer.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the clicked picture in the picture pane in the chosen size mode.
+    ''' </summary>
+    Private Sub PreviewSelectedPicture(ByVal sender As Object, ByVal e As EventArgs)
+        If PictureList.SelectedItems.Count = 0 Then Return
         LoadPicture(CInt(PictureList.SelectedItems(0).Tag))
-        ApplySizeMode(PictureBox1, fitViewPort)
+        ApplySizeMode(PictureBox1, False)
     End Sub
 
     ''' <summary>

@@ -411,7 +411,7 @@ Partial Public Class MainForm
         AddHandler PictureList.MouseUp, AddressOf ShowListContextMenu
         AddHandler PictureList.KeyUp, AddressOf HandleListDelete
         AddHandler PictureList.KeyDown, AddressOf ListEnterKeyDown
-        AddHandler PictureList.Click, AddressOf RefreshPictureList
+        AddHandler PictureList.Click, AddressOf PreviewSelectedPicture
         AddHandler PictureList.DragEnter, AddressOf HandleDragEnter2
         AddHandler PictureList.DragDrop, AddressOf OnFileDragDrop
 
