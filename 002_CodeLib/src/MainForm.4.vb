@@ -175,7 +175,7 @@ Partial Public Class MainForm
             If count > lastCount Then Exit For
             ' Only entries with a ":" after the first character, such as "C:\x.vb", are
             ' treated as disk paths and checked.
-            If lvFile.Items(count).Text.IndexOf(":"c) > 0 Then
+            If lvFile.Items(count).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                 fileInfo = New IO.FileInfo(lvFile.Items(count).Text)
                 If Not fileInfo.Exists Then
                     dirInfo = New IO.DirectoryInfo(lvFile.Items(count).Text)
@@ -253,7 +253,7 @@ Partial Public Class MainForm
                     For count = 0 To fileCount - 1
                         ' Index 0 is always used, since removing the first selected item moves
                         ' the next one into that slot.
-                        If lvFile.SelectedItems(0).Text.IndexOf(":"c) > 0 Then
+                        If lvFile.SelectedItems(0).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                             If Directory.Exists(lvFile.SelectedItems(0).Text) Then
                                 Dim prompt20 As String = "Are you sure you want to delete "
                                 dResult = MessageBox.Show(prompt20 & lvFile.SelectedItems(0).Text & " directory on actual media?", "(DIRECTORY) Confirm directory delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
@@ -343,7 +343,7 @@ Partial Public Class MainForm
                     ' The disk move happens before the database update; if the move throws,
                     ' the Catch shows the message and neither the record nor the list text
                     ' changes.
-                    If lvFile.SelectedItems(0).Text.IndexOf(":"c) > 0 Then
+                    If lvFile.SelectedItems(0).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                         If Directory.Exists(lvFile.SelectedItems(0).Text) Then
                             Directory.Move(lvFile.SelectedItems(0).Text, scriptProperties.txtName.Text.Trim)
                         Else

@@ -192,7 +192,7 @@ Partial Public Class MainForm
 
             ' Text with a colon after its first character is treated as a full path on disk
             ' and copied; any other text is a stored name whose Tag holds the record ID.
-            If lvList.SelectedItems(i).Text.IndexOf(":"c) > 0 Then
+            If lvList.SelectedItems(i).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                 oFile = New FileInfo(lvList.SelectedItems(i).Text)
                 If Not oFile.Exists Then
                     fileDfm = MessageBox.Show(lvList.SelectedItems(i).Text & " is missing." & vbCrLf & " Do you want to remove it from the file list?", "Question!", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -221,7 +221,7 @@ Partial Public Class MainForm
 
             If fileDfm = DialogResult.Yes Then
                 Cursor.Current = Cursors.WaitCursor
-                If lvList.SelectedItems(i).Text.IndexOf(":"c) > 0 Then
+                If lvList.SelectedItems(i).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                     Try
                         ' sFileName is set only where the target was checked, and fileDfm can
                         ' only be Yes here after that, so overwriting was already allowed or

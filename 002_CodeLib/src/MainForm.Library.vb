@@ -560,7 +560,7 @@ Partial Public Class MainForm
     Private Sub lvFile_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
         If lvFile.SelectedItems.Count = 0 Then Return
         _pendingItem = lvFile.SelectedItems(0)
-        If _pendingItem.Text.IndexOf(":"c) > 0 Then
+        If _pendingItem.Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
             Try
                 Process.Start(_pendingItem.Text)
             Catch ex As Exception
