@@ -11,7 +11,7 @@ Public Class LibrarySqlTests
     End Sub
 
     ' Opens CodeLib as MainForm.LoadCodeTables does: through master with CREATE DATABASE when it is missing.
-    Private Shared Sub OpenCodeLib()
+    Friend Shared Sub OpenCodeLib()
         Dim login As String = "data source=" & Environment.GetEnvironmentVariable("CODELIB_TEST_SERVER") & ";user id=" & Environment.GetEnvironmentVariable("CODELIB_TEST_USER") & ";password=" & Environment.GetEnvironmentVariable("CODELIB_TEST_PASSWORD") & ";"
         Try
             LibraryConfig.Connection = New SqlConnection("initial catalog=CodeLib;" & login)
@@ -32,7 +32,7 @@ Public Class LibrarySqlTests
     End Sub
 
     ' NewTableForm.btnOK_Click is not wired to the button (first commit), so it is called by name.
-    Private Shared Sub CreateLibrary(ByVal name As String)
+    Friend Shared Sub CreateLibrary(ByVal name As String)
         Using form As New NewTableForm
             form.TextBox1.Text = name
             GetType(NewTableForm).GetMethod("btnOK_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, New Object() {form, EventArgs.Empty})

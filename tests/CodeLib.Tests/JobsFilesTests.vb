@@ -1,0 +1,273 @@
+Imports System.Data.SqlClient
+Imports System.Net
+Imports ICSharpCode.SharpZipLib.Zip
+
+' Issue 13: the Files tab (attached files, links and URLs), archive contents and pictures, run
+' through MainForm's own handlers on a library made by NewTableForm on the SQL Server stand-in.
+' Dialogs the handlers open are answered by a timer, as a user would answer them.
+Public Class JobsFilesTests
+    Implements IDisposable
+
+    Private ReadOnly form As New MainForm()
+    Private ReadOnly prefix As String
+    Private ReadOnly codeId As Integer
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "j13t" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        GetType(MainForm).GetMethod("InitializeMainView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
+        Dim handle As IntPtr = form.Handle
+        LibrarySqlTests.OpenCodeLib()
+        LibrarySqlTests.CreateLibrary("F" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        prefix = LibraryConfig.ConnectionPrefix
+        LibraryConfig.IsEnabled = True
+        Using command As New SqlCommand("INSERT INTO [Items" & prefix & "] (Description, Code, bChild, iSort, ParentID, Notes, NotesText, Syntax) VALUES ('Item', '', 1, 1, 0, '', '', 0);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)
+            codeId = CInt(command.ExecuteScalar())
+        End Using
+        SetField("_currentNode", New TreeNode("Item") With {.Tag = codeId})
+        Directory.CreateDirectory(folder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.OfType(Of WaitForm)().ToList()
+            f.Close()
+        Next
+        form.Dispose()
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Function CallForm(ByVal name As String, ByVal ParamArray args() As Object) As Object
+        ' ExtractArchive has two overloads (zip/tar and RAR); the argument types pick one.
+        Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
+        Return GetType(MainForm).GetMethod(name, flags, Nothing, Type.GetTypeArray(args), Nothing).Invoke(form, args)
+    End Function
+
+    Private Sub SetField(ByVal name As String, ByVal value As Object)
+        GetType(MainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, value)
+    End Sub
+
+    Private Function Scalar(ByVal sql As String) As Object
+        Using command As New SqlCommand(sql, LibraryConfig.Connection)
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+    ' Answers every message box or dialog that opens while the handler runs; seen gets each
+    ' dialog before it is closed (a ViewerForm is closed without an answer).
+    Private Shared Function AnswerDialogs(ByVal answer As DialogResult, Optional ByVal seen As Action(Of Form) = Nothing) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                   If Not f.Modal Then Continue For
+                                   If seen IsNot Nothing Then seen(f)
+                                   If TypeOf f Is ViewerForm Then f.Close() Else f.DialogResult = answer
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    Private Function WriteFile(ByVal name As String, ByVal data() As Byte) As String
+        Dim file As String = Path.Combine(folder, name)
+        IO.File.WriteAllBytes(file, data)
+        Return file
+    End Function
+
+    Private Function StoreFile(ByVal name As String, ByVal data() As Byte) As ListViewItem
+        Using command As New SqlCommand("INSERT INTO [Files" & prefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (@CodeID, @Description, @FILE, GETDATE(), @Size);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)
+            command.Parameters.AddWithValue("@CodeID", codeId)
+            command.Parameters.AddWithValue("@Description", name)
+            command.Parameters.Add("@FILE", SqlDbType.Image).Value = data
+            command.Parameters.AddWithValue("@Size", data.Length)
+            Dim item As ListViewItem = form.lvFile.Items.Add(name)
+            item.Tag = CInt(command.ExecuteScalar())
+            item.SubItems.AddRange(New String() {"", "", data.Length.ToString()})
+            item.Selected = True
+            Return item
+        End Using
+    End Function
+
+    Private Shared Function ZipOf(ByVal ParamArray entries() As String) As Byte()
+        Dim buffer As New MemoryStream()
+        Using zip As New ZipOutputStream(buffer)
+            For Each name As String In entries
+                zip.PutNextEntry(New ZipEntry(name))
+                Dim data() As Byte = Text.Encoding.ASCII.GetBytes("text of " & name)
+                zip.Write(data, 0, data.Length)
+            Next
+        End Using
+        Return buffer.ToArray()
+    End Function
+
+    ' Job: drop a URL on the file list; the file is fetched over HTTP and stored in the item.
+    <Fact>
+    Public Sub DroppedUrlIsDownloadedIntoTheItem()
+        Dim body() As Byte = Text.Encoding.ASCII.GetBytes("Sub Downloaded()" & vbCrLf & "End Sub")
+        Dim listener As New HttpListener()
+        Dim port As Integer = 18100 + New Random().Next(800)
+        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        listener.Start()
+        listener.BeginGetContext(Sub(ar)
+                                     Dim context As HttpListenerContext = listener.EndGetContext(ar)
+                                     context.Response.OutputStream.Write(body, 0, body.Length)
+                                     context.Response.Close()
+                                 End Sub, Nothing)
+        Try
+            Dim data As New DataObject("System.String", "http://127.0.0.1:" & port & "/lib/Module.VB")
+            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link))
+        Finally
+            listener.Close()
+        End Try
+
+        Assert.Equal("module.vb", form.lvFile.Items(0).Text)
+        Assert.Equal(body.Length, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'module.vb' AND CodeID = " & codeId)))
+    End Sub
+
+    ' Job: drop files; a second file of a name already attached asks before replacing, and No
+    ' keeps the stored one. The stored body is as long as the file (no placeholder byte left).
+    <Fact>
+    Public Sub DroppedFileOfAnAttachedNameIsReplacedOnlyWhenConfirmed()
+        Dim file As String = WriteFile("notes.txt", Text.Encoding.ASCII.GetBytes("first"))
+        Dim drop As New DataObject(DataFormats.FileDrop, New String() {file})
+        CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        IO.File.WriteAllBytes(file, Text.Encoding.ASCII.GetBytes("second, longer"))
+        Dim asked As New List(Of String)
+        Using AnswerDialogs(DialogResult.No, Sub(f) asked.Add(f.GetType().Name))
+            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        End Using
+
+        Assert.Equal(New String() {"FileDescriptionDialog"}, asked.ToArray())
+        Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
+        Assert.Equal(5, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
+    End Sub
+
+    ' Job: link a folder (path only); linking it again is refused with a message.
+    <Fact>
+    Public Sub LinkedFolderIsStoredAsItsPathOnce()
+        Assert.True(CBool(CallForm("SaveFile", folder, True)))
+        Using AnswerDialogs(DialogResult.OK)
+            Assert.False(CBool(CallForm("SaveFile", folder, True)))
+        End Using
+
+        Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE Description = '" & folder & "' AND [FILE] IS NULL AND [Size] = 0")))
+    End Sub
+
+    ' Job: remove entries whose path is gone (a linked path is told by its separator here).
+    <Fact>
+    Public Sub ReloadRemovesLinkedFilesThatAreGone()
+        Dim kept As String = WriteFile("kept.vb", New Byte() {1})
+        Dim gone As String = WriteFile("gone.vb", New Byte() {2})
+        CallForm("SaveFile", kept, True)
+        CallForm("SaveFile", gone, True)
+        IO.File.Delete(gone)
+        Using AnswerDialogs(DialogResult.Yes)
+            CallForm("RemoveMissingFiles", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal(New String() {kept}, form.lvFile.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE Description = '" & gone & "'")))
+    End Sub
+
+    ' Job: delete records from the popup, and the linked file on disk when the user says so.
+    <Fact>
+    Public Sub DeleteRemovesTheRecordAndTheLinkedFileWhenAsked()
+        Dim linked As String = WriteFile("linked.cs", New Byte() {1, 2})
+        CallForm("SaveFile", linked, True)
+        form.lvFile.Items(0).Selected = True
+        Using AnswerDialogs(DialogResult.Yes)
+            CallForm("DeleteFromMenu", form, EventArgs.Empty)
+        End Using
+
+        Assert.False(IO.File.Exists(linked))
+        Assert.Equal(0, form.lvFile.Items.Count)
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE CodeID = " & codeId)))
+    End Sub
+
+    ' Job: view a stored file that is neither picture nor text: the viewer shows its bytes.
+    <Fact>
+    Public Sub ViewingAStoredBinaryFileShowsItsBytes()
+        Dim data() As Byte = {0, 1, 2, 250, 255}
+        StoreFile("data.bin", data)
+        Dim shown() As Byte = Nothing
+        Using AnswerDialogs(DialogResult.OK, Sub(f) If TypeOf f Is ViewerForm Then shown = CType(f, ViewerForm).bvViewer.GetBytes())
+            CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        End Using
+
+        Assert.Equal(data, shown)
+    End Sub
+
+    ' Job: delete an entry from a stored .zip; the archive is written back without it.
+    <Fact>
+    Public Sub DeletingAZipEntryRewritesTheStoredArchive()
+        Dim item As ListViewItem = StoreFile("code.zip", ZipOf("readme.txt", "src/a.vb"))
+        CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        form.FileList.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "a.vb").Selected = True
+        Using AnswerDialogs(DialogResult.Yes)
+            CallForm("OnDeleteClick", form, EventArgs.Empty)
+        End Using
+
+        Dim stored() As Byte = CType(Scalar("SELECT [FILE] FROM [Files" & prefix & "] WHERE ID = " & CInt(item.Tag)), Byte())
+        Using zip As New ZipFile(New MemoryStream(stored))
+            Assert.Equal(New String() {"readme.txt"}, zip.Cast(Of ZipEntry)().Select(Function(e) e.Name).ToArray())
+        End Using
+        Assert.Equal(New String() {"readme.txt"}, form.FileList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+    End Sub
+
+    ' Job: extract a listed archive entry to a folder, keeping its folder inside the archive.
+    <Fact>
+    Public Sub ExtractingAListedZipEntryKeepsItsFolder()
+        StoreFile("code.zip", ZipOf("src/deep/b.vb"))
+        CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        Dim entry As ListViewItem = form.FileList.Items(0)
+        ' ExtractSelected joins the listed folder and name the same way before extracting.
+        Dim written As String = CStr(CallForm("ExtractArchive", entry.SubItems(5).Text & entry.Text, folder, False, True, "Zip"))
+
+        Assert.Equal("text of src/deep/b.vb", IO.File.ReadAllText(Path.Combine(folder, "src", "deep", "b.vb")))
+        Assert.Equal(Path.Combine(folder, "src", "deep", "b.vb"), written)
+    End Sub
+
+    ' Job: add picture files; Delete removes the selected picture after confirmation.
+    <Fact>
+    Public Sub DeletedPictureLeavesTheItem()
+        Using picture As New Bitmap(4, 3)
+            picture.Save(Path.Combine(folder, "a.png"), Imaging.ImageFormat.Png)
+            picture.Save(Path.Combine(folder, "b.png"), Imaging.ImageFormat.Png)
+        End Using
+        form.ImportPicture(Path.Combine(folder, "a.png"))
+        form.ImportPicture(Path.Combine(folder, "b.png"))
+        form.LoadPictures(0)
+        Assert.Equal(New String() {"b.png", "a.png"}, form.PictureList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Using AnswerDialogs(DialogResult.Yes)
+            CallForm("DeleteSelectedClick", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal(New String() {"a.png"}, form.PictureList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Pics" & prefix & "] WHERE CodeID = " & codeId)))
+    End Sub
+
+    ' Job: view a picture large: the viewer opens on the selected picture and pages the list.
+    <Fact>
+    Public Sub ViewLargeShowsTheSelectedPictureOfTheList()
+        Using picture As New Bitmap(6, 5)
+            picture.Save(Path.Combine(folder, "c.png"), Imaging.ImageFormat.Png)
+            picture.Save(Path.Combine(folder, "d.png"), Imaging.ImageFormat.Png)
+        End Using
+        form.ImportPicture(Path.Combine(folder, "c.png"))
+        form.ImportPicture(Path.Combine(folder, "d.png"))
+        form.LoadPictures(0)
+        form.PictureList.Items(0).Selected = False
+        form.PictureList.Items(1).Selected = True
+        Dim position As String = Nothing
+        Dim size As Size
+        Using AnswerDialogs(DialogResult.OK, Sub(f)
+                                                 position = CType(f, ViewerForm).PositionPanel.Text
+                                                 size = CType(f, ViewerForm).pbViewer.Image.Size
+                                             End Sub)
+            CallForm("RefreshPictureList", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal("2/2", position)
+        Assert.Equal(New Size(6, 5), size)
+    End Sub
+
+End Class
