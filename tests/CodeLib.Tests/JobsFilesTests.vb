@@ -15,7 +15,10 @@ Public Class JobsFilesTests
 
     Public Sub New()
         GetType(MainForm).GetMethod("InitializeMainView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
-        Dim handle As IntPtr = form.Handle
+        ' The lists keep their selection only once their windows exist.
+        For Each list As ListView In New ListView() {form.lvFile, form.FileList, form.PictureList}
+            Dim handle As IntPtr = list.Handle
+        Next
         LibrarySqlTests.OpenCodeLib()
         LibrarySqlTests.CreateLibrary("F" & Guid.NewGuid().ToString("N").Substring(0, 8))
         prefix = LibraryConfig.ConnectionPrefix
