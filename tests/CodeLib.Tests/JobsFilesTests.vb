@@ -273,4 +273,74 @@ Public Class JobsFilesTests
         Assert.Equal(New Size(6, 5), size)
     End Sub
 
+    ' Job: rename an entry from its properties dialog; a stored file keeps its body.
+    <Fact>
+    Public Sub RenamedEntryKeepsItsStoredBody()
+        Dim item As ListViewItem = StoreFile("old.txt", New Byte() {7, 8})
+        Using AnswerDialogs(DialogResult.OK, Sub(f) CType(f, FilePropertiesForm).txtName.Text = "new.txt")
+            CallForm("EditFileProperties", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal("new.txt", item.Text)
+        Assert.Equal(2, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'new.txt' AND ID = " & CInt(item.Tag))))
+    End Sub
+
+    ' Job: drop a bitmap (DIB) on the file list; it is stored as a JPEG named by the date.
+    <Fact>
+    Public Sub DroppedBitmapIsStoredAsAJpeg()
+        Dim dib As New MemoryStream()
+        Dim writer As New BinaryWriter(dib)
+        For Each value As Integer In New Integer() {40, 2, 2}
+            writer.Write(value)
+        Next
+        writer.Write(CShort(1))
+        writer.Write(CShort(24))
+        For i As Integer = 1 To 6
+            writer.Write(0)
+        Next
+        writer.Write(New Byte() {0, 0, 255, 0, 0, 255, 0, 0, 0, 255, 0, 0, 255, 0, 0, 0})
+        Dim data As New DataObject(DataFormats.Dib, dib)
+        CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+
+        Dim stored() As Byte = CType(Scalar("SELECT [FILE] FROM [Files" & prefix & "] WHERE Description = '" & Now.ToString("yyyyMMdd") & ".jpg'"), Byte())
+        Using picture As Image = Image.FromStream(New MemoryStream(stored))
+            Assert.Equal(New Size(2, 2), picture.Size)
+        End Using
+    End Sub
+
+    ' Job: rename a picture from its properties dialog.
+    <Fact>
+    Public Sub RenamedPictureIsSavedUnderTheNewName()
+        Using picture As New Bitmap(3, 3)
+            picture.Save(Path.Combine(folder, "e.png"), Imaging.ImageFormat.Png)
+        End Using
+        form.ImportPicture(Path.Combine(folder, "e.png"))
+        form.LoadPictures(0)
+        Using AnswerDialogs(DialogResult.OK, Sub(f) CType(f, FilePropertiesForm).txtName.Text = "renamed.png")
+            CallForm("EditPictureProperties", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal("renamed.png", form.PictureList.Items(0).Text)
+        Assert.Equal("renamed.png", CStr(Scalar("SELECT Description FROM [Pics" & prefix & "] WHERE CodeID = " & codeId)))
+    End Sub
+
+    ' Job: move through the pictures with the arrow keys; the pane shows the selected one.
+    <Fact>
+    Public Sub ArrowKeyShowsTheSelectedPictureInThePane()
+        Using picture As New Bitmap(8, 2)
+            picture.Save(Path.Combine(folder, "wide.png"), Imaging.ImageFormat.Png)
+        End Using
+        Using picture As New Bitmap(2, 8)
+            picture.Save(Path.Combine(folder, "tall.png"), Imaging.ImageFormat.Png)
+        End Using
+        form.ImportPicture(Path.Combine(folder, "wide.png"))
+        form.ImportPicture(Path.Combine(folder, "tall.png"))
+        form.LoadPictures(0)
+        form.PictureList.Items(0).Selected = False
+        form.PictureList.Items(1).Selected = True
+        CallForm("HandleListDelete", form.PictureList, New KeyEventArgs(Keys.Down))
+
+        Assert.Equal(New Size(8, 2), form.PictureBox1.Image.Size)
+    End Sub
+
 End Class
