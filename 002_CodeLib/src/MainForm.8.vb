@@ -100,8 +100,9 @@ Partial Public Class MainForm
             'get the binary pointer back
             myPtr = CType(oPointer.Value, Byte())
 
-            ' Doubling "]" keeps the prefix inside the bracketed table name. A delete length
-            ' of NULL makes each UPDATETEXT replace from @Offset on, so the 0x0 placeholder goes.
+            ' Doubling "]" keeps the prefix inside the bracketed table name. A NULL delete
+            ' length replaces everything from @Offset on, so the first chunk overwrites the
+            ' 0x0 placeholder and later chunks append.
             sStatement = "UPDATETEXT [Files" & Replace(LibraryConfig.ConnectionPrefix, "]", "]]") & "].[File] @Pointer @Offset NULL @Bytes"
 
             'create the command
@@ -191,7 +192,7 @@ Partial Public Class MainForm
 
             ' Text with a colon after its first character is treated as a full path on disk
             ' and copied; any other text is a stored name whose Tag holds the record ID.
-            If lvList.SelectedItems(i).Text.IndexOf(":"c) > 0 Then
+            If lvList.SelectedItems(i).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                 oFile = New FileInfo(lvList.SelectedItems(i).Text)
                 If Not oFile.Exists Then
                     fileDfm = MessageBox.Show(lvList.SelectedItems(i).Text & " is missing." & vbCrLf & " Do you want to remove it from the file list?", "Question!", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -220,7 +221,7 @@ Partial Public Class MainForm
 
             If fileDfm = DialogResult.Yes Then
                 Cursor.Current = Cursors.WaitCursor
-                If lvList.SelectedItems(i).Text.IndexOf(":"c) > 0 Then
+                If lvList.SelectedItems(i).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                     Try
                         ' sFileName is set only where the target was checked, and fileDfm can
                         ' only be Yes here after that, so overwriting was already allowed or

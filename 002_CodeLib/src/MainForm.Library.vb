@@ -520,10 +520,24 @@ Partial Public Class MainForm
 
 #Region " Pictures and files "
 
+    ''' <summary>
+    ''' Shows the selected picture large in a ViewerForm, which pages through PictureList.
+    ''' </summary>
     Private Sub ShowSelectedPicture(ByVal fitViewPort As Boolean)
         If PictureList.SelectedItems.Count = 0 Then Return
+        Dim viewer As New ViewerForm(Path.GetExtension(PictureList.SelectedItems(0).Text).ToLower())
+        viewer.lvPic = PictureList
+        viewer.ShowDialog()
+        viewer.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the clicked picture in the picture pane in the chosen size mode.
+    ''' </summary>
+    Private Sub PreviewSelectedPicture(ByVal sender As Object, ByVal e As EventArgs)
+        If PictureList.SelectedItems.Count = 0 Then Return
         LoadPicture(CInt(PictureList.SelectedItems(0).Tag))
-        ApplySizeMode(PictureBox1, fitViewPort)
+        ApplySizeMode(PictureBox1, False)
     End Sub
 
     ''' <summary>
@@ -554,7 +568,7 @@ Partial Public Class MainForm
     Private Sub lvFile_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
         If lvFile.SelectedItems.Count = 0 Then Return
         _pendingItem = lvFile.SelectedItems(0)
-        If _pendingItem.Text.IndexOf(":"c) > 0 Then
+        If _pendingItem.Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
             Try
                 Process.Start(_pendingItem.Text)
             Catch ex As Exception

@@ -334,6 +334,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnDownArrowClick, "tbbPicNext", "Next Picture", "Down"))
         _toolsReBar.Bands.Add(ItemsToolBar)
         _toolsReBar.Dock = DockStyle.Top
+        panelPicList.Controls.Add(PictureList)
         panelPicList.Controls.Add(_toolsReBar)
 
         Me.Controls.Add(_reBar)
@@ -431,7 +432,7 @@ Partial Public Class MainForm
         AddHandler PictureList.MouseUp, AddressOf ShowListContextMenu
         AddHandler PictureList.KeyUp, AddressOf HandleListDelete
         AddHandler PictureList.KeyDown, AddressOf ListEnterKeyDown
-        AddHandler PictureList.Click, AddressOf RefreshPictureList
+        AddHandler PictureList.Click, AddressOf PreviewSelectedPicture
         AddHandler PictureList.DragEnter, AddressOf HandleDragEnter2
         AddHandler PictureList.DragDrop, AddressOf OnFileDragDrop
 
