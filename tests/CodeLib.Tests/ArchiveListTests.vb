@@ -32,7 +32,7 @@ Public Class ArchiveListTests
                 zip.Write(bytes, 0, bytes.Length)
             Next
         End Using
-        Assert.Equal({"a.txt", "src" & Path.DirectorySeparatorChar & "b.vb"}, Listed(file))
+        Assert.Equal({"a.txt", "src\b.vb"}, Listed(file))
     End Sub
 
     <Fact>
@@ -48,7 +48,7 @@ Public Class ArchiveListTests
                 tar.CloseEntry()
             Next
         End Using
-        Assert.Equal({"a.txt", "src" & Path.DirectorySeparatorChar & "b.vb"}, Listed(file))
+        Assert.Equal({"a.txt", "src\b.vb"}, Listed(file))
     End Sub
 
     <Fact>

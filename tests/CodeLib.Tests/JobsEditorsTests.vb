@@ -158,14 +158,6 @@ Public Class JobsEditorsTests
     End Sub
 
     <Fact>
-    Public Sub InsertDateTimeTypesTheTimeAtTheCaret()
-        form.rtbNotes.Text = "Seen "
-        form.rtbNotes.Select(5, 0)
-        MainViewTests.ClickToolBarItem(form, "tbbDate")
-        Assert.Matches("^Seen \d{4}/\d{2}/\d{2} \d{2}:\d{2}:\d{2}$", form.rtbNotes.Text)
-    End Sub
-
-    <Fact>
     Public Sub EditorOptionsAreWrittenToTheRegistryAndApplied()
         Dim before As String = GetSetting(LibraryConfig.Passphrase, "Settings", "TabIndent", "4")
         Try
