@@ -23,7 +23,7 @@ Partial Public Class NewTableForm
 
     End Sub
 
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         Dim sNewName As String = TextBox1.Text.Trim
         Dim result As System.Windows.Forms.DialogResult
@@ -199,7 +199,7 @@ Partial Public Class NewTableForm
 
     End Sub
 
-    Private Sub TextBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
         ' OK stays disabled for blank text.
         If TextBox1.Text.Trim.Length > 0 Then
             btnOK.Enabled = True

@@ -136,7 +136,7 @@ Public Class SearchForm
         Me.Close()
     End Sub
 
-    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
 
         'check the time search filter
         Dim starttime As DateTime = Me.DateTimePicker1.Value
@@ -214,7 +214,7 @@ finish:
 
     End Function
 
-    Private Sub cbSearchField_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbWhole.CheckedChanged, cbNotes.CheckedChanged, cbFile.CheckedChanged, cbDescription.CheckedChanged
+    Private Sub cbSearchField_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbWhole.CheckedChanged, cbNotes.CheckedChanged, cbFile.CheckedChanged, cbDescription.CheckedChanged, cbCode.CheckedChanged, cbWeb.CheckedChanged, cbCreate.CheckedChanged
         ' The checkbox Tag is the hashtable key, so each handled checkbox needs a Tag.
         _hashSearchFields(DirectCast(sender, CheckBox).Tag.ToString) = DirectCast(sender, CheckBox).Checked
 
