@@ -99,13 +99,13 @@ Public NotInheritable Class LibraryConfig
 
     ''' <summary>
     ''' Called from TextChanged: completes the typed text with the first item that starts with it
-    ''' and selects the added part, so typing on replaces it. Deleting (the text got shorter) does
-    ''' not complete again, so Backspace can remove the proposal.
+    ''' and selects the added part, so typing on replaces it. Deleting (the typed text got no longer)
+    ''' does not complete again, so Backspace can remove the proposal.
     ''' </summary>
     Public Shared Sub AutoCompleteText(ByVal combo As ComboBox)
         If _completing Then Return
         Dim typed As String = combo.Text
-        Dim deleting As Boolean = typed.Length < _lastTyped.Length AndAlso _lastTyped.StartsWith(typed, StringComparison.CurrentCultureIgnoreCase)
+        Dim deleting As Boolean = typed.Length <= _lastTyped.Length AndAlso _lastTyped.StartsWith(typed, StringComparison.CurrentCultureIgnoreCase)
         _lastTyped = typed
         If deleting OrElse typed.Length = 0 Then Return
 
@@ -122,7 +122,6 @@ Public NotInheritable Class LibraryConfig
         Finally
             _completing = False
         End Try
-        _lastTyped = combo.Text
     End Sub
 
     ''' <summary>Writes image as a JPEG file with the given quality (0-100).</summary>
