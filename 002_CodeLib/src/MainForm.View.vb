@@ -317,6 +317,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnDownArrowClick, "tbbPicNext", "Next Picture", "Down"))
         _toolsReBar.Bands.Add(ItemsToolBar)
         _toolsReBar.Dock = DockStyle.Top
+        panelPicList.Controls.Add(PictureList)
         panelPicList.Controls.Add(_toolsReBar)
 
         Me.Controls.Add(_reBar)
