@@ -385,7 +385,7 @@ Partial Public Class MainForm
             AddHandler lv.KeyDown, AddressOf OnListEnterKey
         Next
         AddHandler lvBookmarks.KeyDown, AddressOf DeleteBookmarks
-        AddHandler lvBookmarks.MouseDown, AddressOf BookmarksMouseDown
+        AddHandler lvBookmarks.MouseUp, AddressOf BookmarksMouseDown
         AddHandler lvDependencies.MouseUp, AddressOf ShowDependencyContextMenu
         AddHandler lvDependencies.MouseDoubleClick, AddressOf OnDependencyDoubleClick
         AddHandler lvDependencies.KeyDown, AddressOf HandleDependencyKeyDown
