@@ -4,14 +4,14 @@ Imports System.Data.SqlClient
 ' item under the chosen parent, in a library made by NewTableForm, on the SQL Server stand-in.
 Public Class LibrarySqlTests
 
-    Private Shared Sub Execute(ByVal sql As String)
+    Friend Shared Sub Execute(ByVal sql As String)
         Using command As New SqlCommand(sql, LibraryConfig.Connection)
             command.ExecuteNonQuery()
         End Using
     End Sub
 
     ' Opens CodeLib as MainForm.LoadCodeTables does: through master with CREATE DATABASE when it is missing.
-    Private Shared Sub OpenCodeLib()
+    Friend Shared Sub OpenCodeLib()
         Dim login As String = "data source=" & Environment.GetEnvironmentVariable("CODELIB_TEST_SERVER") & ";user id=" & Environment.GetEnvironmentVariable("CODELIB_TEST_USER") & ";password=" & Environment.GetEnvironmentVariable("CODELIB_TEST_PASSWORD") & ";"
         Try
             LibraryConfig.Connection = New SqlConnection("initial catalog=CodeLib;" & login)
@@ -31,8 +31,8 @@ Public Class LibrarySqlTests
         End Try
     End Sub
 
-    ' NewTableForm.btnOK_Click is not wired to the button (first commit), so it is called by name.
-    Private Shared Sub CreateLibrary(ByVal name As String)
+    ' NewTableForm's OK handler is called by name, as the form is never shown.
+    Friend Shared Sub CreateLibrary(ByVal name As String)
         Using form As New NewTableForm
             form.TextBox1.Text = name
             GetType(NewTableForm).GetMethod("btnOK_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, New Object() {form, EventArgs.Empty})
