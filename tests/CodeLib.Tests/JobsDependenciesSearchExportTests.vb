@@ -73,6 +73,7 @@ Public Class JobsDependenciesSearchExportTests
         Dim handle As IntPtr = form.tbContent.Handle
         form.tbContent.SelectedTab = form.tpDependencies
         handle = form.lvDependencies.Handle
+        handle = form.PictureList.Handle
     End Sub
 
     ' Works the first open form that fits while the caller waits in ShowDialog or MessageBox.Show.
@@ -338,17 +339,27 @@ Public Class JobsDependenciesSearchExportTests
         Assert.Single(Directory.GetFiles(files, "*.mht"))
     End Sub
 
-    ' Library popup "Import...": the file dialog answered with one file.
+    ' Library popup "Import...": the file name typed into the open dialog, then Open.
     Private Sub Import(ByVal fileName As String, Optional ByVal said As List(Of String) = Nothing)
         form.tvCodeItems.SelectedNode = NodeOf("0")
-        Using dialog As Timer = WhenFormOpens(Function(f) f.GetType().FullName.Contains("FileDialog"),
+        Using dialog As Timer = WhenFormOpens(Function(f) f.GetType().FullName.Contains("CommonDialog+DialogForm"),
                             Sub(f)
-                                form.OpenFileDialog1.FileName = fileName
-                                f.DialogResult = DialogResult.OK
+                                Dim parts As List(Of Control) = AllControls(f)
+                                parts.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+                                parts.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
                             End Sub), box As Timer = AnswerMessageBox(DialogResult.OK, said)
             Run("ImportFiles", form, EventArgs.Empty)
         End Using
     End Sub
+
+    Private Shared Function AllControls(ByVal parent As Control) As List(Of Control)
+        Dim all As New List(Of Control)
+        For Each c As Control In parent.Controls
+            all.Add(c)
+            all.AddRange(AllControls(c))
+        Next
+        Return all
+    End Function
 
     <Fact>
     Public Sub XmlExportImportsBackAsANewItemAndAFileThatIsNoExportIsRefused()
