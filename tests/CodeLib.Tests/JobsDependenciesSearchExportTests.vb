@@ -37,6 +37,8 @@ Public Class JobsDependenciesSearchExportTests
             f.Close()
         Next
         form.Dispose()
+        ' The open libraries are kept in a Shared registry; the next test starts with none.
+        MainForm.NodeRegistry.Clear()
     End Sub
 
     Private Shared Function AddItem(ByVal table As String, ByVal title As String, ByVal code As String, ByVal notes As String, ByVal sort As Integer) As Integer
