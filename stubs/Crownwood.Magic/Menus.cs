@@ -128,6 +128,12 @@ namespace Crownwood.Magic.Menus
                 while (!closed)
                 {
                     Application.DoEvents();
+                    // A click outside the menu dismisses it with no pick (Mono doesn't close it).
+                    if (!closed && Control.MouseButtons != MouseButtons.None && !strip.Bounds.Contains(Control.MousePosition))
+                    {
+                        strip.Hide();
+                        break;
+                    }
                     if (!closed) Thread.Sleep(10);
                 }
                 Application.DoEvents();
