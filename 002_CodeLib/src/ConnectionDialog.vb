@@ -42,7 +42,7 @@ Public Class ConnectionDialog
         If LibraryConfig.ConfigNodes.Count > 0 Then
 
             '** Display Xml Contenent
-            txtProfile.Text = LibraryConfig.ConfigNodes(0).Attributes.Item("name").InnerText
+            txtProfile.Text = LibraryConfig.ConfigNodes(0).Attributes("name").InnerText
 
             ' UseTrusted is written as CStr(Boolean), so CBool reads back the same "True" or
             ' "False" text.
@@ -116,7 +116,7 @@ Public Class ConnectionDialog
             btnOK.Enabled = False
         Else
             btnTest.Enabled = True
-            btnOK.Enabled = True
+            btnOK.Enabled = txtProfile.Text.Trim() <> ""
         End If
     End Sub
 
@@ -179,6 +179,7 @@ Public Class ConnectionDialog
         If LibraryConfig.ConfigNodes.Count > 0 Then
             If m_et = ProfileMode.Creating Then
                 MessageBox.Show("This Profile Name is exist!", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Me.DialogResult = DialogResult.None
                 ' Leaves before the Save below, so the file is not written.
                 Exit Sub
             Else

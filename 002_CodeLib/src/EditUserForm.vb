@@ -210,7 +210,7 @@ Public Class EditUserForm
 
     End Sub
 
-    Private Sub txtPassword_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub txtPassword_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtLogin.KeyUp, txtPassword.KeyUp
         If Me.txtLogin.Text.Trim.Length > 0 Then
             Me.btnOK.Enabled = True
         Else

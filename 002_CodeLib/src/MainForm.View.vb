@@ -44,7 +44,7 @@ Partial Public Class MainForm
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
             NewCommand("&Close Library", AddressOf ReloadClick), _
             NewCommand("&New Library...", AddressOf SelectDatabaseClick), _
-            NewCommand("-", Nothing), _
+            NewCommand("&Connect...", AddressOf ConnectClick), _
             NewCommand("Close &All", AddressOf CloseAllDocuments), _
             NewCommand("&Backup All", AddressOf BackupAllClick), _
             NewCommand("-", Nothing), _
@@ -80,6 +80,13 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("&Editor Settings...", AddressOf ChangeIconClick), _
             NewCommand("Default &Syntax...", AddressOf SetDefaultSyntax)))
+        ' External tools from the config's TOOL entries; each Tag is "file|arguments|directory".
+        If ToolRegistry.LoadTools() AndAlso ToolRegistry.Tool.Count > 0 Then
+            _menuControl.MenuCommands(3).MenuCommands.Add(NewCommand("-", Nothing))
+            For Each tool As ToolEntry In ToolRegistry.Tool
+                _menuControl.MenuCommands(3).MenuCommands.Add(NewCommand(tool.Title, AddressOf RunMenuCommandClick, tool.FileName & "|" & tool.Arguments & "|" & tool.WorkingDirectory))
+            Next
+        End If
         ' PopulateDatabaseMenu and ClearDatabaseMenu keep the first two entries of this menu.
         _menuControl.MenuCommands.Add(NewMenu("&Window", _
             NewCommand("&Back", AddressOf RestoreLastSelection, Nothing, AddressOf UpdateCommandTenEnabled), _

@@ -10,6 +10,18 @@ Partial Public Class UserManagerForm
 
         'Add any initialization after the InitializeComponent() call
         AddHandler MyBase.Load, AddressOf frmUserMgr_Load
+        ' The list's shortcut menu is the form's only command surface; lvUsers_MouseUp enables
+        ' commands 1, 2 and 4 when a row is under the mouse.
+        _popupMenu = New Crownwood.Magic.Menus.PopupMenu()
+        Dim captions() As String = {"Add User...", "Edit User...", "Delete User", "-", "Reset Password...", "-", "Close"}
+        Dim handlers() As EventHandler = {AddressOf AddUser_Click, AddressOf EditUser_Click, AddressOf DeleteUser_Click, Nothing, AddressOf resetPwd_Click, Nothing, AddressOf CloseUserMgr_Click}
+        For i As Integer = 0 To captions.Length - 1
+            Dim cmd As New Crownwood.Magic.Menus.MenuCommand(captions(i))
+            If handlers(i) IsNot Nothing Then AddHandler cmd.Click, handlers(i)
+            _popupMenu.MenuCommands.Add(cmd)
+        Next
+        AddHandler lvUsers.MouseUp, AddressOf lvUsers_MouseUp
+        AddHandler lvUsers.DoubleClick, AddressOf cmEdit_Click
     End Sub
 
     Friend _popupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
