@@ -191,7 +191,9 @@ Partial Public Class MainForm
     ''' the program.
     ''' </summary>
     Private Sub BackupTable(ByVal title As String, ByVal showMessage As Boolean)
-        Dim folder As String = Path.Combine(Application.StartupPath, "Backup")
+        ' The backup folder is the BackupPath option; without one, Backup beside the program.
+        Dim folder As String = GetSetting(LibraryConfig.Passphrase, "Settings", "BackupPath", "")
+        If folder.Trim() = "" Then folder = Path.Combine(Application.StartupPath, "Backup")
         Dim fileName As String = Path.Combine(folder, InvalidCharPattern.Replace(title, "_") & ".xml")
         Try
             Directory.CreateDirectory(folder)
