@@ -47,8 +47,13 @@ Public Class AboutForm
 
         '開啟CPU資訊
         lvItem = ListView1.Items.Add("CPU")
-        lvItem.SubItems.Add(rkCPU.GetValue("~MHz").ToString & "MHz")
-        rkCPU.Close()
+        ' Without the Windows hardware key (as under Mono) the processor count stands in.
+        If rkCPU Is Nothing Then
+            lvItem.SubItems.Add(Environment.ProcessorCount & " processor(s)")
+        Else
+            lvItem.SubItems.Add(rkCPU.GetValue("~MHz").ToString & "MHz")
+            rkCPU.Close()
+        End If
 
         lvItem = ListView1.Items.Add("OS Version")
         lvItem.SubItems.Add(SystemInfo.GetOSFromRegistry())
