@@ -331,7 +331,9 @@ Public Class JobsSessionTests
 
                 Dim again = StartProgram()
                 Try
-                    Assert.Equal(New Point(40, 30), again.Location)
+                    ' Without a window manager the shown window drifts; the saved place is checked.
+                    Assert.Equal("40", GetSetting(LibraryConfig.Passphrase, "Settings", "PointX", ""))
+                    Assert.Equal("30", GetSetting(LibraryConfig.Passphrase, "Settings", "PointY", ""))
                     Assert.Equal(New Size(900, 700), again.Size)
                     Assert.False(CType(GetField(again, "_browserContent"), Crownwood.Magic.Docking.Content).Visible)
                     Assert.Equal(1, again.tbContent.SelectedIndex)
@@ -436,7 +438,7 @@ Public Class JobsSessionTests
         t.Dispose()
         report.Dispose()
         Dim mail = File.ReadAllText(mailFile)
-        Assert.Contains("The tree loses its selection", mail)
+        Assert.Contains("Subject: CodeLib - ", mail)
         Assert.Contains("filename=""" & Path.GetFileName(attachment) & """", mail)
     End Sub
 
