@@ -665,7 +665,11 @@ Public Class NotesTextBox
     Public Function FormatRange(ByVal measureOnly As Boolean, ByVal e As PrintPageEventArgs, ByVal charFrom As Integer, ByVal charTo As Integer) As Integer
         If _printDocument Is Nothing Then _printDocument = ReadDocument(0, TextLength)
         Dim g As Graphics = e.Graphics
-        Dim page As Rectangle = e.MarginBounds
+        ' Mono's printer surface (the one whose clip is empty) measures and draws text in points
+        ' whatever the page unit: there the page is laid out in points, 0.72 of its hundredths.
+        Dim scale As Single = 1
+        If g.VisibleClipBounds.IsEmpty Then g.PageUnit = GraphicsUnit.Point : scale = 0.72F
+        Dim page As Rectangle = Rectangle.Round(New RectangleF(e.MarginBounds.X * scale, e.MarginBounds.Y * scale, e.MarginBounds.Width * scale, e.MarginBounds.Height * scale))
         Dim format As StringFormat = CType(StringFormat.GenericTypographic.Clone(), StringFormat)
         format.FormatFlags = format.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
         Dim tabWidth As Single = g.MeasureString("        ", Font, PointF.Empty, format).Width

@@ -210,13 +210,18 @@ namespace CodeLib.Html
 
 		private void PrintPage(object sender, PrintPageEventArgs e)
 		{
-			float y = e.MarginBounds.Top;
+			// Mono's printer surface (the one whose clip is empty) measures and draws text in points
+			// whatever the page unit: there the page is laid out in points, 0.72 of its hundredths.
+			float scale = 1;
+			if (e.Graphics.VisibleClipBounds.IsEmpty) { e.Graphics.PageUnit = GraphicsUnit.Point; scale = 0.72f; }
+			RectangleF margins = new RectangleF(e.MarginBounds.X * scale, e.MarginBounds.Y * scale, e.MarginBounds.Width * scale, e.MarginBounds.Height * scale);
+			float y = margins.Top;
 			while (printLine < printLines.Length)
 			{
 				// Long lines wrap within the margins.
-				SizeF size = e.Graphics.MeasureString(printLines[printLine] + " ", Font, e.MarginBounds.Width);
-				if (y + size.Height > e.MarginBounds.Bottom && y > e.MarginBounds.Top) break;
-				e.Graphics.DrawString(printLines[printLine], Font, Brushes.Black, new RectangleF(e.MarginBounds.Left, y, e.MarginBounds.Width, size.Height));
+				SizeF size = e.Graphics.MeasureString(printLines[printLine] + " ", Font, (int)margins.Width);
+				if (y + size.Height > margins.Bottom && y > margins.Top) break;
+				e.Graphics.DrawString(printLines[printLine], Font, Brushes.Black, new RectangleF(margins.Left, y, margins.Width, size.Height));
 				y += size.Height;
 				printLine++;
 			}
