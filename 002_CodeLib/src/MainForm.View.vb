@@ -382,6 +382,9 @@ Partial Public Class MainForm
         AddHandler notesPrintDocument.EndPrint, AddressOf OnEndPrint
         AddHandler notesPrintDocument.PrintPage, AddressOf OnPrintPage2
         AddHandler picPrintDocument.PrintPage, AddressOf OnPrintPage
+        ' Mono's preview leaves its PreviewPrintController on the document, so later prints made
+        ' no job; the document's own controller comes back when the preview closes.
+        AddHandler PrintPreviewDialog1.FormClosed, Sub(s, ev) PrintPreviewDialog1.Document.PrintController = Nothing
         AddHandler tbContent.SelectionChanged, AddressOf OnContentTabChanged
 
         ' ----- Tree
