@@ -383,8 +383,8 @@ Partial Public Class MainForm
         AddHandler notesPrintDocument.PrintPage, AddressOf OnPrintPage2
         AddHandler picPrintDocument.PrintPage, AddressOf OnPrintPage
         ' Mono's preview leaves its PreviewPrintController on the document, so later prints made
-        ' no job; the document's own controller comes back when the preview closes.
-        AddHandler PrintPreviewDialog1.FormClosed, Sub(s, ev) PrintPreviewDialog1.Document.PrintController = Nothing
+        ' no job; a standard one is put back when the preview closes.
+        AddHandler PrintPreviewDialog1.FormClosed, Sub(s, ev) PrintPreviewDialog1.Document.PrintController = New System.Drawing.Printing.StandardPrintController()
         AddHandler tbContent.SelectionChanged, AddressOf OnContentTabChanged
 
         ' ----- Tree
