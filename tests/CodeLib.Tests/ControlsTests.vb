@@ -24,6 +24,26 @@ Public Class ControlsTests
         Assert.Equal(14.0F, target.SelectionFont.SizeInPoints)
     End Sub
 
+    <Fact>
+    Public Sub FormatRangeSplitsNotesIntoPagesAtLineStartsLosingNone()
+        Dim notes As New NotesTextBox
+        notes.Text = String.Join(vbLf, Enumerable.Range(1, 100).Select(Function(i) "Note line " & i))
+        Using page As New Bitmap(827, 1169), g As Graphics = Graphics.FromImage(page)
+            Dim starts As New List(Of Integer) From {0}
+            While starts.Last() < notes.TextLength AndAlso starts.Count < 20
+                Dim e As New System.Drawing.Printing.PrintPageEventArgs(g, New Rectangle(100, 100, 627, 300), New Rectangle(0, 0, 827, 1169), Nothing)
+                starts.Add(notes.FormatRange(True, e, starts.Last(), notes.TextLength))
+            End While
+            notes.FormatRangeDone()
+            ' Several pages, each one a whole number of lines, the last ending at the text's end.
+            Assert.InRange(starts.Count, 4, 19)
+            Assert.Equal(notes.TextLength, starts.Last())
+            For Each start As Integer In starts.Skip(1).Take(starts.Count - 2)
+                Assert.Equal(vbLf, notes.Text.Substring(start - 1, 1))
+            Next
+        End Using
+    End Sub
+
     Private Shared Function PictureIn(ByVal panel As Panel, ByVal mode As PictureBoxEx.SizeModeEx) As PictureBoxEx
         Dim box As New PictureBoxEx
         panel.Controls.Add(box)
