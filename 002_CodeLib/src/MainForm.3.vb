@@ -345,6 +345,7 @@ Partial Public Class MainForm
         Dim user As ChangePasswordForm = New ChangePasswordForm()
         user.lblUser.Text = LibraryConfig.LastError
         user.ShowDialog()
+        user.Dispose()
     End Sub
 
     Private Sub ToggleSysTrayClick(ByVal sender As System.Object, ByVal e As System.EventArgs)

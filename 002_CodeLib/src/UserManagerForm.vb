@@ -143,6 +143,7 @@ Partial Public Class UserManagerForm
             Dim f As New ChangePasswordForm
             f.lblUser.Text = listView.SubItems(0).Text
             f.ShowDialog()
+            f.Dispose()
         End If
     End Sub
 
