@@ -118,28 +118,42 @@ namespace Crownwood.Magic.Menus
         public MenuCommand TrackPopup(Point screenPos)
         {
             MenuCommand picked = null;
-            using (var strip = new ContextMenuStrip())
+            using (var strip = new Strip())
             {
                 MenuBuilder.Fill(strip.Items, MenuCommands, c => picked = c, true);
                 if (strip.Items.Count == 0) return null;
                 bool closed = false;
                 strip.Closed += (s, e) => closed = true;
+                // The menu takes the mouse: a control whose MouseUp opened it keeps the capture under
+                // Mono until MouseUp returns, and would take the first click on the menu.
+                foreach (Form form in Application.OpenForms) ReleaseCapture(form);
                 strip.Show(screenPos);
                 while (!closed)
                 {
                     Application.DoEvents();
                     // A click outside the menu dismisses it with no pick (Mono doesn't close it).
                     if (!closed && Control.MouseButtons != MouseButtons.None && !strip.Bounds.Contains(Control.MousePosition))
-                    {
-                        strip.Hide();
                         break;
-                    }
                     if (!closed) Thread.Sleep(10);
                 }
+                // Closed, not only hidden: Mono keeps the menu as the keyboard's owner until it is dismissed.
+                strip.Dismiss();
                 Application.DoEvents();
             }
             if (picked != null && picked.Enabled) picked.OnClick(EventArgs.Empty);
             return picked;
+        }
+
+        private static void ReleaseCapture(Control control)
+        {
+            control.Capture = false;
+            foreach (Control child in control.Controls) ReleaseCapture(child);
+        }
+
+        // Escape closes the menu as the user's key does, and ends Mono's keyboard capture by it.
+        private class Strip : ContextMenuStrip
+        {
+            internal void Dismiss() { ProcessDialogKey(Keys.Escape); }
         }
     }
 

@@ -90,7 +90,12 @@ namespace ICSharpCode.TextEditor
             HideSelection = false;
             ScrollBars = ScrollBars.Both;
             MaxLength = int.MaxValue;
+            // The editor has no menu of its own (Mono's TextBox shows one before the owner's MouseUp).
+            ContextMenu = null;
         }
+
+        // Mono counts a line break inside a multi-line selection as more characters than the text holds.
+        public override int SelectionLength { get => SelectedText.Length; set => base.SelectionLength = value; }
 
         public SelectionManager SelectionManager { get; internal set; }
         public TextAreaClipboardHandler ClipboardHandler => new TextAreaClipboardHandler(this);

@@ -1,5 +1,6 @@
 // Stand-in for PinkieControls.ButtonXP (the XP-styled button of the outside PinkieControls library).
-// Written from the program's calls: a plain Button with its Scheme, DefaultScheme and Hint properties.
+// Written from the program's calls: a Button that draws its own caption, with its Scheme, DefaultScheme and Hint properties.
+using System.Drawing;
 using System.Windows.Forms;
 
 namespace PinkieControls
@@ -24,6 +25,20 @@ namespace PinkieControls
                 if (toolTip == null && hint.Length > 0) toolTip = new ToolTip();
                 if (toolTip != null) toolTip.SetToolTip(this, hint);
             }
+        }
+
+        // ButtonXP draws its caption centred on the whole face. Mono's Button leaves the caption out
+        // where the font's line is taller than the button less 4 pixels a side (64x21 in Tahoma).
+        private bool painting;
+
+        public override string Text { get { return painting ? "" : base.Text; } set { base.Text = value; } }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            painting = true;
+            try { base.OnPaint(e); } finally { painting = false; }
+            TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText,
+                TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.SingleLine);
         }
 
         protected override void Dispose(bool disposing)

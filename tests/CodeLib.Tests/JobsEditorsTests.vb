@@ -119,20 +119,29 @@ Public Class JobsEditorsTests
     End Sub
 
     <Fact>
-    Public Sub CodePopupAndToolbarRunTheEditorsOwnCommands()
-        Dim area = Code().ActiveTextAreaControl.TextArea
-        Code().Text = "abc"
-        area.Text = "abcd"
-        form._codeContextMenu.MenuCommands(0).OnClick(EventArgs.Empty)
-        Assert.Equal("abc", Code().Text)
-        ' Undo turned Redo on, in the popup and on the toolbar.
-        Assert.True(Bar("EditToolBar").Items(5).Enabled)
-        MainViewTests.ClickToolBarItem(form, "tbbCodeRedo")
-        Assert.Equal("abcd", Code().Text)
-        form._codeContextMenu.MenuCommands(8).OnClick(EventArgs.Empty)
-        Assert.Equal("abcd", area.SelectedText)
-        MainViewTests.ClickToolBarItem(form, "tbbCodeDelete")
-        Assert.Equal("", Code().Text)
+    Public Sub RightClickInTheCodeOpensItsPopupWhoseDeleteRemovesALinesSpanningSelection()
+        Dim main As MainForm = StartProgram()
+        Try
+            OpenLibraryWithItem(main)
+            Dim area = main.tacCode.ActiveTextAreaControl.TextArea
+            main.tacCode.Text = "one" & vbCrLf & "two" & vbCrLf & "three"
+            area.Select(1, 11)
+            ' Mono's own right button messages: the box takes the mouse on the press, and the release
+            ' raises MouseUp, whose handler opens the popup; the popup must have the mouse for its first click.
+            Dim captured As Boolean = True
+            Using MainViewTests.WhenPopupOpens(Sub(strip)
+                                                   captured = area.Capture
+                                                   strip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Delete").PerformClick()
+                                               End Sub)
+                For Each msg As Integer In {&H204, &H205}
+                    Invoke(area, "WndProc", Message.Create(area.Handle, msg, New IntPtr(If(msg = &H204, 2, 0)), New IntPtr(5 Or (5 << 16))))
+                Next
+            End Using
+            Assert.False(captured)
+            Assert.Equal("oree", main.tacCode.Text)
+        Finally
+            CloseProgram(main)
+        End Try
     End Sub
 
     <Fact>

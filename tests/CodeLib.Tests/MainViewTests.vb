@@ -40,7 +40,7 @@ Public Class MainViewTests
     End Function
 
     ' Works the popup menu that TrackPopup shows while it waits: act gets the open menu once.
-    Private Shared Function WhenPopupOpens(ByVal act As Action(Of ContextMenuStrip)) As Timer
+    Friend Shared Function WhenPopupOpens(ByVal act As Action(Of ContextMenuStrip)) As Timer
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                Dim strip As ContextMenuStrip = OpenPopup()
@@ -62,21 +62,14 @@ Public Class MainViewTests
         Return Nothing
     End Function
 
-    Private Shared Function Texts(ByVal strip As ToolStrip) As String()
-        Return strip.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToArray()
-    End Function
-
     <Fact>
-    Public Sub RecentLibrariesButtonShowsTheLibrariesNotOpen()
-        ' ShowToolBarMenu takes the clicked item as sender and dispatches on its Tag "tbbOpen".
-        Dim shown As String() = Nothing
-        Using WhenPopupOpens(Sub(strip)
-                                 shown = Texts(strip)
-                                 strip.Close()
-                             End Sub)
+    Public Sub APopupClosedWithNoPickLeavesMonosKeyboardToTheWindow()
+        ' Recent Libraries closed with no pick, as a click outside closes it: a menu left as Mono's
+        ' keyboard owner is disposed by TrackPopup, and the next click or key ends the program.
+        Using WhenPopupOpens(Sub(strip) strip.Close())
             ClickToolBarItem(form, "tbbOpen")
         End Using
-        Assert.Equal(New String() {"(none)"}, shown)
+        Assert.Null(GetType(Application).GetProperty("KeyboardCapture", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
     End Sub
 
     <Fact>

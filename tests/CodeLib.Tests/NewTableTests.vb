@@ -22,6 +22,11 @@ Public Class NewTableTests
         dlg.TextBox1.Text = name
         PressKey(dlg.TextBox1, Keys.W)
         Assert.True(dlg.btnOK.Enabled)
+        ' The 64x21 OK button shows its caption: dark strokes across its middle, inside the focus frame.
+        Using face As New Bitmap(dlg.btnOK.Width, dlg.btnOK.Height)
+            dlg.btnOK.DrawToBitmap(face, New Rectangle(Point.Empty, face.Size))
+            Assert.True(Enumerable.Range(6, face.Width - 12).Any(Function(x) face.GetPixel(x, face.Height \ 2).GetBrightness() < 0.4F))
+        End Using
         dlg.btnOK.PerformClick()
         Assert.Equal(name, dlg.dbName)
         Using conn = Connect("CodeLib")
