@@ -126,17 +126,29 @@ Public Class JobsEditorsTests
             Dim area = main.tacCode.ActiveTextAreaControl.TextArea
             main.tacCode.Text = "one" & vbCrLf & "two" & vbCrLf & "three"
             area.Select(1, 11)
+            ' As the mouse or keys that select do: the popup's Delete follows the selection.
+            Invoke(main, "UpdateMenuState2")
+            ' Mono's TextBox menu (kept out of ContextMenu) would open first and wait for a pick: it is
+            ' noted, and emptied to close at once.
+            Dim ownMenu As Boolean = False
+            Dim boxMenu = CType(GetType(Control).GetField("context_menu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(area), ContextMenu)
+            If boxMenu IsNot Nothing Then AddHandler boxMenu.Popup, Sub()
+                                                                        ownMenu = True
+                                                                        boxMenu.MenuItems.Clear()
+                                                                    End Sub
             ' Mono's own right button messages: the box takes the mouse on the press, and the release
             ' raises MouseUp, whose handler opens the popup; the popup must have the mouse for its first click.
             Dim captured As Boolean = True
             Using MainViewTests.WhenPopupOpens(Sub(strip)
                                                    captured = area.Capture
                                                    strip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Delete").PerformClick()
+                                                   strip.Close()
                                                End Sub)
                 For Each msg As Integer In {&H204, &H205}
                     Invoke(area, "WndProc", Message.Create(area.Handle, msg, New IntPtr(If(msg = &H204, 2, 0)), New IntPtr(5 Or (5 << 16))))
                 Next
             End Using
+            Assert.False(ownMenu)
             Assert.False(captured)
             Assert.Equal("oree", main.tacCode.Text)
         Finally
