@@ -99,7 +99,7 @@ Public Class LoginForm
                 isUserFound = True
             End If
 
-            If (Me.txtPassword.Text.Trim().ToLower() = PassWord) Then
+            If (Me.txtPassword.Text.Trim() = PassWord) Then
                 isLoggedIn = True
             End If
         End If
@@ -136,6 +136,7 @@ Public Class LoginForm
 
     Private Sub frmLogin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.txtLogin.Text = GetSetting(LibraryConfig.Passphrase, "Settings", "Login", "Admin")
+        LoadProfile(LibraryConfig.DefaultSetting)
     End Sub
 
     Private Sub ExitApplication(ByVal sender As Object, ByVal e As EventArgs)
@@ -170,6 +171,7 @@ Public Class LoginForm
             LibraryConfig.Connection.Close()
         End If
 
+        RemoveHandler MyBase.Closing, AddressOf frmLogin_Closing
         Application.Exit()
         End
 
@@ -188,6 +190,58 @@ Public Class LoginForm
         ExitApplication(Me, Nothing)
 
     End Sub
+
+    Private Sub LoadProfile(Optional ByVal sProfileName As String = "")
+        cbProfileName.BeginUpdate()
+
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item")
+        cbProfileName.Items.Clear()
+
+        Dim i As Integer
+
+        For i = 0 To LibraryConfig.ConfigNodes.Count - 1
+            If LibraryConfig.ConfigNodes(i).Attributes("name").InnerText.Trim <> "" Then
+                Dim item As ProfileEntry = Nothing
+                With item
+                    .ProfileName = LibraryConfig.ConfigNodes(i).Attributes("name").InnerText
+
+                    .ServerName = LibraryConfig.ConfigNodes(i)("ServerName").InnerText
+                    .UserName = LibraryConfig.ConfigNodes(i)("UserName").InnerText
+
+                    cbProfileName.Items.Add(item)
+                End With
+            End If
+        Next
+
+        If sProfileName <> "" Then
+            cbProfileName.Text = sProfileName
+        End If
+
+        With cbProfileName
+            .EndUpdate()
+        End With
+
+    End Sub
+
+
+    Private Sub btnProfile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfile.Click
+        Dim f As New ConnectionProfilesForm
+        AddOwnedForm(f)
+        If f.ShowDialog = DialogResult.OK Then
+            LoadProfile(LibraryConfig.DefaultSetting)
+        End If
+        f.Dispose()
+    End Sub
+
+    Private Structure ProfileEntry
+        Public ProfileName As String
+        Public ServerName As String
+        Public UserName As String
+
+        Public Overrides Function ToString() As String
+            Return ProfileName
+        End Function
+    End Structure
 
 #End Region
 

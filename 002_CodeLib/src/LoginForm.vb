@@ -27,41 +27,41 @@ Public Class LoginForm
         End If
 
         Dim profile As ProfileEntry = CType(cbProfileName.SelectedItem, ProfileEntry)
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & profile.ProfileName & "']")
-        If LibraryConfig.ConfigNodes.Count > 0 Then
+        AppSettings.xmlLoadedConnectionProfileList = AppSettings.xmlConfig.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & profile.ProfileName & "']")
+        If AppSettings.xmlLoadedConnectionProfileList.Count > 0 Then
             mstrConnectionString = "initial catalog=CodeLib;Connect Timeout=20;"
-            mstrConnectionString = mstrConnectionString & "data source=" & LibraryConfig.ConfigNodes(0)("ServerName").InnerText & ";"
-            If CBool(LibraryConfig.ConfigNodes(0)("UseTrusted").InnerText) Then
+            mstrConnectionString = mstrConnectionString & "data source=" & AppSettings.xmlLoadedConnectionProfileList(0)("ServerName").InnerText & ";"
+            If CBool(AppSettings.xmlLoadedConnectionProfileList(0)("UseTrusted").InnerText) Then
                 mstrConnectionString &= "integrated security=SSPI;persist security info=False;"
             Else
-                mstrConnectionString = mstrConnectionString & "user id=" & LibraryConfig.ConfigNodes(0)("UserName").InnerText & ";"
-                mstrConnectionString = mstrConnectionString & "password=" & LibraryConfig.DecryptString(LibraryConfig.ConfigNodes(0)("Password").InnerText, LibraryConfig.AppLabel) & ";"
+                mstrConnectionString = mstrConnectionString & "user id=" & AppSettings.xmlLoadedConnectionProfileList(0)("UserName").InnerText & ";"
+                mstrConnectionString = mstrConnectionString & "password=" & AppSettings.Decrypt(AppSettings.xmlLoadedConnectionProfileList(0)("Password").InnerText, AppSettings.EncryptionKey) & ";"
             End If
-            ProfileName = LibraryConfig.ConfigNodes(0).Attributes("name").InnerText
+            ProfileName = AppSettings.xmlLoadedConnectionProfileList(0).Attributes("name").InnerText
         End If
 
         Try
-            LibraryConfig.Connection = New SqlConnection(mstrConnectionString)
-            LibraryConfig.Connection.Open()
+            AppSettings.dbconn = New SqlConnection(mstrConnectionString)
+            AppSettings.dbconn.Open()
         Catch ex As Exception
             MessageBox.Show(ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End Try
 
-        mcmd = New SqlCommand("SET DATEFORMAT ymd", LibraryConfig.Connection)
+        mcmd = New SqlCommand("SET DATEFORMAT ymd", AppSettings.dbconn)
         mcmd.ExecuteNonQuery()
         mcmd.Dispose()
 
         Try
-            mcmd = New SqlCommand("SELECT [Password], [Rights] FROM [CodeUsers] WHERE [Username] = @Username", LibraryConfig.Connection)
+            mcmd = New SqlCommand("SELECT [Password], [Rights] FROM [CodeUsers] WHERE [Username] = @Username", AppSettings.dbconn)
             mcmd.Parameters.AddWithValue("@Username", txtLogin.Text.Trim.ToLower)
             mdrUser = mcmd.ExecuteReader
         Catch ex As Exception
         End Try
 
         If mdrUser.Read Then
-            LibraryConfig.LastError = txtLogin.Text.Trim.ToLower
-            msProfilePass = LibraryConfig.DecryptString(mdrUser("Password").ToString.Trim, LibraryConfig.AppLabel)
+            AppSettings.StrUserName = txtLogin.Text.Trim.ToLower
+            msProfilePass = AppSettings.Decrypt(mdrUser("Password").ToString.Trim, AppSettings.EncryptionKey)
             mintUserRights = CInt(mdrUser("Rights"))
             If (mintUserRights And 2) <= 0 Then
                 mflgCancel = True
@@ -96,54 +96,21 @@ Public Class LoginForm
     End Sub
 
 
-    Private Sub LoadProfile(Optional ByVal sProfileName As String = "")
-        cbProfileName.BeginUpdate()
-
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item")
-        cbProfileName.Items.Clear()
-
-        Dim i As Integer
-
-        For i = 0 To LibraryConfig.ConfigNodes.Count - 1
-            If LibraryConfig.ConfigNodes(i).Attributes("name").InnerText.Trim <> "" Then
-                Dim item As ProfileEntry = Nothing
-                With item
-                    .ProfileName = LibraryConfig.ConfigNodes(i).Attributes("name").InnerText
-
-                    .ServerName = LibraryConfig.ConfigNodes(i)("ServerName").InnerText
-                    .UserName = LibraryConfig.ConfigNodes(i)("UserName").InnerText
-
-                    cbProfileName.Items.Add(item)
-                End With
-            End If
-        Next
-
-        If sProfileName <> "" Then
-            cbProfileName.Text = sProfileName
-        End If
-
-        With cbProfileName
-            .EndUpdate()
-        End With
-
-    End Sub
-
-
     Private Sub frmDownLogin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        lblUsername.Text = LibraryConfig.Store.GetText("user")
-        lblPassword.Text = LibraryConfig.Store.GetText("pass")
-        btnOK.Text = LibraryConfig.Store.GetText("ok")
-        btnCancel.Text = LibraryConfig.Store.GetText("cancel")
+        lblUsername.Text = AppSettings.objStrings.GetString("user")
+        lblPassword.Text = AppSettings.objStrings.GetString("pass")
+        btnOK.Text = AppSettings.objStrings.GetString("ok")
+        btnCancel.Text = AppSettings.objStrings.GetString("cancel")
 
-        If LibraryConfig.LastError = "" Then
-            LibraryConfig.LastError = txtLogin.Text
+        If AppSettings.StrUserName = "" Then
+            AppSettings.StrUserName = txtLogin.Text
         Else
             With Me
-                .txtLogin.Text = LibraryConfig.LastError
+                .txtLogin.Text = AppSettings.StrUserName
             End With
         End If
-        If LibraryConfig.LastError <> "" AndAlso msProfilePass IsNot Nothing Then txtPassword.Text = msProfilePass
+        If AppSettings.StrUserName <> "" AndAlso msProfilePass IsNot Nothing Then txtPassword.Text = msProfilePass
 
         With Me
             .LoadProfile()
@@ -162,21 +129,12 @@ Public Class LoginForm
         If mflgCancel AndAlso mflgCodesentOK Then
             Me.DialogResult = DialogResult.OK
         Else
-            If Not LibraryConfig.Connection Is Nothing Then
-                LibraryConfig.Connection.Close()
+            If Not AppSettings.dbconn Is Nothing Then
+                AppSettings.dbconn.Close()
             End If
         End If
     End Sub
 
-
-    Private Sub btnProfile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfile.Click
-        Dim f As New ConnectionProfilesForm
-        AddOwnedForm(f)
-        If f.ShowDialog = DialogResult.OK Then
-            LoadProfile(LibraryConfig.DefaultSetting)
-        End If
-        f.Dispose()
-    End Sub
 
     Private Sub txtLogin_Validating(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtLogin.KeyUp
         If txtLogin.Text.Trim.Length > 0 Then
@@ -185,15 +143,5 @@ Public Class LoginForm
             btnOK.Enabled = False
         End If
     End Sub
-
-    Private Structure ProfileEntry
-        Public ProfileName As String
-        Public ServerName As String
-        Public UserName As String
-
-        Public Overrides Function ToString() As String
-            Return ProfileName
-        End Function
-    End Structure
 
 End Class

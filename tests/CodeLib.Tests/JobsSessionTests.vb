@@ -48,6 +48,7 @@ Public Class JobsSessionTests
 
     ' A database of its own whose CodeUsers the first login creates (Admin, empty password).
     Private Shared Function LoggedInDatabase() As String
+        LoadTestConfig()
         Dim name = UniqueName("Users")
         Using master = Connect("master")
             Call New SqlCommand("CREATE DATABASE " & name, master).ExecuteNonQuery()
