@@ -7,17 +7,26 @@ Public Class ByteViewer
     Private _bytes() As Byte = New Byte() {}
     Private _mode As System.ComponentModel.Design.DisplayMode = System.ComponentModel.Design.DisplayMode.Hexdump
     Private _lines() As String = New String() {}
-    Private ReadOnly _canvas As New PictureBox With {.BackColor = SystemColors.Window}
+    Private ReadOnly _canvas As New PictureBox
     Private ReadOnly _scroll As New VScrollBar
     Private ReadOnly _font As New Font(FontFamily.GenericMonospace, 9)
 
     Public Sub New()
         Controls.Clear()
+        _canvas.BackColor = SystemColors.Window
         Controls.Add(_canvas)
         Controls.Add(_scroll)
         AddHandler _canvas.Paint, AddressOf PaintLines
-        AddHandler _scroll.ValueChanged, Sub(s As Object, e As EventArgs) _canvas.Invalidate()
-        AddHandler _canvas.MouseWheel, Sub(s As Object, e As MouseEventArgs) ScrollBy(-Math.Sign(e.Delta) * 3)
+        AddHandler _scroll.ValueChanged, AddressOf ScrollMoved
+        AddHandler _canvas.MouseWheel, AddressOf WheelTurned
+    End Sub
+
+    Private Sub ScrollMoved(ByVal sender As Object, ByVal e As EventArgs)
+        _canvas.Invalidate()
+    End Sub
+
+    Private Sub WheelTurned(ByVal sender As Object, ByVal e As MouseEventArgs)
+        ScrollBy(-Math.Sign(e.Delta) * 3)
     End Sub
 
     ' Mono's OnLayout, OnPaint and OnKeyDown throw too: the lines fill the view left of the
@@ -72,7 +81,12 @@ Public Class ByteViewer
             _lines = Nothing
             _scroll.Maximum = Math.Max(0, (_bytes.Length + 15) \ 16 - 1)
         Else
-            Dim text As String = If(_mode = System.ComponentModel.Design.DisplayMode.Unicode, System.Text.Encoding.Unicode.GetString(_bytes), System.Text.Encoding.Default.GetString(_bytes))
+            Dim text As String
+            If _mode = System.ComponentModel.Design.DisplayMode.Unicode Then
+                text = System.Text.Encoding.Unicode.GetString(_bytes)
+            Else
+                text = System.Text.Encoding.Default.GetString(_bytes)
+            End If
             _lines = Printable(text).Replace(vbCrLf, vbLf).Split(ControlChars.Lf)
             _scroll.Maximum = Math.Max(0, _lines.Length - 1)
         End If
@@ -86,7 +100,8 @@ Public Class ByteViewer
         Dim count As Integer = Math.Min(16, _bytes.Length - offset)
         Dim chars(count - 1) As Char
         For i As Integer = 0 To count - 1
-            chars(i) = If(_bytes(offset + i) >= 32 AndAlso _bytes(offset + i) < 127, ChrW(_bytes(offset + i)), "."c)
+            chars(i) = "."c
+            If _bytes(offset + i) >= 32 AndAlso _bytes(offset + i) < 127 Then chars(i) = ChrW(_bytes(offset + i))
         Next
         Return offset.ToString("X8") & "  " & BitConverter.ToString(_bytes, offset, count).Replace("-", " ").PadRight(48) & "  " & New String(chars)
     End Function
@@ -100,7 +115,8 @@ Public Class ByteViewer
     End Function
 
     Private Sub PaintLines(ByVal sender As Object, ByVal e As PaintEventArgs)
-        Dim total As Integer = If(_lines Is Nothing, (_bytes.Length + 15) \ 16, _lines.Length)
+        Dim total As Integer = (_bytes.Length + 15) \ 16
+        If Not _lines Is Nothing Then total = _lines.Length
         Dim y As Integer = 0
         Dim index As Integer = _scroll.Value
         While y < _canvas.Height AndAlso index < total

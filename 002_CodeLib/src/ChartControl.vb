@@ -1,4 +1,3 @@
-Imports System.Collections.Generic
 Imports System.Drawing.Drawing2D
 
 ''' <summary>
@@ -36,10 +35,10 @@ End Class
 ''' What a chart shows: its slices and their total.
 ''' </summary>
 Public Class ChartData
-    Private m_List As New List(Of PieSlice)
+    Private m_List As New ArrayList
     Private m_Palette As New ColorPalette
 
-    Public ReadOnly Property List() As List(Of PieSlice)
+    Public ReadOnly Property List() As ArrayList
         Get
             Return m_List
         End Get

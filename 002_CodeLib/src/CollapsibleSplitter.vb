@@ -90,7 +90,7 @@ Public Class CollapsibleSplitter
         Dim form As Form = m_ParentForm
         If form Is Nothing Then form = FindForm()
         If m_ExpandParentForm AndAlso form IsNot Nothing Then
-            Dim delta As Integer = If(Vertical, m_ControlToHide.Width, m_ControlToHide.Height)
+            Dim delta As Integer = IIf(Vertical, m_ControlToHide.Width, m_ControlToHide.Height)
             If collapse Then delta = -delta
             If Vertical Then
                 form.Width += delta
@@ -109,8 +109,8 @@ Public Class CollapsibleSplitter
         MyBase.OnPaint(e)
         Dim grip As Rectangle = GripBounds()
         For i As Integer = 2 To GripLength - 3 Step 4
-            Dim x As Integer = If(Vertical, grip.X + (grip.Width - 2) \ 2, grip.X + i)
-            Dim y As Integer = If(Vertical, grip.Y + i, grip.Y + (grip.Height - 2) \ 2)
+            Dim x As Integer = IIf(Vertical, grip.X + (grip.Width - 2) \ 2, grip.X + i)
+            Dim y As Integer = IIf(Vertical, grip.Y + i, grip.Y + (grip.Height - 2) \ 2)
             e.Graphics.FillRectangle(SystemBrushes.ControlLightLight, x, y, 1, 1)
             e.Graphics.FillRectangle(SystemBrushes.ControlDark, x + 1, y + 1, 1, 1)
         Next

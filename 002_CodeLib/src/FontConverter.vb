@@ -62,10 +62,10 @@ Public Class FontConverter
 
     Public Property Mode() As IconPickerMode
         Get
-            Return If(grid.PropertySort = PropertySort.Alphabetical, IconPickerMode.Alphabetical, IconPickerMode.Categorized)
+            Return IIf(grid.PropertySort = PropertySort.Alphabetical, IconPickerMode.Alphabetical, IconPickerMode.Categorized)
         End Get
         Set(ByVal Value As IconPickerMode)
-            grid.PropertySort = If(Value = IconPickerMode.Alphabetical, PropertySort.Alphabetical, PropertySort.CategorizedAlphabetical)
+            grid.PropertySort = IIf(Value = IconPickerMode.Alphabetical, PropertySort.Alphabetical, PropertySort.CategorizedAlphabetical)
         End Set
     End Property
 

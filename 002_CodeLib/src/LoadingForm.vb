@@ -33,7 +33,7 @@ Public Class LoadingForm
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
-        Label1.Text = If(Label1.Text.EndsWith("..."), "Loading fonts", Label1.Text & ".")
+        Label1.Text = IIf(Label1.Text.EndsWith("..."), "Loading fonts", Label1.Text & ".")
     End Sub
 
     Protected Overrides Sub OnClosed(ByVal e As EventArgs)

@@ -1,4 +1,3 @@
-Imports System.Collections.Generic
 Imports System.Drawing.Printing
 Imports System.Globalization
 Imports System.Net
@@ -32,7 +31,7 @@ Public Class NotesTextBox
         Public Start As Integer
         Public Alignment As HorizontalAlignment
         Public Bullet As Boolean
-        Public Runs As New List(Of Run)
+        Public Runs As New ArrayList
     End Class
 
     ''' <summary>
@@ -53,6 +52,52 @@ Public Class NotesTextBox
         End Function
     End Class
 
+    ''' <summary>
+    ''' What InsertHtml reads out of an HTML text: the text, its runs and lines (Paragraph), and
+    ''' the open elements (HtmlState, the innermost last).
+    ''' </summary>
+    Private Class HtmlContent
+        Public Box As NotesTextBox
+        Public Text As New StringBuilder
+        Public Runs As New ArrayList
+        Public Paragraphs As New ArrayList
+        Public Stack As New ArrayList
+        Public LineCount As Integer
+        Public LineStarted As Boolean
+
+        Public Function State() As HtmlState
+            Return CType(Stack(Stack.Count - 1), HtmlState)
+        End Function
+
+        ''' <summary>
+        ''' A line is started by its first content (or a br); a break before it comes only then,
+        ''' so trailing blocks and a br at the end of a block add no empty line.
+        ''' </summary>
+        Public Sub StartLine()
+            If LineStarted Then Return
+            If LineCount > 0 Then Text.Append(vbLf)
+            LineCount += 1
+            LineStarted = True
+            Dim para As New Paragraph
+            para.Start = Text.Length
+            para.Alignment = State().Alignment
+            para.Bullet = State().Bullet
+            Paragraphs.Add(para)
+        End Sub
+
+        Public Sub AddText(ByVal s As String)
+            If s.Length = 0 Then Return
+            StartLine()
+            Dim r As New Run
+            r.Start = Text.Length
+            r.Length = s.Length
+            r.Font = Box.MakeFont(State())
+            r.Color = State().Color
+            Runs.Add(r)
+            Text.Append(s)
+        End Sub
+    End Class
+
     Private Shared ReadOnly BlockTags As String() = {"p", "div", "li", "ul", "ol", "pre", "blockquote", "table", "tr", "h1", "h2", "h3", "h4", "h5", "h6"}
     Private Shared ReadOnly VoidTags As String() = {"br", "img", "hr", "meta", "link", "input", "col", "area", "base", "param", "wbr"}
     Private Shared ReadOnly HiddenTags As String() = {"head", "title", "style", "script"}
@@ -60,7 +105,7 @@ Public Class NotesTextBox
     ' Set while this class moves the selection itself, so no SelectionChanged reaches the form.
     Private _busy As Boolean
     ' The text as read for the print job under way; FormatRangeDone drops it.
-    Private _printDocument As List(Of Paragraph)
+    Private _printDocument As ArrayList
 
     Protected Overrides Sub OnSelectionChanged(ByVal e As EventArgs)
         If Not _busy Then MyBase.OnSelectionChanged(e)
@@ -113,11 +158,11 @@ Public Class NotesTextBox
     ''' styles stay.
     ''' </summary>
     Public Sub SetSelectionFont(ByVal name As String)
-        ChangeSelectionFont(Function(f As Font) New Font(name, f.Size, f.Style))
+        ChangeSelectionFont("name", name)
     End Sub
 
     Public Sub SetSelectionFontSize(ByVal size As Integer)
-        ChangeSelectionFont(Function(f As Font) New Font(f.FontFamily, size, f.Style))
+        ChangeSelectionFont("size", size)
     End Sub
 
     Public Sub Bold()
@@ -156,27 +201,32 @@ Public Class NotesTextBox
     ''' </summary>
     Private Sub ToggleStyle(ByVal style As FontStyle)
         Dim current As Font = SelectionFont
-        Dim add As Boolean = current Is Nothing OrElse (current.Style And style) = 0
-        ChangeSelectionFont(Function(f As Font) New Font(f, If(add, f.Style Or style, f.Style And Not style)))
+        If current Is Nothing OrElse (current.Style And style) = 0 Then
+            ChangeSelectionFont("add", style)
+        Else
+            ChangeSelectionFont("remove", style)
+        End If
     End Sub
 
     ''' <summary>
-    ''' Replaces the font of the selection by change(font); a selection of mixed fonts is changed
-    ''' run by run, so each run keeps what change leaves alone.
+    ''' Replaces the font of the selection by ChangedFont(font, change, value); a selection of
+    ''' mixed fonts is changed run by run, so each run keeps what the change leaves alone.
     ''' </summary>
-    Private Sub ChangeSelectionFont(ByVal change As Func(Of Font, Font))
+    Private Sub ChangeSelectionFont(ByVal change As String, ByVal value As Object)
         If SelectionLength = 0 OrElse SelectionFont IsNot Nothing Then
-            SelectionFont = change(If(SelectionFont, Font))
+            Dim current As Font = SelectionFont
+            If current Is Nothing Then current = Font
+            SelectionFont = ChangedFont(current, change, value)
             Return
         End If
         Dim start As Integer = SelectionStart, length As Integer = SelectionLength
-        Dim document As List(Of Paragraph) = ReadDocument(start, start + length)
+        Dim document As ArrayList = ReadDocument(start, start + length)
         _busy = True
         Try
             For Each para As Paragraph In document
                 For Each r As Run In para.Runs
                     [Select](r.Start, r.Length)
-                    SelectionFont = change(r.Font)
+                    SelectionFont = ChangedFont(r.Font, change, value)
                 Next
             Next
         Finally
@@ -184,6 +234,22 @@ Public Class NotesTextBox
             _busy = False
         End Try
     End Sub
+
+    ''' <summary>
+    ''' f with the family name ("name"), the size ("size"), or the style added ("add") or taken
+    ''' away ("remove") that value gives.
+    ''' </summary>
+    Private Shared Function ChangedFont(ByVal f As Font, ByVal change As String, ByVal value As Object) As Font
+        Select Case change
+            Case "name"
+                Return New Font(CStr(value), f.Size, f.Style)
+            Case "size"
+                Return New Font(f.FontFamily, CInt(value), f.Style)
+            Case "add"
+                Return New Font(f, f.Style Or CType(value, FontStyle))
+        End Select
+        Return New Font(f, f.Style And Not CType(value, FontStyle))
+    End Function
 
 #End Region
 
@@ -263,16 +329,16 @@ Public Class NotesTextBox
         Dim inList As Boolean = False
         For Each para As Paragraph In ReadDocument(0, TextLength)
             If para.Bullet <> inList Then
-                html.Append(If(para.Bullet, "<ul>", "</ul>"))
+                html.Append(IIf(para.Bullet, "<ul>", "</ul>"))
                 inList = para.Bullet
             End If
-            Dim tag As String = If(para.Bullet, "li", "p")
+            Dim tag As String = IIf(para.Bullet, "li", "p")
             html.AppendFormat("<{0} style=""margin:0;white-space:pre-wrap;text-align:{1}"">", tag, para.Alignment.ToString().ToLower())
             If para.Runs.Count = 0 Then html.Append("<br />")
             For Each r As Run In para.Runs
                 Dim decoration As String = "none"
                 If r.Font.Underline Then decoration = "underline"
-                If r.Font.Strikeout Then decoration = If(r.Font.Underline, "underline line-through", "line-through")
+                If r.Font.Strikeout Then decoration = IIf(r.Font.Underline, "underline line-through", "line-through")
                 html.AppendFormat("<span style=""font-family:'{0}';font-size:{1}pt;font-weight:{2};font-style:{3};text-decoration:{4};color:#{5}"">", _
                     r.Font.Name, r.Font.SizeInPoints.ToString(CultureInfo.InvariantCulture), _
                     CssFontConverter.GetFontWeightName(r.Font.Bold), CssFontConverter.GetFontStyleName(r.Font.Italic), _
@@ -342,14 +408,12 @@ Public Class NotesTextBox
     ''' text; head, style and script are left out.
     ''' </summary>
     Private Sub InsertHtml(ByVal html As String)
-        Dim text As New StringBuilder
-        Dim runs As New List(Of Run)
-        Dim paragraphs As New List(Of Paragraph)
-        Dim lineCount As Integer = 0
-        Dim lineStarted As Boolean = False
+        Dim content As New HtmlContent
+        content.Box = Me
+        Dim text As StringBuilder = content.Text
         Dim hidden As Integer = 0
 
-        Dim stack As New List(Of HtmlState)
+        Dim stack As ArrayList = content.Stack
         Dim root As New HtmlState
         root.Tag = ""
         root.FontName = Font.Name
@@ -358,36 +422,9 @@ Public Class NotesTextBox
         root.Color = ForeColor
         stack.Add(root)
 
-        ' A line is started by its first content (or a br); a break before it comes only then, so
-        ' trailing blocks and a br at the end of a block add no empty line.
-        Dim startLine As Action = Sub()
-                                      If lineStarted Then Return
-                                      If lineCount > 0 Then text.Append(vbLf)
-                                      lineCount += 1
-                                      lineStarted = True
-                                      Dim state As HtmlState = stack(stack.Count - 1)
-                                      Dim para As New Paragraph
-                                      para.Start = text.Length
-                                      para.Alignment = state.Alignment
-                                      para.Bullet = state.Bullet
-                                      paragraphs.Add(para)
-                                  End Sub
-        Dim addText As Action(Of String) = Sub(s As String)
-                                               If s.Length = 0 Then Return
-                                               startLine()
-                                               Dim state As HtmlState = stack(stack.Count - 1)
-                                               Dim r As New Run
-                                               r.Start = text.Length
-                                               r.Length = s.Length
-                                               r.Font = MakeFont(state)
-                                               r.Color = state.Color
-                                               runs.Add(r)
-                                               text.Append(s)
-                                           End Sub
-
         Dim tokens As MatchCollection = Regex.Matches(html, "<!--.*?-->|<(/?)([a-zA-Z][a-zA-Z0-9]*)((?:[^>""']|""[^""]*""|'[^']*')*)>|<[^>]*>|[^<]+", RegexOptions.Singleline)
         For Each token As Match In tokens
-            Dim state As HtmlState = stack(stack.Count - 1)
+            Dim state As HtmlState = content.State()
             If Not token.Value.StartsWith("<") Then
                 If hidden > 0 Then Continue For
                 Dim s As String = token.Value
@@ -395,15 +432,15 @@ Public Class NotesTextBox
                     Dim lines As String() = WebUtility.HtmlDecode(s.Replace(vbCrLf, vbLf)).Replace(ChrW(160), " "c).Split(CChar(vbLf))
                     For i As Integer = 0 To lines.Length - 1
                         If i > 0 Then
-                            startLine()
-                            lineStarted = False
+                            content.StartLine()
+                            content.LineStarted = False
                         End If
-                        addText(lines(i))
+                        content.AddText(lines(i))
                     Next
                 Else
                     s = Regex.Replace(s, "[ \t\r\n\f]+", " ")
-                    If Not lineStarted OrElse (text.Length > 0 AndAlso text(text.Length - 1) = " "c) Then s = s.TrimStart(" "c)
-                    addText(WebUtility.HtmlDecode(s).Replace(ChrW(160), " "c))
+                    If Not content.LineStarted OrElse (text.Length > 0 AndAlso text(text.Length - 1) = " "c) Then s = s.TrimStart(" "c)
+                    content.AddText(WebUtility.HtmlDecode(s).Replace(ChrW(160), " "c))
                 End If
                 Continue For
             End If
@@ -424,17 +461,17 @@ Public Class NotesTextBox
             End If
             If hidden > 0 Then Continue For
 
-            If Array.IndexOf(BlockTags, name) >= 0 Then lineStarted = False
+            If Array.IndexOf(BlockTags, name) >= 0 Then content.LineStarted = False
             If closing Then
                 For i As Integer = stack.Count - 1 To 1 Step -1
-                    If stack(i).Tag = name Then
+                    If CType(stack(i), HtmlState).Tag = name Then
                         stack.RemoveRange(i, stack.Count - i)
                         Exit For
                     End If
                 Next
             ElseIf name = "br" Then
-                startLine()
-                lineStarted = False
+                content.StartLine()
+                content.LineStarted = False
             ElseIf Not selfClosing Then
                 stack.Add(OpenElement(state, name, attributes))
             End If
@@ -444,12 +481,12 @@ Public Class NotesTextBox
         _busy = True
         Try
             SelectedText = text.ToString()
-            For Each para As Paragraph In paragraphs
+            For Each para As Paragraph In content.Paragraphs
                 [Select](offset + para.Start, 0)
                 SelectionAlignment = para.Alignment
                 If para.Bullet Then SelectionBullet = True
             Next
-            For Each r As Run In runs
+            For Each r As Run In content.Runs
                 [Select](offset + r.Start, r.Length)
                 SelectionFont = r.Font
                 SelectionColor = r.Color
@@ -466,7 +503,7 @@ Public Class NotesTextBox
     Private Shared Function OpenElement(ByVal parent As HtmlState, ByVal name As String, ByVal attributes As String) As HtmlState
         Dim state As HtmlState = parent.Clone()
         state.Tag = name
-        Dim values As New Dictionary(Of String, String)
+        Dim values As New Hashtable
         For Each a As Match In Regex.Matches(attributes, "([\w-]+)\s*=\s*(?:""([^""]*)""|'([^']*)'|([^\s>]+))")
             values(a.Groups(1).Value.ToLowerInvariant()) = WebUtility.HtmlDecode(a.Groups(2).Value & a.Groups(3).Value & a.Groups(4).Value)
         Next
@@ -489,20 +526,20 @@ Public Class NotesTextBox
                 state.Style = state.Style Or FontStyle.Bold
                 state.Size = CssFontConverter.FontSizeToPoints(7 - CInt(name.Substring(1)))
             Case "font"
-                If values.ContainsKey("face") Then state.FontName = FirstFamily(values("face"))
-                If values.ContainsKey("color") Then state.Color = ParseColor(values("color"), state.Color)
+                If values.ContainsKey("face") Then state.FontName = FirstFamily(CStr(values("face")))
+                If values.ContainsKey("color") Then state.Color = ParseColor(CStr(values("color")), state.Color)
                 If values.ContainsKey("size") Then
                     ' "+1" and "-1" are relative to the default size 3.
-                    Dim size As String = values("size").Trim()
+                    Dim size As String = CStr(values("size")).Trim()
                     Dim n As Integer = CInt(Val(size))
                     If size.StartsWith("+") OrElse size.StartsWith("-") Then n += 3
                     state.Size = CssFontConverter.FontSizeToPoints(n)
                 End If
         End Select
 
-        If values.ContainsKey("align") Then state.Alignment = ParseAlignment(values("align"), state.Alignment)
+        If values.ContainsKey("align") Then state.Alignment = ParseAlignment(CStr(values("align")), state.Alignment)
         If values.ContainsKey("style") Then
-            For Each declaration As String In values("style").Split(";"c)
+            For Each declaration As String In CStr(values("style")).Split(";"c)
                 Dim colon As Integer = declaration.IndexOf(":"c)
                 If colon < 0 Then Continue For
                 Dim value As String = declaration.Substring(colon + 1).Trim()
@@ -512,13 +549,13 @@ Public Class NotesTextBox
                     Case "font-size"
                         state.Size = ParseSize(value, state.Size)
                     Case "font-weight"
-                        state.Style = If(CssFontConverter.IsBoldWeight(value), state.Style Or FontStyle.Bold, state.Style And Not FontStyle.Bold)
+                        state.Style = IIf(CssFontConverter.IsBoldWeight(value), state.Style Or FontStyle.Bold, state.Style And Not FontStyle.Bold)
                     Case "font-style"
-                        state.Style = If(CssFontConverter.IsItalicStyle(value), state.Style Or FontStyle.Italic, state.Style And Not FontStyle.Italic)
+                        state.Style = IIf(CssFontConverter.IsItalicStyle(value), state.Style Or FontStyle.Italic, state.Style And Not FontStyle.Italic)
                     Case "text-decoration"
                         Dim decoration As String = value.ToLowerInvariant()
-                        state.Style = If(decoration.Contains("underline"), state.Style Or FontStyle.Underline, state.Style And Not FontStyle.Underline)
-                        state.Style = If(decoration.Contains("line-through"), state.Style Or FontStyle.Strikeout, state.Style And Not FontStyle.Strikeout)
+                        state.Style = IIf(decoration.Contains("underline"), state.Style Or FontStyle.Underline, state.Style And Not FontStyle.Underline)
+                        state.Style = IIf(decoration.Contains("line-through"), state.Style Or FontStyle.Strikeout, state.Style And Not FontStyle.Strikeout)
                     Case "color"
                         state.Color = ParseColor(value, state.Color)
                     Case "text-align"
@@ -591,8 +628,8 @@ Public Class NotesTextBox
     ''' The lines touching the characters first to last - 1, each with its alignment, bullet and
     ''' runs (line feeds belong to no run). The selection is put back afterwards.
     ''' </summary>
-    Private Function ReadDocument(ByVal first As Integer, ByVal last As Integer) As List(Of Paragraph)
-        Dim document As New List(Of Paragraph)
+    Private Function ReadDocument(ByVal first As Integer, ByVal last As Integer) As ArrayList
+        Dim document As New ArrayList
         Dim content As String = Text
         Dim selStart As Integer = SelectionStart, selLength As Integer = SelectionLength
         Dim para As Paragraph = Nothing
@@ -616,7 +653,8 @@ Public Class NotesTextBox
                     Continue For
                 End If
                 [Select](i, 1)
-                Dim f As Font = If(SelectionFont, Font)
+                Dim f As Font = SelectionFont
+                If f Is Nothing Then f = Font
                 Dim c As Color = SelectionColor
                 If current Is Nothing OrElse Not current.Font.Equals(f) OrElse current.Color.ToArgb() <> c.ToArgb() Then
                     current = New Run
@@ -678,17 +716,18 @@ Public Class NotesTextBox
         Try
             For Each para As Paragraph In _printDocument
                 Dim paraEnd As Integer = para.Start
-                If para.Runs.Count > 0 Then paraEnd = para.Runs(para.Runs.Count - 1).Start + para.Runs(para.Runs.Count - 1).Length
+                If para.Runs.Count > 0 Then paraEnd = CType(para.Runs(para.Runs.Count - 1), Run).Start + CType(para.Runs(para.Runs.Count - 1), Run).Length
                 If para.Start >= charTo Then Exit For
                 If paraEnd < charFrom OrElse (para.Runs.Count = 0 AndAlso para.Start < charFrom) Then Continue For
 
-                Dim line As New List(Of Piece)
+                Dim line As New ArrayList
                 Dim x As Single = 0
                 For Each r As Run In para.Runs
                     For Each word As Match In Regex.Matches(r.Text, "\t|[^ \t]+ *| +")
                         Dim start As Integer = Math.Max(r.Start + word.Index, charFrom)
                         Dim wordEnd As Integer = Math.Min(r.Start + word.Index + word.Length, charTo)
-                        Dim rest As String = If(wordEnd > start, r.Text.Substring(start - r.Start, wordEnd - start), "")
+                        Dim rest As String = ""
+                        If wordEnd > start Then rest = r.Text.Substring(start - r.Start, wordEnd - start)
                         While rest.Length > 0
                             Dim p As New Piece
                             p.Start = start
@@ -704,7 +743,7 @@ Public Class NotesTextBox
                             ' whole line is cut where the line ends.
                             If x + g.MeasureString(rest.TrimEnd(" "c), r.Font, PointF.Empty, format).Width > page.Width Then
                                 If line.Count > 0 Then
-                                    If Not PrintLine(g, line, para.Alignment, page, y, measureOnly, format) Then Return line(0).Start
+                                    If Not PrintLine(g, line, para.Alignment, page, y, measureOnly, format) Then Return CType(line(0), Piece).Start
                                     line.Clear()
                                     x = 0
                                     Continue While
@@ -725,7 +764,10 @@ Public Class NotesTextBox
                     Next
                 Next
                 If line.Count > 0 OrElse para.Runs.Count = 0 Then
-                    If Not PrintLine(g, line, para.Alignment, page, y, measureOnly, format) Then Return If(line.Count > 0, line(0).Start, para.Start)
+                    If Not PrintLine(g, line, para.Alignment, page, y, measureOnly, format) Then
+                        If line.Count > 0 Then Return CType(line(0), Piece).Start
+                        Return para.Start
+                    End If
                 End If
             Next
         Finally
@@ -738,7 +780,7 @@ Public Class NotesTextBox
     ''' Draws one line at y (pieces on a common baseline) and moves y below it. False when the
     ''' line no longer fits on the page; the first line of a page is always taken.
     ''' </summary>
-    Private Function PrintLine(ByVal g As Graphics, ByVal line As List(Of Piece), ByVal alignment As HorizontalAlignment, ByVal page As Rectangle, ByRef y As Single, ByVal measureOnly As Boolean, ByVal format As StringFormat) As Boolean
+    Private Function PrintLine(ByVal g As Graphics, ByVal line As ArrayList, ByVal alignment As HorizontalAlignment, ByVal page As Rectangle, ByRef y As Single, ByVal measureOnly As Boolean, ByVal format As StringFormat) As Boolean
         Dim height As Single = 0, ascent As Single = 0, width As Single = 0
         If line.Count = 0 Then height = Font.GetHeight(g)
         For Each p As Piece In line

@@ -88,7 +88,9 @@ Public Class XpLine
 
         Dim brush As Brush
         If m_UseGradientInterpolation Then
-            brush = New LinearGradientBrush(line, m_StartColor, m_EndColor, If(vertical, LinearGradientMode.Vertical, LinearGradientMode.Horizontal))
+            Dim mode As LinearGradientMode = LinearGradientMode.Horizontal
+            If vertical Then mode = LinearGradientMode.Vertical
+            brush = New LinearGradientBrush(line, m_StartColor, m_EndColor, mode)
         Else
             brush = New SolidBrush(m_StartColor)
         End If
