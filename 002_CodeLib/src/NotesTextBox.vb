@@ -150,8 +150,27 @@ Public Class NotesTextBox
         End Get
         Set(ByVal value As Font)
             MyBase.SelectionFont = value
+            FormatChanged()
         End Set
     End Property
+
+    Public Shadows Property SelectionColor() As Color
+        Get
+            Return MyBase.SelectionColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.SelectionColor = value
+            FormatChanged()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' A new font or colour of selected text counts as a change, as on Windows (Mono's
+    ''' RichTextBox leaves Modified as it was), so the notes are saved.
+    ''' </summary>
+    Private Sub FormatChanged()
+        If SelectionLength > 0 Then Modified = True
+    End Sub
 
     ''' <summary>
     ''' Gives the selection (or, with none, the text typed next) the font family name; sizes and

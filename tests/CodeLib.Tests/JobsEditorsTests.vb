@@ -137,7 +137,9 @@ Public Class JobsEditorsTests
 
     <Fact>
     Public Sub BoldFromTheToolbarFormatsTheSelectionAndChecksTheButton()
+        Dim id As Integer = NewItem()
         form.rtbNotes.Text = "Sorts an array"
+        form.rtbNotes.Modified = False
         form.rtbNotes.Select(9, 5)
         MainViewTests.ClickToolBarItem(form, "tbbBold")
         form.rtbNotes.Select(9, 5)
@@ -147,6 +149,17 @@ Public Class JobsEditorsTests
         Assert.Equal(HorizontalAlignment.Center, form.rtbNotes.SelectionAlignment)
         Assert.True(Bar("ViewToolBar").Items(14).Checked)
         Assert.True(Bar("ViewToolBar").Items(20).Checked)
+        ' Formatting alone is a change: Save stores it, and loading the notes brings it back.
+        MainViewTests.ClickToolBarItem(form, "tbbSaveNotes")
+        form.rtbNotes.Rtf = Column(id, "Notes").ToString()
+        form.rtbNotes.Select(0, 5)
+        Call_("ApplySelectionColor", Color.Red)
+        MainViewTests.ClickToolBarItem(form, "tbbSaveNotes")
+        form.rtbNotes.Rtf = Column(id, "Notes").ToString()
+        form.rtbNotes.Select(0, 5)
+        Assert.Equal(Color.Red.ToArgb(), form.rtbNotes.SelectionColor.ToArgb())
+        form.rtbNotes.Select(9, 5)
+        Assert.True(form.rtbNotes.SelectionFont.Bold)
     End Sub
 
     <Fact>
