@@ -436,6 +436,7 @@ Public Class ViewerForm
 
         Me.Text = lvPics.Items(SelectedItem).Text
         MainForm.SetImageFromBytes(pbViewer, D, lvPics.Items(SelectedItem).Text, PictureBoxEx.SizeModeEx.KeepRatio)
+        pbViewer.ApplySizeMode()
 
         ' If the bytes did not produce an image, Image is Nothing and the info text keeps its
         ' old value. A 24-bit 800x600 picture shows "800x600x24b".

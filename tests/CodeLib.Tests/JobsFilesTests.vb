@@ -253,6 +253,8 @@ Public Class JobsFilesTests
     Public Sub ViewLargeShowsTheSelectedPictureOfTheList()
         Using picture As New Bitmap(6, 5)
             picture.Save(Path.Combine(folder, "c.png"), Imaging.ImageFormat.Png)
+        End Using
+        Using picture As New Bitmap(40, 10)
             picture.Save(Path.Combine(folder, "d.png"), Imaging.ImageFormat.Png)
         End Using
         form.ImportPicture(Path.Combine(folder, "c.png"))
@@ -261,16 +263,23 @@ Public Class JobsFilesTests
         form.PictureList.Items(0).Selected = False
         form.PictureList.Items(1).Selected = True
         Dim position As String = Nothing
-        Dim size As Size
+        Dim size, paged, box As Size
         Using AnswerDialogs(DialogResult.OK, Sub(f)
-                                                 position = CType(f, ViewerForm).PositionPanel.Text
-                                                 size = CType(f, ViewerForm).pbViewer.Image.Size
+                                                 Dim viewer As ViewerForm = CType(f, ViewerForm)
+                                                 position = viewer.PositionPanel.Text
+                                                 size = viewer.pbViewer.Image.Size
+                                                 MainViewTests.ClickToolBarItem(viewer, "tbbPrevious")
+                                                 paged = viewer.pbViewer.Image.Size
+                                                 box = viewer.pbViewer.Controls(0).Size
                                              End Sub)
             CallForm("RefreshPictureList", form, EventArgs.Empty)
         End Using
 
         Assert.Equal("2/2", position)
         Assert.Equal(New Size(6, 5), size)
+        ' "<" shows the previous picture fitted with its own ratio, not in the box of the last one.
+        Assert.Equal(New Size(40, 10), paged)
+        Assert.InRange(box.Width / box.Height, 3.9, 4.1)
     End Sub
 
     ' Job: rename an entry from its properties dialog; a stored file keeps its body.
