@@ -5,17 +5,17 @@ Public Class BugReportForm
 #Region "Private"
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim aboutForm As AssemblyInfo
+        Dim aboutForm As AboutBox
         Dim attr As System.Reflection.AssemblyCopyrightAttribute = _
             CType(System.Attribute.GetCustomAttribute( _
              System.Reflection.Assembly.GetExecutingAssembly( _
               ), GetType( _
                System.Reflection.AssemblyCopyrightAttribute) _
             ), System.Reflection.AssemblyCopyrightAttribute)
-        aboutForm = New AssemblyInfo
+        aboutForm = New AboutBox
         Me.txtAppName.Text = aboutForm.Title
         Me.txtVersion.Text = aboutForm.Version
-        Me.txtOS.Text = SystemInfo.GetOSFromRegistry() & " - " & SystemInfo.GetSPNumberFromRegistry()
+        Me.txtOS.Text = SystemInfo.NameOperative() & " - " & SystemInfo.VersionOperative()
         ' This appends to the designer text, giving ".NET Framework " followed by the runtime
         ' version.
         Me.lblFramework.Text = lblFramework.Text & " " & System.Runtime.InteropServices.RuntimeEnvironment.GetSystemVersion()

@@ -116,7 +116,7 @@ Public Class ConnectionDialog
             btnOK.Enabled = False
         Else
             btnTest.Enabled = True
-            btnOK.Enabled = txtProfile.Text.Trim() <> ""
+            btnOK.Enabled = True
         End If
     End Sub
 

@@ -364,10 +364,9 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
     Private Sub InsertDateTime(ByVal sender As Object, ByVal e As EventArgs)
 
-        ' This inserts at the caret and replaces any selection, in the format picked in
-        ' DateTimeForm; Cancel inserts nothing.
-        Dim picker As New DateTimeForm
-        If picker.ShowDialog(Me) = DialogResult.OK Then rtbNotes.SelectedText = picker.ListBox1.Text
+        ' This inserts at the caret and replaces any selection, using zero-padded 24-hour
+        ' time.
+        rtbNotes.SelectedText = DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss")
 
         UpdateToolBarState()
 

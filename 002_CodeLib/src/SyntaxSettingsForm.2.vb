@@ -42,15 +42,15 @@ Public Class SyntaxSettingsForm
     End Property
     Private Sub frmSyntax_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Reloads the file so only Syntax changes against its current contents.
-        LibraryConfig.ConfigDocument.Load(LibraryConfig.ConfigPath)
-        LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name='" & LibraryConfig.ConnectionPrefix & "']")
+        AppState.objDOC.Load(AppState.xmlPath)
+        AppState.objNode = AppState.objDOC.DocumentElement
+        AppState.objNodeList = AppState.objNode.SelectNodes("/CodeLib/DB[@name='" & AppState.strMDB & "']")
         ' With no DB entry for strMDB, nothing is saved or mirrored back.
-        If LibraryConfig.ConfigNodes.Count > 0 Then
-            LibraryConfig.ConfigNodes(0)("Syntax").InnerText = CType(TextComboBox1, System.Windows.Forms.ComboBox).Text
+        If AppState.objNodeList.Count > 0 Then
+            AppState.objNodeList(0)("Syntax").InnerText = CType(TextComboBox1, System.Windows.Forms.ComboBox).Text
             CType(tcbCodeType, System.Windows.Forms.ComboBox).SelectedIndex = CType(TextComboBox1, System.Windows.Forms.ComboBox).SelectedIndex
             curTabPage.syntax = TextComboBox1.Text
-            LibraryConfig.ConfigDocument.Save(LibraryConfig.ConfigPath)
+            AppState.objDOC.Save(AppState.xmlPath)
         End If
     End Sub
 End Class

@@ -286,7 +286,7 @@ Public Class clsLanguage
 
         Catch
             'Problem with the language file
-            SaveSetting(LibraryConfig.Passphrase, "Settings", "Language", "english.xml")
+            SaveSetting(AppState.AppName, "Settings", "Language", "english.xml")
         End Try
     End Sub
 

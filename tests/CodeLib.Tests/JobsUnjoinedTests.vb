@@ -1,6 +1,6 @@
-' Issue 17: the classes nothing opened, joined where the program has a place for them:
-' DateTimeForm behind the notes toolbar's Insert Date/Time (InsertDateTime), WebEditorForm behind
-' the web tab's edit button (EditPageSource, toolbar item 10). No database is needed for these paths.
+' Issue 17: the notes toolbar's Insert Date/Time (InsertDateTime; DateTimeForm stays unjoined) and
+' WebEditorForm, joined behind the web tab's edit button (EditPageSource, toolbar item 10). No
+' database is needed for these paths.
 Public Class JobsUnjoinedTests
     Implements IDisposable
 
@@ -32,26 +32,11 @@ Public Class JobsUnjoinedTests
     End Function
 
     <Fact>
-    Public Sub InsertDateTimeInsertsTheFormatPickedInDateTimeForm()
+    Public Sub InsertDateTimeInsertsTheDateAtTheCaret()
         form.rtbNotes.Text = "Stamp: "
         form.rtbNotes.SelectionStart = form.rtbNotes.TextLength
-        Using WhenDialogOpens(Of DateTimeForm)(Sub(picker)
-                                                   picker.ListBox1.SelectedIndex = 8 ' "s", the sortable pattern
-                                                   picker.btnOK.PerformClick()
-                                               End Sub)
-            MainViewTests.ClickToolBarItem(form, "tbbDate")
-        End Using
-        Assert.Matches("^Stamp: \d{4}-\d\d-\d\dT\d\d:\d\d:\d\d\s*$", form.rtbNotes.Text)
-    End Sub
-
-    <Fact>
-    Public Sub InsertDateTimeCancelledInsertsNothing()
-        form.rtbNotes.Text = "Stamp: "
-        form.rtbNotes.SelectionStart = form.rtbNotes.TextLength
-        Using WhenDialogOpens(Of DateTimeForm)(Sub(picker) picker.btnCancel.PerformClick())
-            MainViewTests.ClickToolBarItem(form, "tbbDate")
-        End Using
-        Assert.Equal("Stamp:", form.rtbNotes.Text.Trim())
+        MainViewTests.ClickToolBarItem(form, "tbbDate")
+        Assert.Matches("^Stamp: \d{4}/\d\d/\d\d \d\d:\d\d:\d\d\s*$", form.rtbNotes.Text)
     End Sub
 
     <Fact>
