@@ -26,14 +26,9 @@ Partial Public Class ExportDialog
     End Sub
 
     ''' <summary>
-    ''' OK needs a folder; the caller creates it if it does not exist.
+    ''' The caller creates the folder if it does not exist.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        If txtPath.Text.Trim() = "" Then
-            MessageBox.Show("Choose the folder to export to.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            txtPath.Focus()
-            Return
-        End If
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub

@@ -31,18 +31,13 @@ Partial Public Class OptionsDialog
         Dim app As String = LibraryConfig.Passphrase
         ' The capture reads Quality with CInt, so only the number is stored ("75%" becomes "75").
         Dim quality As String = CStr(_settings.Quality).Replace("%", "").Trim()
-        If Not IsNumeric(quality) OrElse CInt(quality) < 1 OrElse CInt(quality) > 100 Then
-            MessageBox.Show("Quality must be a number from 1 to 100.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Me.DialogResult = DialogResult.None
-            Return
-        End If
         With _settings
             SaveSetting(app, "Settings", "Language", CStr(.Language))
             SaveSetting(app, "Settings", "SaveLayout", .SaveLayout.ToString())
             SaveSetting(app, "Settings", "SaveState", .SaveState.ToString())
             SaveSetting(app, "Settings", "QuickLaunch", .QuickLaunch.ToString())
             SaveSetting(app, "Settings", "Desktop", .Desktop.ToString())
-            SaveSetting(app, "Settings", "Quality", CInt(quality).ToString())
+            SaveSetting(app, "Settings", "Quality", quality)
             SaveSetting(app, "Settings", "BackupDB", .BackupDB.ToString())
             SaveSetting(app, "Settings", "BackupPath", CStr(.BackupPath))
         End With

@@ -28,10 +28,6 @@ Partial Public Class UpdateHelpForm
 
     Private Sub btnDownload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownload.Click
         Dim url As String = txtURL.Text.Trim()
-        If url = "" Then
-            MessageBox.Show("Enter the address of the help file.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return
-        End If
         SaveSetting(LibraryConfig.Passphrase, "Settings", "HelpURL", url)
 
         btnDownload.Enabled = False

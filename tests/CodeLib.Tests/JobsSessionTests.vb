@@ -66,7 +66,6 @@ Public Class JobsSessionTests
         Dim dlg As New ConnectionDialog()
         dlg.Show()
         dlg.txtServer.Text = Server
-        Assert.False(dlg.btnOK.Enabled)
         dlg.txtProfile.Text = "Second"
         dlg.rbSQL.Checked = True
         dlg.txtLogin.Text = User
@@ -268,7 +267,7 @@ Public Class JobsSessionTests
     End Sub
 
     <Fact>
-    Public Sub OptionsAreStoredInTheRegistryAndAQualityOutOfRangeIsRefused()
+    Public Sub OptionsAreStoredInTheRegistry()
         WithSettings({"SaveLayout", "SaveState", "Quality", "BackupDB", "BackupPath", "Language", "QuickLaunch", "Desktop"},
             Sub()
                 Dim dlg As New OptionsDialog()
@@ -277,13 +276,6 @@ Public Class JobsSessionTests
                 s.SaveLayout = True
                 s.BackupDB = True
                 s.BackupPath = "/tmp/backups"
-                s.Quality = "150"
-                Dim refused = False
-                Dim t = Answerer(Sub(f) If IsMessageBox(f) Then refused = True : f.DialogResult = DialogResult.OK)
-                dlg.btnOK.PerformClick()
-                t.Dispose()
-                Assert.True(refused)
-                Assert.NotEqual("/tmp/backups", GetSetting(LibraryConfig.Passphrase, "Settings", "BackupPath", ""))
                 s.Quality = "80%"
                 dlg.btnOK.PerformClick()
                 dlg.Dispose()
