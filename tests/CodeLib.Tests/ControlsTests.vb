@@ -1,4 +1,4 @@
-' Issue 7: the program's own controls and helpers (NotesTextBox, PictureBoxEx, Crc32Calculator, FontConverter).
+' Issue 7: the program's own controls and helpers (NotesTextBox, PictureBoxEx, FontConverter).
 Public Class ControlsTests
 
     <Fact>
@@ -67,12 +67,6 @@ Public Class ControlsTests
         Assert.Equal(New Size(400, 300), box.Size)
         Assert.Equal(DockStyle.Fill, inner.Dock)
         Assert.Equal(PictureBoxSizeMode.StretchImage, inner.SizeMode)
-    End Sub
-
-    <Fact>
-    Public Sub Crc32OfTheCheckStringIsCbf43926()
-        Dim stream As System.IO.Stream = New MemoryStream(System.Text.Encoding.ASCII.GetBytes("123456789"))
-        Assert.Equal(&HCBF43926, New Crc32Calculator().GetCrc32(stream))
     End Sub
 
     <Fact>

@@ -12,8 +12,8 @@ Public Class JobsDependenciesSearchExportTests
     Private ReadOnly picture As Byte()
 
     Public Sub New()
-        LibrarySqlTests.OpenCodeLib()
-        LibrarySqlTests.CreateLibrary("J" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        OpenCodeLib()
+        CreateLibrary("J" & Guid.NewGuid().ToString("N").Substring(0, 8))
         library = LibraryConfig.ConnectionPrefix
         Using bmp As New Bitmap(4, 3), stream As New MemoryStream()
             bmp.Save(stream, Imaging.ImageFormat.Png)
@@ -193,7 +193,7 @@ Public Class JobsDependenciesSearchExportTests
 
     <Fact>
     Public Sub QuickSearchFindsTitlesAndNotesInEveryOpenLibrary()
-        LibrarySqlTests.CreateLibrary("K" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        CreateLibrary("K" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim other As String = LibraryConfig.ConnectionPrefix
         AddItem(other, "Interval tree", "", "", 1)
         form.OpenDatabase(other, False)

@@ -38,8 +38,8 @@ Public Class JobsEditorsTests
 
     ' A new library with one item, made the current node; returns the item's ID.
     Private Function NewItem() As Integer
-        LibrarySqlTests.OpenCodeLib()
-        LibrarySqlTests.CreateLibrary("E" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        OpenCodeLib()
+        CreateLibrary("E" & Guid.NewGuid().ToString("N").Substring(0, 8))
         LibraryConfig.IsEnabled = True
         Dim id As Integer
         Using command As New SqlCommand("INSERT INTO [Items" & LibraryConfig.ConnectionPrefix & "] (Description, Code, bChild, iSort, ParentID, Notes, NotesText, Syntax) VALUES ('Hello', '', 1, 1, 0, '', '', 2);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)

@@ -19,8 +19,8 @@ Public Class JobsFilesTests
         For Each list As ListView In New ListView() {form.lvFile, form.FileList, form.PictureList}
             Dim handle As IntPtr = list.Handle
         Next
-        LibrarySqlTests.OpenCodeLib()
-        LibrarySqlTests.CreateLibrary("F" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        OpenCodeLib()
+        CreateLibrary("F" & Guid.NewGuid().ToString("N").Substring(0, 8))
         prefix = LibraryConfig.ConnectionPrefix
         LibraryConfig.IsEnabled = True
         Using command As New SqlCommand("INSERT INTO [Items" & prefix & "] (Description, Code, bChild, iSort, ParentID, Notes, NotesText, Syntax) VALUES ('Item', '', 1, 1, 0, '', '', 0);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)

@@ -9,7 +9,7 @@ Public Class JobsLibrariesTests
     Private ReadOnly form As New MainForm()
 
     Public Sub New()
-        LibrarySqlTests.OpenCodeLib()
+        OpenCodeLib()
         GetType(MainForm).GetMethod("InitializeMainView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
         Dim handle As IntPtr = form.Handle
         form.tvCodeItems.Nodes.Add("Code Library")
@@ -68,7 +68,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub OpeningALibraryShowsItsItemsAndSelectingOneShowsItsCode()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Dim parentId As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Sort routines', '', 0, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
         Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Quick sort', 'qsort(a)', 1, 2, " & parentId & ")")
 
@@ -87,8 +87,8 @@ Public Class JobsLibrariesTests
     Public Sub WindowMenuSwitchesAndTheTabCloseButtonClosesTheLibrary()
         Dim first As String = NewName()
         Dim second As String = NewName()
-        LibrarySqlTests.CreateLibrary(first)
-        LibrarySqlTests.CreateLibrary(second)
+        CreateLibrary(first)
+        CreateLibrary(second)
         Run("OpenDatabase", first, True)
         Run("OpenDatabase", second, True)
 
@@ -109,8 +109,8 @@ Public Class JobsLibrariesTests
     Public Sub CloseAllClosesLibrariesOpenedAtTheStart()
         Dim first As String = NewName()
         Dim second As String = NewName()
-        LibrarySqlTests.CreateLibrary(first)
-        LibrarySqlTests.CreateLibrary(second)
+        CreateLibrary(first)
+        CreateLibrary(second)
         Run("OpenDatabase", first, False)
         Run("OpenDatabase", second, False)
         LibraryConfig.ConnectionPrefix = ""
@@ -125,7 +125,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub RenameWithoutAnOpenLabelEditUpdatesTheItem()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Dim id As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Bubble sort', '', 1, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
         Run("OpenDatabase", name, True)
         Dim item As TreeNode = form.tvCodeItems.Nodes(0).Nodes(0).Nodes(0)
@@ -140,7 +140,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub ThePickersRecentListStartsWithTheLibraryOpenedLast()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Scalar("UPDATE [CodeTable] SET LastOpenTime = '2000-01-01' WHERE TableName = '" & name & "'")
         Run("OpenDatabase", name, True)
 

@@ -11,8 +11,8 @@ Public Class JobsWebTests
     Private ReadOnly id As Integer
 
     Public Sub New()
-        LibrarySqlTests.OpenCodeLib()
-        LibrarySqlTests.CreateLibrary("W" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        OpenCodeLib()
+        CreateLibrary("W" & Guid.NewGuid().ToString("N").Substring(0, 8))
         prefix = LibraryConfig.ConnectionPrefix
         LibraryConfig.IsEnabled = True
         Using command As New SqlCommand("INSERT INTO [Items" & prefix & "] (Description, Code, bChild, iSort, ParentID, Notes, NotesText, Syntax) VALUES ('Page item', '', 1, 1, 0, '', '', 0);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)

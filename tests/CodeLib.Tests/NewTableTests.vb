@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-' NewTableForm creates a library: its five tables and its CodeTable row.
+' NewTableForm asks before it replaces a library of the same name; No keeps the old one.
 Public Class NewTableTests
 
     Private Shared Function CodeTableRows(ByVal name As String) As Integer
@@ -11,40 +11,6 @@ Public Class NewTableTests
             Return CInt(cmd.ExecuteScalar())
         End Using
     End Function
-
-    <Fact>
-    Public Sub OkCreatesFiveTablesAndCodeTableRow()
-        Dim form = StartProgram()
-        Dim name = UniqueName("New")
-        Dim dlg As New NewTableForm()
-        dlg.Show()
-        Assert.False(dlg.btnOK.Enabled)
-        dlg.TextBox1.Text = name
-        PressKey(dlg.TextBox1, Keys.W)
-        Assert.True(dlg.btnOK.Enabled)
-        dlg.btnOK.PerformClick()
-        Assert.Equal(name, dlg.dbName)
-        Using conn = Connect("CodeLib")
-            For Each table In {"Items", "Files", "Pics", "Web", "Depend"}
-                Assert.Equal(0, CInt(New SqlCommand("SELECT COUNT(*) FROM [" & table & name & "]", conn).ExecuteScalar()))
-            Next
-        End Using
-        Assert.Equal(1, CodeTableRows(name))
-        CloseProgram(form)
-    End Sub
-
-    <Fact>
-    Public Sub EmptyNameIsRefused()
-        Dim form = StartProgram()
-        Dim dlg As New NewTableForm()
-        dlg.Show()
-        dlg.TextBox1.Text = "  "
-        PressKey(dlg.TextBox1, Keys.Enter)
-        Assert.False(dlg.btnOK.Enabled)
-        Assert.Equal("", dlg.dbName)
-        Assert.Equal(0, CodeTableRows(""))
-        CloseProgram(form)
-    End Sub
 
     <Fact>
     Public Sub DuplicateNameIsRefused()

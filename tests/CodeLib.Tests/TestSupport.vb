@@ -86,13 +86,28 @@ Friend Module TestSupport
         End While
     End Sub
 
-    ' Creates a library through NewTableForm: name typed, Enter in the name box.
+    Private _codeLibMade As Boolean
+
+    ' CodeLib and its CodeTable as the program's start makes them (LoadCodeTables), once a process;
+    ' then LibraryConfig.Connection is a connection of the tests' own to CodeLib.
+    Friend Sub OpenCodeLib()
+        If Not _codeLibMade Then
+            CloseProgram(StartProgram())
+            MainForm.NodeRegistry.Clear()
+            _codeLibMade = True
+        End If
+        LibraryConfig.Connection = Connect("CodeLib")
+    End Sub
+
+    ' Creates a library through NewTableForm: name typed, Enter in the name box. It is then the
+    ' current library, as opening it would make it.
     Friend Sub CreateLibrary(ByVal name As String)
         Dim dlg As New NewTableForm()
         dlg.Show()
         dlg.TextBox1.Text = name
         PressKey(dlg.TextBox1, Keys.Enter)
         dlg.Dispose()
+        LibraryConfig.ConnectionPrefix = name
     End Sub
 
     Friend Sub PressKey(ByVal c As Control, ByVal key As Keys)
