@@ -66,6 +66,7 @@ Public Class JobsSessionTests
         Dim dlg As New ConnectionDialog()
         dlg.Show()
         dlg.txtServer.Text = Server
+        Assert.True(dlg.btnOK.Enabled)
         dlg.txtProfile.Text = "Second"
         dlg.rbSQL.Checked = True
         dlg.txtLogin.Text = User
