@@ -34,7 +34,6 @@ Partial Public Class UpdateHelpForm
         txtURL.ReadOnly = True
         lblStatus.Text = "Connecting..."
         _download = New FileDownload()
-        _download.SourceAddress = url
         _download.LocalFolder = Application.StartupPath & Path.DirectorySeparatorChar
         _download.DeletePartsAfterCombine = True
         AddHandler _download.DownloadStartedEvent, AddressOf OnDownloadStarted
@@ -43,15 +42,17 @@ Partial Public Class UpdateHelpForm
         AddHandler _download.DownloadFailedEvent, AddressOf OnDownloadFailed
         Dim worker As New System.Threading.Thread(AddressOf RunDownload)
         worker.IsBackground = True
-        worker.Start()
+        worker.Start(url)
     End Sub
 
     ''' <summary>
     ''' Runs on the worker thread; an error that FileDownload does not report as an event is
-    ''' reported here, so it cannot end the program.
+    ''' reported here, so it cannot end the program. An address that is no http:// address makes
+    ''' the SourceAddress setter throw, so it is set here too.
     ''' </summary>
-    Private Sub RunDownload()
+    Private Sub RunDownload(ByVal url As Object)
         Try
+            _download.SourceAddress = CStr(url)
             _download.StartDownload()
         Catch ex As Exception
             OnDownloadFailed(New FileDownload.DownloadFailedEventArgs(ex.Message))

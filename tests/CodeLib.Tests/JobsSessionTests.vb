@@ -388,6 +388,9 @@ Public Class JobsSessionTests
             Sub()
                 Dim dlg As New UpdateHelpForm()
                 dlg.Show()
+                ' No address: the download fails and says so; the program goes on.
+                dlg.btnDownload.PerformClick()
+                Pump(Function() dlg.btnDownload.Enabled AndAlso dlg.lblStatus.Text.StartsWith("Download failed"), 30, "failed download")
                 dlg.txtURL.Text = "http://127.0.0.1:" & port & "/CodeLib.chm"
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download")
