@@ -36,11 +36,17 @@ Partial Class MainForm
           oChildElem = LibraryConfig.ConfigNodes(0).Item("Syntax")
           oChildElem.InnerText = f.TextComboBox1.Text
         End If
-        ' Runs even when no DB element matched, so the session changes while the file does not.
         _currentItem.syntax = f.TextComboBox1.Text
         .Save(LibraryConfig.ConfigPath)
       End With
     End If
+  End Sub
+
+
+  ' Like the library popup's entry: only with a library current and for a user who may edit.
+  Private Sub UpdateDefaultSyntaxEnabled(ByVal sender As Object, ByVal e As System.EventArgs)
+    Dim mi As MenuCommand = CType(sender, MenuCommand)
+    mi.Enabled = Not _currentItem Is Nothing AndAlso LibraryConfig.IsEnabled
   End Sub
 
 

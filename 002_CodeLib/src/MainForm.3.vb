@@ -124,6 +124,8 @@ Partial Public Class MainForm
             Select Case lngPictureBoxImage
                 Case 0
                     .Type = FilePropertiesForm.FileType.Category
+                    ' A library's name is its tables' suffix: shown, not renamed here.
+                    .txtName.ReadOnly = True
                 Case Else
                     If _currentNode.LastNode Is Nothing Then
                         .Type = FilePropertiesForm.FileType.ItemFolder

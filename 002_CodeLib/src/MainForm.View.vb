@@ -80,7 +80,7 @@ Partial Public Class MainForm
             NewCommand("Change &Password...", AddressOf ShowUserInfoClick), _
             NewCommand("-", Nothing), _
             NewCommand("&Editor Settings...", AddressOf ChangeIconClick), _
-            NewCommand("Default &Syntax...", AddressOf SetDefaultSyntax)))
+            NewCommand("Default &Syntax...", AddressOf SetDefaultSyntax, Nothing, AddressOf UpdateDefaultSyntaxEnabled)))
         ' External tools from the config's TOOL entries; each Tag is "file|arguments|directory".
         If ToolRegistry.LoadTools() AndAlso ToolRegistry.Tool.Count > 0 Then
             _menuControl.MenuCommands(3).MenuCommands.Add(NewCommand("-", Nothing))

@@ -136,6 +136,41 @@ Public Class JobsLibrariesTests
         Assert.Equal("Bubble sort (slow)", Scalar("SELECT Description FROM [Items" & name & "] WHERE ID = " & id).ToString())
     End Sub
 
+    ' Tools > Default Syntax... works on the current library: after the start, with libraries open
+    ' but none current, it is not offered.
+    <Fact>
+    Public Sub DefaultSyntaxIsOfferedOnlyWithALibraryCurrent()
+        Dim command As Crownwood.Magic.Menus.MenuCommand = Field(Of Crownwood.Magic.Menus.MenuControl)("_menuControl").MenuCommands(3).MenuCommands(7)
+        LibraryConfig.IsEnabled = True
+        Dim name As String = NewName()
+        LibrarySqlTests.CreateLibrary(name)
+        Run("OpenDatabase", name, False)
+        command.OnUpdate(EventArgs.Empty)
+        Assert.False(command.Enabled)
+        Run("OpenDatabase", name, True)
+        command.OnUpdate(EventArgs.Empty)
+        Assert.True(command.Enabled)
+    End Sub
+
+    ' Library popup > Properties...: the name (its tables' suffix) is shown, not offered for a rename.
+    <Fact>
+    Public Sub ALibrarysPropertiesShowItsNameReadOnly()
+        Dim name As String = NewName()
+        LibrarySqlTests.CreateLibrary(name)
+        Run("OpenDatabase", name, True)
+        SetField(form, "SelectedNode", form.tvCodeItems.SelectedNode)
+        Dim nameReadOnly As Boolean
+        Using Answerer(Sub(f)
+                           Dim dialog = TryCast(f, FilePropertiesForm)
+                           If dialog Is Nothing Then Return
+                           nameReadOnly = dialog.txtName.ReadOnly
+                           dialog.btnOK.PerformClick()
+                       End Sub)
+            Run("EditItemPropertiesClick", form, EventArgs.Empty)
+        End Using
+        Assert.True(nameReadOnly)
+    End Sub
+
     ' File > Open, Recent: the ten libraries opened last, the newest first.
     <Fact>
     Public Sub ThePickersRecentListStartsWithTheLibraryOpenedLast()
