@@ -258,11 +258,12 @@ Partial Public Class MainForm
 
                 If result = DialogResult.Yes Then
                     ' X is fixed before the loop, and each pass uses SelectedItems(0) because
-                    ' Remove shifts the next selected bookmark into index 0.
+                    ' Remove shifts the next selected bookmark into index 0. Its Database column
+                    ' names the library it belongs to, which need not be the current one.
                     For D = 0 To X - 1
 
                         Dim cmd As New SqlCommand("UPDATE [Items" & _
-                            LibraryConfig.ConnectionPrefix & "] SET" & _
+                            Me.lvBookmarks.SelectedItems(0).SubItems(1).Text & "] SET" & _
                                 " Bookmark = 0" & _
                             " WHERE ID=" & CInt(Me.lvBookmarks.SelectedItems(0).Tag) & "", LibraryConfig.Connection)
                         LibraryConfig.Command = cmd

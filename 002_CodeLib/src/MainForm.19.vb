@@ -221,6 +221,7 @@ Partial Public Class MainForm
                 If LibraryConfig.Command.ExecuteNonQuery() = 1 Then
                     AddListItem(lvBookmarks, tvCodeItems.SelectedNode.Text, _currentItem.Title, _
                         t, CInt(tvCodeItems.SelectedNode.Tag), CType(tvCodeItems.SelectedNode.LastNode Is Nothing, Boolean))
+                    _menuControl.MenuCommands(1).MenuCommands(9).Enabled = True
                 End If
             Catch rc As Exception
                 MessageBox.Show(rc.Message.ToString(), "New Bookmark...", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

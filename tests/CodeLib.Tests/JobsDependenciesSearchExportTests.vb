@@ -276,9 +276,12 @@ Public Class JobsDependenciesSearchExportTests
 
     <Fact>
     Public Sub BookmarksAreAddedListedOpenedAndDeleted()
+        Dim deleteAll As Crownwood.Magic.Menus.MenuCommand = form._menuControl.MenuCommands(1).MenuCommands(9)
+        Assert.False(deleteAll.Enabled)
         SelectItem(beta)
         Run("AddBookmark", form, EventArgs.Empty)
         Assert.True(CBool(Sql("SELECT Bookmark FROM [Items" & library & "] WHERE ID = @a", beta)))
+        Assert.True(deleteAll.Enabled)
         ' A second bookmark on the same item is refused with a message.
         Dim said As New List(Of String)
         Using AnswerMessageBox(DialogResult.OK, said)
@@ -296,7 +299,9 @@ Public Class JobsDependenciesSearchExportTests
         Run("SelectTreeNode", form.lvBookmarks, EventArgs.Empty)
         Assert.Equal("Beta search", form.tvCodeItems.SelectedNode.Text)
 
-        ' Delete one, then delete all.
+        ' Delete one, then delete all, with another library current: each in its own library.
+        LibrarySqlTests.CreateLibrary("J" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        form.OpenDatabase(LibraryConfig.ConnectionPrefix, True)
         Using AnswerMessageBox(DialogResult.Yes)
             Run("DeleteBookmarkClick", form, EventArgs.Empty)
         End Using
