@@ -8,7 +8,7 @@ Imports Crownwood.Magic.Menus
 Public Class CatalogManager
     Private ReadOnly _owner As MainForm
     Private ReadOnly _view As ICodeLibraryView
-    Private ReadOnly _titles As New List(Of String)
+    Private ReadOnly _titles As New ArrayList
 
     Public Sub New(ByVal owner As MainForm)
         _owner = owner

@@ -71,24 +71,33 @@ Public NotInheritable Class LibraryConfig
     ''' password of up to 15 bytes gives 24 characters, so it fits the 30-character Password column.
     ''' </summary>
     Public Shared Function EncryptString(ByVal text As String, ByVal key As String) As String
-        Using cipher As System.Security.Cryptography.ICryptoTransform = CreateCipher(key).CreateEncryptor()
+        Dim cipher As System.Security.Cryptography.ICryptoTransform = CreateCipher(key).CreateEncryptor()
+        Try
             Dim plain As Byte() = System.Text.Encoding.UTF8.GetBytes(text)
             Return Convert.ToBase64String(cipher.TransformFinalBlock(plain, 0, plain.Length))
-        End Using
+        Finally
+            cipher.Dispose()
+        End Try
     End Function
 
     Public Shared Function DecryptString(ByVal text As String, ByVal key As String) As String
-        Using cipher As System.Security.Cryptography.ICryptoTransform = CreateCipher(key).CreateDecryptor()
+        Dim cipher As System.Security.Cryptography.ICryptoTransform = CreateCipher(key).CreateDecryptor()
+        Try
             Dim data As Byte() = Convert.FromBase64String(text)
             Return System.Text.Encoding.UTF8.GetString(cipher.TransformFinalBlock(data, 0, data.Length))
-        End Using
+        Finally
+            cipher.Dispose()
+        End Try
     End Function
 
     Private Shared Function CreateCipher(ByVal key As String) As System.Security.Cryptography.TripleDES
         Dim des As System.Security.Cryptography.TripleDES = System.Security.Cryptography.TripleDES.Create()
-        Using md5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+        Dim md5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+        Try
             des.Key = md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(key))
-        End Using
+        Finally
+            md5.Dispose()
+        End Try
         des.Mode = System.Security.Cryptography.CipherMode.ECB
         des.Padding = System.Security.Cryptography.PaddingMode.PKCS7
         Return des
@@ -130,10 +139,13 @@ Public NotInheritable Class LibraryConfig
         For Each codec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             If codec.FormatID = System.Drawing.Imaging.ImageFormat.Jpeg.Guid Then jpegCodec = codec
         Next
-        Using parameters As New System.Drawing.Imaging.EncoderParameters(1)
+        Dim parameters As New System.Drawing.Imaging.EncoderParameters(1)
+        Try
             parameters.Param(0) = New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, CLng(quality))
             image.Save(fileName, jpegCodec, parameters)
-        End Using
+        Finally
+            parameters.Dispose()
+        End Try
     End Sub
 
 #End Region

@@ -40,7 +40,7 @@ Partial Public Class MainForm
         _menuControl.Dock = DockStyle.Top
         Dim recentMenu As MenuCommand = NewCommand("Recent Libraries", Nothing)
         ' The popup opens once the menu bar has closed its drop-down (inside it the popup gets no input).
-        AddHandler recentMenu.Click, Sub(s As Object, ev As EventArgs) BeginInvoke(New MethodInvoker(Sub() DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)))
+        AddHandler recentMenu.Click, AddressOf OnRecentMenuClick
         _menuControl.MenuCommands.Add(NewMenu("&File", _
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
             NewCommand("&Close Library", AddressOf ReloadClick), _
@@ -176,19 +176,12 @@ Partial Public Class MainForm
             NewCommand("Select All", AddressOf SelectAllNotes))
         ' The code editor's popup keeps the notes popup's layout (ApplyLanguage and
         ' UpdateMenuState2 address it by index); the editor's own commands serve it.
-        Dim codeEdit As ICSharpCode.TextEditor.TextAreaClipboardHandler = tacCode.ActiveTextAreaControl.TextArea.ClipboardHandler
-        ' Each command is followed by UpdateMenuState2, so the buttons follow its result.
-        Dim codeCommand As Func(Of EventHandler, EventHandler) = Function(act As EventHandler) Sub(s As Object, ev As EventArgs)
-                                                                                                   act(s, ev)
-                                                                                                   UpdateMenuState2()
-                                                                                               End Sub
-        Dim codeUndo As EventHandler = codeCommand(Sub(s As Object, ev As EventArgs) tacCode.Undo())
-        Dim codeRedo As EventHandler = codeCommand(Sub(s As Object, ev As EventArgs) tacCode.Redo())
+        ' Each Tag names the command for OnCodeCommandClick, as the code toolbar's tags do.
         _codeContextMenu = NewPopup( _
-            NewCommand("Undo", codeUndo), NewCommand("Redo", codeRedo), NewCommand("-", Nothing), _
-            NewCommand("Cut", codeCommand(AddressOf codeEdit.Cut)), NewCommand("Copy", codeCommand(AddressOf codeEdit.Copy)), _
-            NewCommand("Paste", codeCommand(AddressOf codeEdit.Paste)), NewCommand("Delete", codeCommand(AddressOf codeEdit.Delete)), _
-            NewCommand("-", Nothing), NewCommand("Select All", codeCommand(AddressOf codeEdit.SelectAll)))
+            NewCommand("Undo", AddressOf OnCodeCommandClick, "tbbCodeUndo"), NewCommand("Redo", AddressOf OnCodeCommandClick, "tbbCodeRedo"), NewCommand("-", Nothing), _
+            NewCommand("Cut", AddressOf OnCodeCommandClick, "tbbCodeCut"), NewCommand("Copy", AddressOf OnCodeCommandClick, "tbbCodeCopy"), _
+            NewCommand("Paste", AddressOf OnCodeCommandClick, "tbbCodePaste"), NewCommand("Delete", AddressOf OnCodeCommandClick, "tbbCodeDelete"), _
+            NewCommand("-", Nothing), NewCommand("Select All", AddressOf OnCodeCommandClick, "tbbCodeSelectAll"))
         _dependencyMenu2 = NewPopup( _
             NewCommand("Add...", AddressOf AddDependencies), _
             NewCommand("Delete", AddressOf OnDeleteDependencyClick))
@@ -256,13 +249,13 @@ Partial Public Class MainForm
         ' Items 4 to 10: undo, redo, cut, copy, paste and delete, served by the editor's own commands.
         For Each item As ToolBarItem In New ToolBarItem() { _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, codeUndo, "tbbCodeUndo", "Undo", "Undo"), _
-            NewItem(ToolBarItemStyle.PushButton, codeRedo, "tbbCodeRedo", "Redo", "Redo"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeUndo", "Undo", "Undo"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeRedo", "Redo", "Redo"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Cut), "tbbCodeCut", "Cut", "Cut"), _
-            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Copy), "tbbCodeCopy", "Copy", "Copy"), _
-            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Paste), "tbbCodePaste", "Paste", "Paste"), _
-            NewItem(ToolBarItemStyle.PushButton, codeCommand(AddressOf codeEdit.Delete), "tbbCodeDelete", "Delete", "Delete")}
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeCut", "Cut", "Cut"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeCopy", "Copy", "Copy"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodePaste", "Paste", "Paste"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeDelete", "Delete", "Delete")}
             EditToolBar.Items.Add(item)
         Next
         _editReBar.Bands.Add(EditToolBar)
@@ -366,10 +359,20 @@ Partial Public Class MainForm
 
         ' ----- Docking panels; Contents order 0 picture, 1 contents, 2 search, 3 bookmark
         DockManager = New Crownwood.Magic.Docking.DockingManager(Me)
-        _codeContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(panelRight, "Picture") With {.Dock = DockStyle.Right})
-        _codeItemsContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents") With {.Dock = DockStyle.Left})
-        _browserContent = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvSearch, "Search") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
-        _bookmarksPanel = DockManager.Contents.Add(New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark") With {.Dock = DockStyle.Bottom, .DisplaySize = New Size(200, 100)})
+        _codeContent = New Crownwood.Magic.Docking.Content(panelRight, "Picture")
+        _codeContent.Dock = DockStyle.Right
+        DockManager.Contents.Add(_codeContent)
+        _codeItemsContent = New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents")
+        _codeItemsContent.Dock = DockStyle.Left
+        DockManager.Contents.Add(_codeItemsContent)
+        _browserContent = New Crownwood.Magic.Docking.Content(lvSearch, "Search")
+        _browserContent.Dock = DockStyle.Bottom
+        _browserContent.DisplaySize = New Size(200, 100)
+        DockManager.Contents.Add(_browserContent)
+        _bookmarksPanel = New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark")
+        _bookmarksPanel.Dock = DockStyle.Bottom
+        _bookmarksPanel.DisplaySize = New Size(200, 100)
+        DockManager.Contents.Add(_bookmarksPanel)
         AddHandler _codeItemsContent.PropertyChanged, AddressOf OnContentPropertyChanged
         ' The menu bar, the toolbar and the status bar keep the window's edges; the panels dock inside them.
         _reBar.SendToBack()
@@ -391,7 +394,7 @@ Partial Public Class MainForm
         AddHandler picPrintDocument.PrintPage, AddressOf OnPrintPage
         ' Mono's preview leaves its PreviewPrintController on the document, so later prints made
         ' no job; a standard one is put back when the preview closes.
-        AddHandler PrintPreviewDialog1.FormClosed, Sub(s, ev) PrintPreviewDialog1.Document.PrintController = New System.Drawing.Printing.StandardPrintController()
+        AddHandler PrintPreviewDialog1.FormClosed, AddressOf OnPrintPreviewClosed
         AddHandler tbContent.SelectionChanged, AddressOf OnContentTabChanged
 
         ' ----- Tree
@@ -531,6 +534,36 @@ Partial Public Class MainForm
         For Each title As String In titles
             list.Columns.Add(title, 100, HorizontalAlignment.Left)
         Next
+    End Sub
+
+    Private Sub OnRecentMenuClick(ByVal sender As Object, ByVal e As EventArgs)
+        BeginInvoke(New MethodInvoker(AddressOf ShowRecentMenu))
+    End Sub
+
+    Private Sub ShowRecentMenu()
+        DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)
+    End Sub
+
+    ''' <summary>
+    ''' The code editor's commands, named by the Tag of the menu command or toolbar button. Each is
+    ''' followed by UpdateMenuState2, so the buttons follow its result.
+    ''' </summary>
+    Private Sub OnCodeCommandClick(ByVal sender As Object, ByVal e As EventArgs)
+        Dim codeEdit As ICSharpCode.TextEditor.TextAreaClipboardHandler = tacCode.ActiveTextAreaControl.TextArea.ClipboardHandler
+        Select Case CStr(sender.Tag)
+            Case "tbbCodeUndo" : tacCode.Undo()
+            Case "tbbCodeRedo" : tacCode.Redo()
+            Case "tbbCodeCut" : codeEdit.Cut(sender, e)
+            Case "tbbCodeCopy" : codeEdit.Copy(sender, e)
+            Case "tbbCodePaste" : codeEdit.Paste(sender, e)
+            Case "tbbCodeDelete" : codeEdit.Delete(sender, e)
+            Case "tbbCodeSelectAll" : codeEdit.SelectAll(sender, e)
+        End Select
+        UpdateMenuState2()
+    End Sub
+
+    Private Sub OnPrintPreviewClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        PrintPreviewDialog1.Document.PrintController = New System.Drawing.Printing.StandardPrintController()
     End Sub
 
 #End Region

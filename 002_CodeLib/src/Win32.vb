@@ -17,8 +17,8 @@ Namespace Win32
 
 #Region " Windows "
 
-        Private Shared Function TopLevelForms() As List(Of Form)
-            Dim forms As New List(Of Form)
+        Private Shared Function TopLevelForms() As ArrayList
+            Dim forms As New ArrayList
             If Form.ActiveForm IsNot Nothing Then forms.Add(Form.ActiveForm)
             For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
                 Dim f As Form = Application.OpenForms(i)
@@ -28,27 +28,34 @@ Namespace Win32
         End Function
 
         Public Shared Function GetForegroundWindow() As IntPtr
-            Dim forms As List(Of Form) = TopLevelForms()
+            Dim forms As ArrayList = TopLevelForms()
             If forms.Count = 0 Then Return IntPtr.Zero
-            Return forms(0).Handle
+            Return CType(forms(0), Form).Handle
         End Function
 
         ''' <summary>wCmd 2 (GW_HWNDNEXT) gives the window below hWnd, 3 the one above; Zero at the end.</summary>
         Public Shared Function GetNextWindow(ByVal hWnd As IntPtr, ByVal wCmd As Integer) As IntPtr
-            Dim forms As List(Of Form) = TopLevelForms()
-            Dim index As Integer = forms.FindIndex(Function(f) f.Handle = hWnd)
+            Dim forms As ArrayList = TopLevelForms()
+            Dim index As Integer = -1
+            For i As Integer = 0 To forms.Count - 1
+                If CType(forms(i), Form).Handle = hWnd Then
+                    index = i
+                    Exit For
+                End If
+            Next
             If index < 0 Then Return IntPtr.Zero
-            index += If(wCmd = 2, 1, -1)
+            If wCmd = 2 Then index += 1 Else index -= 1
             If index < 0 OrElse index >= forms.Count Then Return IntPtr.Zero
-            Return forms(index).Handle
+            Return CType(forms(index), Form).Handle
         End Function
 
         Public Shared Function GetWindowPlacement(ByVal hWnd As IntPtr, ByRef lpwndpl As WINDOWPLACEMENT) As Boolean
             Dim f As Form = TryCast(Control.FromHandle(hWnd), Form)
             If f Is Nothing Then Return False
-            Dim bounds As Rectangle = If(f.WindowState = FormWindowState.Normal, f.Bounds, f.RestoreBounds)
+            Dim bounds As Rectangle
+            If f.WindowState = FormWindowState.Normal Then bounds = f.Bounds Else bounds = f.RestoreBounds
             ' SW_SHOWNORMAL 1, SW_SHOWMINIMIZED 2, SW_SHOWMAXIMIZED 3
-            lpwndpl.showCmd = If(f.WindowState = FormWindowState.Maximized, 3, If(f.WindowState = FormWindowState.Minimized, 2, 1))
+            lpwndpl.showCmd = IIf(f.WindowState = FormWindowState.Maximized, 3, IIf(f.WindowState = FormWindowState.Minimized, 2, 1))
             lpwndpl.rcNormalPosition.left = bounds.Left
             lpwndpl.rcNormalPosition.top = bounds.Top
             lpwndpl.rcNormalPosition.right = bounds.Right
@@ -63,7 +70,8 @@ Namespace Win32
 
         Public Shared Function GetWindowText(ByVal hWnd As IntPtr, ByRef lpString As STRINGBUFFER, ByVal nMaxCount As Integer) As Integer
             Dim c As Control = Control.FromHandle(hWnd)
-            Dim text As String = If(c Is Nothing, "", c.Text)
+            Dim text As String = ""
+            If c IsNot Nothing Then text = c.Text
             If text.Length > nMaxCount - 1 Then text = text.Substring(0, Math.Max(nMaxCount - 1, 0))
             lpString.szText = text
             Return text.Length
@@ -107,7 +115,7 @@ Namespace Win32
         End Class
 
         ' The table's own handles are negative, so they never meet a real HBITMAP (positive).
-        Private Shared ReadOnly _objects As New Dictionary(Of Long, Object)
+        Private Shared ReadOnly _objects As New Hashtable
         Private Shared _nextHandle As Long = -&H1000
 
         Private Shared Function AddObject(ByVal value As Object) As IntPtr
@@ -120,17 +128,15 @@ Namespace Win32
 
         Private Shared Function FindObject(ByVal handle As IntPtr) As Object
             SyncLock _objects
-                Dim value As Object = Nothing
-                _objects.TryGetValue(handle.ToInt64(), value)
-                Return value
+                Return _objects(handle.ToInt64())
             End SyncLock
         End Function
 
         ''' <summary>Drops every handle of value from the table.</summary>
         Private Shared Sub RemoveObject(ByVal value As Object)
             SyncLock _objects
-                Dim keys As New List(Of Long)
-                For Each pair As KeyValuePair(Of Long, Object) In _objects
+                Dim keys As New ArrayList
+                For Each pair As DictionaryEntry In _objects
                     If pair.Value Is value Then keys.Add(pair.Key)
                 Next
                 For Each key As Long In keys
@@ -185,13 +191,16 @@ Namespace Win32
             Dim dest As DeviceContext = TryCast(FindObject(hdcDest), DeviceContext)
             Dim src As DeviceContext = TryCast(FindObject(hdcSrc), DeviceContext)
             If dest Is Nothing OrElse src Is Nothing OrElse dest.Selected Is Nothing Then Return False
-            Using g As Graphics = Graphics.FromImage(dest.Selected)
+            Dim g As Graphics = Graphics.FromImage(dest.Selected)
+            Try
                 If src.IsScreen Then
                     g.CopyFromScreen(nXSrc, nYSrc, nXDest, nYDest, New Size(nWidth, nHeight), CType(dwRop, CopyPixelOperation))
                 Else
                     g.DrawImage(src.Selected, New Rectangle(nXDest, nYDest, nWidth, nHeight), nXSrc, nYSrc, nWidth, nHeight, GraphicsUnit.Pixel)
                 End If
-            End Using
+            Finally
+                g.Dispose()
+            End Try
             Return True
         End Function
 
@@ -209,8 +218,8 @@ Namespace Win32
             Dim bmp As Bitmap = TryCast(FindObject(hObject), Bitmap)
             If bmp Is Nothing Then Return False
             SyncLock _objects
-                For Each pair As KeyValuePair(Of Long, Object) In _objects
-                    If pair.Value Is bmp AndAlso pair.Key > 0 Then FreeHbitmap(New IntPtr(pair.Key))
+                For Each pair As DictionaryEntry In _objects
+                    If pair.Value Is bmp AndAlso CLng(pair.Key) > 0 Then FreeHbitmap(New IntPtr(CLng(pair.Key)))
                 Next
             End SyncLock
             RemoveObject(bmp)
@@ -242,9 +251,12 @@ Namespace Win32
         ''' <summary>Plays a wave file (SND_FILENAME) to the end; False when it can't be played.</summary>
         Public Shared Function PlaySound(ByVal pszSound As String, ByVal hmod As UInteger, ByVal fdwSound As PlaySoundFlags) As Boolean
             Try
-                Using player As New System.Media.SoundPlayer(pszSound)
+                Dim player As New System.Media.SoundPlayer(pszSound)
+                Try
                     player.PlaySync()
-                End Using
+                Finally
+                    player.Dispose()
+                End Try
                 Return True
             Catch ex As Exception
                 Return False
@@ -266,9 +278,12 @@ Namespace Win32
                     If part Is Nothing Then Return INET_E_DOWNLOAD_FAILURE
                     System.IO.File.WriteAllBytes(szFileName, part)
                 Else
-                    Using client As New System.Net.WebClient()
+                    Dim client As New System.Net.WebClient()
+                    Try
                         client.DownloadFile(szURL, szFileName)
-                    End Using
+                    Finally
+                        client.Dispose()
+                    End Try
                 End If
                 Return 0
             Catch ex As Exception
@@ -296,13 +311,18 @@ Namespace Win32
                         Return Convert.FromBase64String(System.Text.RegularExpressions.Regex.Replace(body, "\s", ""))
                     Case "quoted-printable"
                         body = System.Text.RegularExpressions.Regex.Replace(body, "=\r?\n", "")
-                        body = System.Text.RegularExpressions.Regex.Replace(body, "=([0-9A-Fa-f]{2})", Function(m) CStr(ChrW(Convert.ToInt32(m.Groups(1).Value, 16))))
+                        body = System.Text.RegularExpressions.Regex.Replace(body, "=([0-9A-Fa-f]{2})", AddressOf DecodeHexByte)
                         Return latin1.GetBytes(body.TrimEnd(ControlChars.Cr, ControlChars.Lf))
                     Case Else
                         Return latin1.GetBytes(body.TrimEnd(ControlChars.Cr, ControlChars.Lf))
                 End Select
             Next
             Return Nothing
+        End Function
+
+        ''' <summary>The character of a quoted-printable "=XX" match.</summary>
+        Private Shared Function DecodeHexByte(ByVal m As System.Text.RegularExpressions.Match) As String
+            Return CStr(ChrW(Convert.ToInt32(m.Groups(1).Value, 16)))
         End Function
 
 #End Region
