@@ -300,7 +300,7 @@ Public Class JobsDependenciesSearchExportTests
         Assert.Equal("Beta search", form.tvCodeItems.SelectedNode.Text)
 
         ' Delete one, then delete all, with another library current: each in its own library.
-        LibrarySqlTests.CreateLibrary("J" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        CreateLibrary("J" & Guid.NewGuid().ToString("N").Substring(0, 8))
         form.OpenDatabase(LibraryConfig.ConnectionPrefix, True)
         Using AnswerMessageBox(DialogResult.Yes)
             Run("DeleteBookmarkClick", form, EventArgs.Empty)

@@ -143,7 +143,7 @@ Public Class JobsLibrariesTests
         Dim command As Crownwood.Magic.Menus.MenuCommand = Field(Of Crownwood.Magic.Menus.MenuControl)("_menuControl").MenuCommands(3).MenuCommands(7)
         LibraryConfig.IsEnabled = True
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Run("OpenDatabase", name, False)
         command.OnUpdate(EventArgs.Empty)
         Assert.False(command.Enabled)
@@ -156,7 +156,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub ALibrarysPropertiesShowItsNameReadOnly()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Run("OpenDatabase", name, True)
         SetField(form, "SelectedNode", form.tvCodeItems.SelectedNode)
         Dim nameReadOnly As Boolean
