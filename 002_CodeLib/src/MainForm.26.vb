@@ -40,7 +40,7 @@ Partial Public Class MainForm
                 End If
             Next
             relativePath = String.Join("/", urlParts)
-        ElseIf url.StartsWith("/") Then
+        ElseIf url.StartsWith("/") AndAlso url.LastIndexOf(filesFolder) = -1 Then
             relativePath = url.Substring(1)
         ElseIf url.StartsWith("./") Then
             relativePath = url.Substring(2)

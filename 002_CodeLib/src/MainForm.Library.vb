@@ -647,6 +647,13 @@ Partial Public Class MainForm
         Dim source As String = _currentUrl
         _filePath = BasePath & InvalidCharPattern.Replace(LibraryConfig.ConnectionPrefix, "_") & "-" & _currentNode.Tag.ToString() _
                     & "-" & InvalidCharPattern.Replace(lblDescription.Text, "_") & ".mht"
+        If source = _filePath Then
+            ' A stored page (shown from its .mht) keeps the address it was saved from.
+            LibraryConfig.Command = New SqlCommand("SELECT [Description] FROM [Web" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            source = Convert.ToString(LibraryConfig.Command.ExecuteScalar())
+            LibraryConfig.Command.Dispose()
+        End If
         Dim htmlFile As String
         If source.StartsWith("about:blank|") Then
             ' A new page: "about:blank|title|charset".

@@ -42,11 +42,14 @@ namespace CodeLib.Html
 		/// <summary>The loaded page (Nothing before the first page).</summary>
 		public IHTMLDocument2 Document { get { return page; } }
 
-		/// <summary>The HTML of the page; setting it shows that HTML as the page.</summary>
+		/// <summary>
+		/// The HTML of the page; setting it shows that HTML as the page, at the page's address
+		/// (about:blank after Clear), so that its relative links still resolve.
+		/// </summary>
 		public string Html
 		{
 			get { return page == null ? "" : page.Html; }
-			set { Show(new PageDocument(value, "about:blank", "utf-8")); }
+			set { Show(new PageDocument(value, page == null || address.Length == 0 ? "about:blank" : page.url, "utf-8")); }
 		}
 
 		/// <summary>The inner HTML of the page's body; setting it shows a page with that body.</summary>

@@ -1,6 +1,6 @@
 ' Issue 17: the classes nothing opened, joined where the program has a place for them:
-' DateTimeForm behind the notes toolbar's Insert Date/Time (InsertDateTime), WebEditorForm behind
-' the web tab's edit button (EditPageSource, toolbar item 10). No database is needed for these paths.
+' DateTimeForm behind the notes toolbar's Insert Date/Time (InsertDateTime); WebEditorForm's test
+' is JobsWebTests' edit-page test. No database is needed for these paths.
 Public Class JobsUnjoinedTests
     Implements IDisposable
 
@@ -52,29 +52,6 @@ Public Class JobsUnjoinedTests
             MainViewTests.ClickToolBarItem(form, "tbbDate")
         End Using
         Assert.Equal("Stamp:", form.rtbNotes.Text.Trim())
-    End Sub
-
-    <Fact>
-    Public Sub EditButtonOpensThePageHtmlInWebEditorFormAndShowsTheEdit()
-        ' No item is selected, so SavePage stores nothing; the edited HTML becomes the page shown.
-        form.AxWebBrowser1.webBrowser.Html = "<html><body><p>Before</p></body></html>"
-        Dim editButton As UtilityLibrary.CommandBars.ToolBarItem = MainViewTests.ControlsOf(form).OfType(Of UtilityLibrary.CommandBars.ToolBarEx)() _
-            .SelectMany(Function(bar) bar.Items.Cast(Of UtilityLibrary.CommandBars.ToolBarItem)()).First(Function(item) CStr(item.Tag) = "tbbWebEdit")
-        Dim shown As String = Nothing
-        Dim checkedWhileEditing As Boolean
-        Using WhenDialogOpens(Of WebEditorForm)(Sub(editor)
-                                                    shown = editor.tacCode.Text
-                                                    checkedWhileEditing = editButton.Checked
-                                                    editor.tacCode.Text = "<html><body><p>After</p></body></html>"
-                                                    MainViewTests.ClickToolBarItem(editor, "tbbOK")
-                                                End Sub)
-            editButton.Enabled = True ' SetToolBarState enables it once a page is loaded by a user with write rights
-            MainViewTests.ClickToolBarItem(form, "tbbWebEdit")
-        End Using
-        Assert.Equal("<html><body><p>Before</p></body></html>", shown)
-        Assert.True(checkedWhileEditing)
-        Assert.False(editButton.Checked)
-        Assert.Equal("<html><body><p>After</p></body></html>", form.AxWebBrowser1.webBrowser.Html)
     End Sub
 
 End Class

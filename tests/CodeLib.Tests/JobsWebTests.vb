@@ -93,12 +93,13 @@ Public Class JobsWebTests
         Return form.AxWebBrowser1.webBrowser.Controls(0).Text
     End Function
 
-    ' Removes the item's cached page and saved frames, so the page can only come from the database.
+    ' Removes the item's cached page, saved frames and pictures, so the page can only come from the database.
     Private Sub ClearCache()
         Dim mht As String = CStr(GetField("_filePath"))
         For Each cached As String In New String() {mht, Path.ChangeExtension(mht, ".htm"), Path.Combine(Path.GetDirectoryName(mht), "0.htm"), Path.Combine(Path.GetDirectoryName(mht), "1.htm")}
             File.Delete(cached)
         Next
+        Directory.Delete(Path.ChangeExtension(mht, Nothing) & "_files", True)
     End Sub
 
     Private Shared Function ButtonOf(ByVal parent As Control, ByVal text As String) As Button
@@ -228,12 +229,37 @@ Public Class JobsWebTests
         Assert.Equal(File.ReadAllBytes(CStr(GetField("_filePath"))), File.ReadAllBytes(Path.Combine(folder, Path.GetFileName(CStr(GetField("_filePath"))))))
     End Sub
 
+    ' Edit Page (toolbar item 10, checked while editing): WebEditorForm gets the page's HTML, and OK
+    ' stores the edit with its picture under the page's own address.
+    Private Function EditPage(ByVal word As String, ByVal replacement As String) As String
+        Dim bar As UtilityLibrary.CommandBars.ToolBarEx = CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx)
+        Dim shown As String = Nothing
+        Using WhenFormOpens(Of WebEditorForm)(Sub(editor)
+                                                  Assert.True(bar.Items(10).Checked)
+                                                  shown = editor.tacCode.Text
+                                                  editor.tacCode.Text = shown.Replace(word, replacement)
+                                                  MainViewTests.ClickToolBarItem(editor, "tbbOK")
+                                              End Sub)
+            MainViewTests.ClickToolBarItem(form, "tbbWebEdit")
+        End Using
+        Assert.False(bar.Items(10).Checked)
+        Return shown
+    End Function
+
     <Fact>
-    Public Sub RefreshLoadsThePageAgain()
+    Public Sub EditPageOkStoresTheEditWithItsPictureAndAddress()
         OpenPage("pic.html")
-        File.WriteAllText(Path.Combine(site, "pic.html"), "<html><body><p>A blue picture.</p></body></html>")
-        Invoke("RefreshPage", form, EventArgs.Empty)
+        SaveWith(0)
+        Assert.Equal(form.AxWebBrowser1.webBrowser.Html, EditPage("red", "blue"))
         Assert.Contains("A blue picture.", ShownText())
+        ' Again on the page as a later session shows it: from the database, its picture only in the .mht.
+        ClearCache()
+        Invoke("ExportPage")
+        EditPage("blue", "green")
+        Dim row As Object() = StoredPage()
+        Assert.Equal(Path.Combine(site, "pic.html"), row(0))
+        Assert.Contains("Content-Type: image/png", CStr(row(1)))
+        Assert.Equal("A green picture.", row(2))
     End Sub
 
     <Fact>
