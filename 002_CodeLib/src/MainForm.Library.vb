@@ -409,7 +409,7 @@ Partial Public Class MainForm
         While reader.Read()
             Dim item As ListViewItem = lvChildParent.Items.Add(reader("Description").ToString())
             item.Tag = CInt(reader("ID"))
-            item.ImageIndex = If(CBool(reader("bChild")), 5, 2)
+            item.ImageIndex = IIf(CBool(reader("bChild")), 5, 2)
             item.SubItems.Add(reader("DateAdded").ToString())
         End While
         lvChildParent.EndUpdate()
@@ -672,11 +672,12 @@ Partial Public Class MainForm
             command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
             command.ExecuteNonQuery()
             command.Dispose()
-            If textBody = "" Then
-                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE]) VALUES (" & CInt(_currentNode.Tag) & ", @FILE)", _filePath, LibraryConfig.Connection)
-            Else
-                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (" & CInt(_currentNode.Tag) & ", @FILE, @TextBody)", _filePath, LibraryConfig.Connection, textBody)
-            End If
+            LibraryConfig.Command = New SqlCommand("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (@CodeID, @FILE, @TextBody)", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image).Value = File.ReadAllBytes(_filePath)
+            LibraryConfig.Command.Parameters.Add("@TextBody", SqlDbType.NText).Value = IIf(textBody = "", DBNull.Value, textBody)
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             command = New SqlCommand("UPDATE [Web" & LibraryConfig.ConnectionPrefix & "] SET [Description] = @Description WHERE CodeID = @CodeID", LibraryConfig.Connection)
             command.Parameters.Add("@Description", SqlDbType.NVarChar, 255).Value = source
             command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
@@ -719,7 +720,8 @@ Partial Public Class MainForm
             Next
             For Each url As String In links
                 ' A saved frame is already a local file; it goes into the .mht as it is.
-                Dim localPath As String = If(Path.IsPathRooted(url) AndAlso File.Exists(url), url, LocalizeResource(url, html, document.url))
+                Dim localPath As String = url
+                If Not (Path.IsPathRooted(url) AndAlso File.Exists(url)) Then localPath = LocalizeResource(url, html, document.url)
                 If Not localPath Is Nothing AndAlso File.Exists(localPath) AndAlso Not _attachments.Contains(localPath) Then _attachments.Add(localPath)
             Next
         End If

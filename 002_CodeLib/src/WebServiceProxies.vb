@@ -27,16 +27,20 @@ Friend Class WebServiceCall
         request.Timeout = timeout
         request.ContentType = "application/x-www-form-urlencoded"
         request.ContentLength = body.Length
-        Using s As Stream = request.GetRequestStream()
+        Dim s As Stream = request.GetRequestStream()
+        Try
             s.Write(body, 0, body.Length)
-        End Using
+        Finally
+            s.Close()
+        End Try
 
         Dim reply As String
-        Using response As WebResponse = request.GetResponse()
-            Using r As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-                reply = r.ReadToEnd()
-            End Using
-        End Using
+        Dim response As WebResponse = request.GetResponse()
+        Try
+            reply = New StreamReader(response.GetResponseStream(), Encoding.UTF8).ReadToEnd()
+        Finally
+            response.Close()
+        End Try
 
         ' The binding answers with one XML element holding the string; plain text passes as is.
         Try
