@@ -9,7 +9,7 @@ Public Class JobsLibrariesTests
     Private ReadOnly form As New MainForm()
 
     Public Sub New()
-        LibrarySqlTests.OpenCodeLib()
+        OpenCodeLib()
         GetType(MainForm).GetMethod("InitializeMainView", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
         Dim handle As IntPtr = form.Handle
         form.tvCodeItems.Nodes.Add("Code Library")
@@ -68,7 +68,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub OpeningALibraryShowsItsItemsAndSelectingOneShowsItsCode()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Dim parentId As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Sort routines', '', 0, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
         Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Quick sort', 'qsort(a)', 1, 2, " & parentId & ")")
 
@@ -87,8 +87,8 @@ Public Class JobsLibrariesTests
     Public Sub WindowMenuSwitchesAndTheTabCloseButtonClosesTheLibrary()
         Dim first As String = NewName()
         Dim second As String = NewName()
-        LibrarySqlTests.CreateLibrary(first)
-        LibrarySqlTests.CreateLibrary(second)
+        CreateLibrary(first)
+        CreateLibrary(second)
         Run("OpenDatabase", first, True)
         Run("OpenDatabase", second, True)
 
@@ -109,8 +109,8 @@ Public Class JobsLibrariesTests
     Public Sub CloseAllClosesLibrariesOpenedAtTheStart()
         Dim first As String = NewName()
         Dim second As String = NewName()
-        LibrarySqlTests.CreateLibrary(first)
-        LibrarySqlTests.CreateLibrary(second)
+        CreateLibrary(first)
+        CreateLibrary(second)
         Run("OpenDatabase", first, False)
         Run("OpenDatabase", second, False)
         LibraryConfig.ConnectionPrefix = ""
@@ -125,7 +125,7 @@ Public Class JobsLibrariesTests
     <Fact>
     Public Sub RenameWithoutAnOpenLabelEditUpdatesTheItem()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Dim id As Integer = CInt(Scalar("INSERT INTO [Items" & name & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Bubble sort', '', 1, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
         Run("OpenDatabase", name, True)
         Dim item As TreeNode = form.tvCodeItems.Nodes(0).Nodes(0).Nodes(0)
@@ -136,11 +136,46 @@ Public Class JobsLibrariesTests
         Assert.Equal("Bubble sort (slow)", Scalar("SELECT Description FROM [Items" & name & "] WHERE ID = " & id).ToString())
     End Sub
 
+    ' Tools > Default Syntax... works on the current library: after the start, with libraries open
+    ' but none current, it is not offered.
+    <Fact>
+    Public Sub DefaultSyntaxIsOfferedOnlyWithALibraryCurrent()
+        Dim command As Crownwood.Magic.Menus.MenuCommand = Field(Of Crownwood.Magic.Menus.MenuControl)("_menuControl").MenuCommands(3).MenuCommands(7)
+        LibraryConfig.IsEnabled = True
+        Dim name As String = NewName()
+        CreateLibrary(name)
+        Run("OpenDatabase", name, False)
+        command.OnUpdate(EventArgs.Empty)
+        Assert.False(command.Enabled)
+        Run("OpenDatabase", name, True)
+        command.OnUpdate(EventArgs.Empty)
+        Assert.True(command.Enabled)
+    End Sub
+
+    ' Library popup > Properties...: the name (its tables' suffix) is shown, not offered for a rename.
+    <Fact>
+    Public Sub ALibrarysPropertiesShowItsNameReadOnly()
+        Dim name As String = NewName()
+        CreateLibrary(name)
+        Run("OpenDatabase", name, True)
+        SetField(form, "SelectedNode", form.tvCodeItems.SelectedNode)
+        Dim nameReadOnly As Boolean
+        Using Answerer(Sub(f)
+                           Dim dialog = TryCast(f, FilePropertiesForm)
+                           If dialog Is Nothing Then Return
+                           nameReadOnly = dialog.txtName.ReadOnly
+                           dialog.btnOK.PerformClick()
+                       End Sub)
+            Run("EditItemPropertiesClick", form, EventArgs.Empty)
+        End Using
+        Assert.True(nameReadOnly)
+    End Sub
+
     ' File > Open, Recent: the ten libraries opened last, the newest first.
     <Fact>
     Public Sub ThePickersRecentListStartsWithTheLibraryOpenedLast()
         Dim name As String = NewName()
-        LibrarySqlTests.CreateLibrary(name)
+        CreateLibrary(name)
         Scalar("UPDATE [CodeTable] SET LastOpenTime = '2000-01-01' WHERE TableName = '" & name & "'")
         Run("OpenDatabase", name, True)
 
