@@ -171,9 +171,16 @@ Public Class LoginForm
             LibraryConfig.Connection.Close()
         End If
 
-        RemoveHandler MyBase.Closing, AddressOf frmLogin_Closing
-        Application.Exit()
-        End
+        ' Mono's Application.Exit closes and disposes each form before it raises the next one's
+        ' Closing, so MainForm's finds its WaitForm disposed and fails. End comes whatever it does,
+        ' with MainForm (the owner) disposed first: Mono finalizes the forms left at End on another
+        ' thread, where they fail.
+        Try
+            Application.Exit()
+        Finally
+            Me.Owner.Dispose()
+            End
+        End Try
 
     End Sub
 
@@ -187,6 +194,8 @@ Public Class LoginForm
     End Sub
 
     Private Sub frmLogin_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
+        ' Mono's Application.Exit raises Closing again on every open form, this one too.
+        RemoveHandler MyBase.Closing, AddressOf frmLogin_Closing
         ExitApplication(Me, Nothing)
 
     End Sub

@@ -71,25 +71,50 @@ Public Class LoginTests
         login.Close()
     End Sub
 
-    ' Cancel or Escape closes the dialog: Closing ends the program through Application.Exit, which
-    ' raises Closing on every open form. The test stops it there, before End; each end begun
-    ' disposes LibraryConfig.Command, and a second one stops it too.
+    ' Cancel or Escape closes the dialog: its Closing ends the program, once. Application.Exit raises
+    ' Closing again on every open form; here each end begun is stopped at its first step, the
+    ' command it disposes.
     <Fact>
-    Public Sub ClosingWithoutLogInEndsTheProgramThroughApplicationExit()
+    Public Sub ClosingEndsTheProgramOnce()
         Dim login As New LoginForm()
         login.Show()
         Dim ends As Integer = 0
         LibraryConfig.Command = New SqlCommand()
         AddHandler LibraryConfig.Command.Disposed, Sub()
                                                        ends += 1
-                                                       If ends > 1 Then Throw New InvalidOperationException("Closing began the end again")
+                                                       Throw New OperationCanceledException()
                                                    End Sub
-        AddHandler login.FormClosing, Sub(s, e)
-                                          If e.CloseReason = CloseReason.ApplicationExitCall Then Throw New OperationCanceledException()
-                                      End Sub
-        Dim ex = Assert.Throws(Of TargetInvocationException)(Sub() Invoke(login, "OnClosing", New System.ComponentModel.CancelEventArgs()))
-        Assert.IsType(Of OperationCanceledException)(ex.InnerException)
+        For i = 1 To 2
+            Try
+                Invoke(login, "OnClosing", New System.ComponentModel.CancelEventArgs())
+            Catch ex As TargetInvocationException When TypeOf ex.InnerException Is OperationCanceledException
+            End Try
+        Next
+        Assert.Equal(1, ends)
         login.Dispose()
+    End Sub
+
+    ' Escape on the login at the start ends the program without an error: in a process of its own,
+    ' as End ends the process.
+    <Fact>
+    Public Sub EscapeOnTheLoginAtTheStartEndsTheProgram()
+        If Environment.GetEnvironmentVariable("CODELIB_ESCAPE_LOGIN") = "1" Then
+            UseTestProfile()
+            Dim form As New MainForm()
+            Answerer(Sub(f) If TypeOf f Is LoginForm Then Invoke(f, "ProcessDialogKey", Keys.Escape))
+            form.Show()
+            Pump(Function() False, 60, "the end")
+        End If
+        Dim run As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method CodeLib.Tests.LoginTests.EscapeOnTheLoginAtTheStartEndsTheProgram -noshadow",
+            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.exe"), GetType(LoginTests).Assembly.Location))
+        run.UseShellExecute = False
+        run.RedirectStandardOutput = True
+        run.EnvironmentVariables("CODELIB_ESCAPE_LOGIN") = "1"
+        run.EnvironmentVariables("HOME") = Path.Combine(Path.GetTempPath(), UniqueName("home"))
+        Dim child = Process.Start(run)
+        Dim output = child.StandardOutput.ReadToEndAsync()
+        If Not child.WaitForExit(120000) Then child.Kill()
+        Assert.True(child.HasExited AndAlso child.ExitCode = 0, output.Result)
     End Sub
 
     ' The profile list holds the profiles with the one in use selected; "..." opens the profiles dialog.
