@@ -54,6 +54,7 @@ Public Class ConnectionProfilesForm
         If f.ShowDialog() = DialogResult.OK Then
             fillList(f.ProfileName)
         End If
+        f.Dispose()
     End Sub
 
     Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -62,6 +63,7 @@ Public Class ConnectionProfilesForm
         If f.ShowDialog() = DialogResult.OK Then
             fillList(f.ProfileName)
         End If
+        f.Dispose()
     End Sub
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged

@@ -41,6 +41,7 @@ Partial Class MainForm
         .Save(LibraryConfig.ConfigPath)
       End With
     End If
+    f.Dispose()
   End Sub
 
 

@@ -457,6 +457,7 @@ NextLoop:
             End If
 
         End With
+        ftmpExportDialog.Dispose()
 
     End Sub
 

@@ -293,6 +293,7 @@ Partial Public Class MainForm
                 LibraryConfig.Command.Dispose()
             End Try
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub UpdateViewMenuChecks(ByVal sender As Object, ByVal e As System.EventArgs)

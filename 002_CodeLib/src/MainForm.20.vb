@@ -368,6 +368,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
         ' DateTimeForm; Cancel inserts nothing.
         Dim picker As New DateTimeForm
         If picker.ShowDialog(Me) = DialogResult.OK Then rtbNotes.SelectedText = picker.ListBox1.Text
+        picker.Dispose()
 
         UpdateToolBarState()
 

@@ -94,6 +94,7 @@ Partial Public Class MainForm
                             LibraryConfig.Command.Dispose()
                         End If
                         RemoveFileItem(fi.Name, id)
+                        dr.Dispose()
                     Else
                         ' Declining keeps the stored file and returns False without inserting.
                         dr.Dispose()

@@ -352,6 +352,7 @@ Partial Public Class MainForm
                 Me._toolBar.Items.Item(1).Enabled = False
             End If
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub EditTitle(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -369,6 +370,7 @@ Partial Public Class MainForm
 
             SavePage(Me, Nothing)
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub NavigateTo(ByVal address As String)

@@ -135,6 +135,7 @@ Partial Public Class MainForm
 
             Me.ov("")
         End If
+        dependencyForm.Dispose()
     End Sub
 
 #End Region

@@ -109,6 +109,7 @@ Partial Public Class MainForm
                 LibraryConfig.Reader.Close()
             End If
             .ShowDialog()
+            .Dispose()
         End With
     End Sub
 
@@ -150,6 +151,7 @@ Partial Public Class MainForm
                 End If
 
         End Select
+        dlgRename.Dispose()
     End Sub
 
     Private Sub SelectDatabaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -162,6 +164,7 @@ Partial Public Class MainForm
         If dlgSelect.dbName <> "" Then
             OpenDatabase(dlgSelect.dbName, True)
         End If
+        dlgSelect.Dispose()
         _mainToolBar.Items(3).Checked = False
     End Sub
 
@@ -339,6 +342,7 @@ Partial Public Class MainForm
     Private Sub ShowAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim general As UserManagerForm = New UserManagerForm()
         general.ShowDialog()
+        general.Dispose()
     End Sub
 
     Private Sub ShowUserInfoClick(ByVal sender As System.Object, ByVal e As System.EventArgs)

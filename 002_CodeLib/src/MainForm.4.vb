@@ -127,6 +127,7 @@ Partial Public Class MainForm
                 .Icon = Me.Icon
             End With
             helpForm.ShowDialog()
+            helpForm.Dispose()
             ' The file is checked again because the dialog may have fetched it; if it is still
             ' absent, no help is shown.
             If File.Exists(filePath) Then
@@ -137,6 +138,7 @@ Partial Public Class MainForm
     Private Sub ShowOptionsDialog(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSysAbout.Click
         Dim osDialog As New OptionsDialog
         osDialog.ShowDialog()
+        osDialog.Dispose()
     End Sub
     Private Sub ShowFileContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If e.Button = MouseButtons.Right Then

@@ -354,12 +354,14 @@ Partial Public Class MainForm
         si._hashSearchFields = hashSearchFields
         si._cbSearch = tcbSearch
         RunSearch(si.ShowSearchDialog(), si._arrSearchDB, hashSearchFields)
+        si.Dispose()
         _mainToolBar.Items(18).Checked = False
     End Sub
 
     Private Sub ShowAboutDialog(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim frm As New BugReportForm()
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
 #End Region '' End Menus

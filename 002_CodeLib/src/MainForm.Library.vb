@@ -695,6 +695,7 @@ Partial Public Class MainForm
             SavePage(Me, Nothing)
         End If
         _toolBar.Items(10).Checked = False
+        editor.Dispose()
     End Sub
 
     ''' <summary>

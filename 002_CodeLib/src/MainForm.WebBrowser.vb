@@ -78,6 +78,7 @@ Partial Public Class MainForm 'main form class
             Me.Cursor = Cursors.Default
 
         End If
+        dialog.Dispose()
 
     End Sub
 

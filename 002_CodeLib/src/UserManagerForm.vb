@@ -52,6 +52,7 @@ Partial Public Class UserManagerForm
         Dim f As New EditUserForm(lvUsers)
         f.Text = "Add User"
         f.ShowDialog()
+        f.Dispose()
         ' The dialog is given lvUsers, so the count is read again after it closes.
         StatusBarPanel1.Text = lvUsers.Items.Count.ToString + " Users"
     End Sub
@@ -95,6 +96,7 @@ Partial Public Class UserManagerForm
                 f.Text = "Edit User"
                 f.txtLogin.Text = listView.SubItems(0).Text
                 f.ShowDialog()
+                f.Dispose()
             End If
         End If
     End Sub
