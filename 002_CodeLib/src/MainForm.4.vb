@@ -371,5 +371,6 @@ Partial Public Class MainForm
                 LibraryConfig.Command.Dispose()
             End Try
         End If
+        scriptProperties.Dispose()
     End Sub
 End Class
