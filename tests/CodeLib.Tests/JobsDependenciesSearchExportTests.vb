@@ -80,7 +80,7 @@ Public Class JobsDependenciesSearchExportTests
 
     ' Works the first open form that fits while the caller waits in ShowDialog or MessageBox.Show.
     Private Shared Function WhenFormOpens(ByVal fits As Func(Of Form, Boolean), ByVal act As Action(Of Form)) As Timer
-        Dim t As New Timer With {.Interval = 50}
+        Dim t As New DialogAnswerer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                Dim open As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso fits(f))
                                If open Is Nothing Then Return

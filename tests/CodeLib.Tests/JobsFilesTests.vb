@@ -58,7 +58,7 @@ Public Class JobsFilesTests
     ' Answers every message box or dialog that opens while the handler runs; seen gets each
     ' dialog before it is closed (a ViewerForm is closed without an answer).
     Private Shared Function AnswerDialogs(ByVal answer As DialogResult, Optional ByVal seen As Action(Of Form) = Nothing) As Timer
-        Dim t As New Timer With {.Interval = 100}
+        Dim t As New DialogAnswerer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                    If Not f.Modal Then Continue For
@@ -126,8 +126,8 @@ Public Class JobsFilesTests
         Assert.Equal(body.Length, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'module.vb' AND CodeID = " & codeId)))
     End Sub
 
-    ' Job: drop files; a second file of a name already attached asks before replacing, and No
-    ' keeps the stored one. The stored body is as long as the file (no placeholder byte left).
+    ' Job: drop files; a second file of a name already attached asks before replacing: No keeps
+    ' the stored one, Yes replaces it. The stored body is as long as the file (no placeholder byte left).
     <Fact>
     Public Sub DroppedFileOfAnAttachedNameIsReplacedOnlyWhenConfirmed()
         Dim file As String = WriteFile("notes.txt", Text.Encoding.ASCII.GetBytes("first"))
@@ -142,6 +142,10 @@ Public Class JobsFilesTests
         Assert.Equal(New String() {"FileDescriptionDialog"}, asked.ToArray())
         Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
         Assert.Equal(5, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
+        Using AnswerDialogs(DialogResult.Yes)
+            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        End Using
+        Assert.Equal(14, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
     End Sub
 
     ' Job: link a folder (path only); linking it again is refused with a message.

@@ -121,6 +121,7 @@ Public Class JobsSessionTests
         Dim t = Answerer(Sub(f)
                              If TypeOf f Is ConnectionDialog Then
                                  Dim d = CType(f, ConnectionDialog)
+                                 If d.txtProfile.Text = "" Then d.btnCancel.PerformClick() : Return
                                  If d.txtProfile.Text = "Test" Then d.txtLogin.Text = "other"
                                  d.btnOK.PerformClick()
                              ElseIf IsMessageBox(f) Then
@@ -128,6 +129,9 @@ Public Class JobsSessionTests
                              End If
                          End Sub)
         Try
+            ' New, then Cancel: nothing is added.
+            form.btnNew.PerformClick()
+            Assert.Equal(1, form.ListView1.Items.Count)
             form.btnEdit.PerformClick()
             Assert.Equal("other", Profile("Test")("UserName").InnerText)
             form.btnDefault.PerformClick()
@@ -368,6 +372,28 @@ Public Class JobsSessionTests
         Finally
             CloseProgram(form)
         End Try
+    End Sub
+
+    ' Issue 20: each dialog of these menus is closed unused; the answerer checks that its caller
+    ' disposed it (Mono's finalizer crashed the program on dialogs left to it).
+    <Fact>
+    Public Sub DialogsOfTheMenusAreDisposedOnceClosed()
+        Dim form = StartProgram()
+        Dim shown As New HashSet(Of String)
+        Dim t = Answerer(Sub(f)
+                             If Not IsMessageBox(f) Then shown.Add(f.GetType().Name)
+                             f.DialogResult = IIf(IsMessageBox(f), DialogResult.OK, DialogResult.Cancel)
+                         End Sub)
+        Try
+            OpenLibraryWithItem(form)
+            For Each handler In {"ShowAboutClick", "ShowOptionsDialog", "ShowAboutDialog", "ShowHelpFile", "SelectDatabaseClick", "EditItemPropertiesClick", "ShowDatabasePropertiesClick", "SetDefaultSyntax", "InitializeSearch"}
+                Invoke(form, handler, form, EventArgs.Empty)
+            Next
+        Finally
+            CloseProgram(form)
+            t.Dispose()
+        End Try
+        Assert.Equal(9, shown.Count)
     End Sub
 
     <Fact>

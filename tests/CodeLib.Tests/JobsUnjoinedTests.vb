@@ -20,7 +20,7 @@ Public Class JobsUnjoinedTests
 
     ' Works the dialog of type T that a modal ShowDialog shows while it waits: act gets it once.
     Private Shared Function WhenDialogOpens(Of T As Form)(ByVal act As Action(Of T)) As Timer
-        Dim timer As New Timer With {.Interval = 50}
+        Dim timer As New DialogAnswerer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim dialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
                                    If dialog Is Nothing OrElse Not dialog.Visible Then Return

@@ -58,7 +58,7 @@ Public Class JobsWebTests
 
     ' Works the first open form of type T (that fits) while a modal call waits.
     Private Shared Function WhenFormOpens(Of T As Form)(ByVal act As Action(Of T), Optional ByVal fits As Func(Of T, Boolean) = Nothing) As Timer
-        Dim timer As New Timer With {.Interval = 50}
+        Dim timer As New DialogAnswerer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim shown As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (fits Is Nothing OrElse fits(f)))
                                    If shown Is Nothing Then Return

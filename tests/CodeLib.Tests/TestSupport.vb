@@ -38,7 +38,7 @@ Friend Module TestSupport
 
     ' Every tick, hands each open form but the main window to answer (login, message boxes).
     Friend Function Answerer(ByVal answer As Action(Of Form)) As Timer
-        Dim t As New Timer With {.Interval = 100}
+        Dim t As New DialogAnswerer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                    If Not TypeOf f Is MainForm AndAlso f.Visible Then answer(f)
@@ -47,6 +47,24 @@ Friend Module TestSupport
         t.Start()
         Return t
     End Function
+
+    ' A timer whose Tick answers dialogs. Disposed once the job has run, it checks that each of
+    ' the program's modal dialogs it saw open was disposed by its caller: one left to Mono's
+    ' finalizer crashes the program (Form.Dispose lays out its owner from the finalizer thread).
+    Friend Class DialogAnswerer
+        Inherits Timer
+        Private ReadOnly seen As New HashSet(Of Form)
+
+        Protected Overrides Sub OnTick(ByVal e As EventArgs)
+            seen.UnionWith(Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso f.GetType().Assembly Is GetType(MainForm).Assembly))
+            MyBase.OnTick(e)
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            MyBase.Dispose(disposing)
+            If disposing Then Assert.All(seen, Sub(f) Assert.True(f.IsDisposed, f.GetType().Name & " was left for the finalizer"))
+        End Sub
+    End Class
 
     ' Logs in as Admin with the empty password and says OK to any message box.
     Friend Sub AnswerLoginAndMessages(ByVal f As Form)
