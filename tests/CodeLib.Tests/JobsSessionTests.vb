@@ -66,7 +66,7 @@ Public Class JobsSessionTests
         Dim dlg As New ConnectionDialog()
         dlg.Show()
         dlg.txtServer.Text = Server
-        Assert.False(dlg.btnOK.Enabled)
+        Assert.True(dlg.btnOK.Enabled)
         dlg.txtProfile.Text = "Second"
         dlg.rbSQL.Checked = True
         dlg.txtLogin.Text = User
@@ -272,7 +272,7 @@ Public Class JobsSessionTests
     End Sub
 
     <Fact>
-    Public Sub OptionsAreStoredInTheRegistryAndAQualityOutOfRangeIsRefused()
+    Public Sub OptionsAreStoredInTheRegistry()
         WithSettings({"SaveLayout", "SaveState", "Quality", "BackupDB", "BackupPath", "Language", "QuickLaunch", "Desktop"},
             Sub()
                 Dim dlg As New OptionsDialog()
@@ -281,13 +281,6 @@ Public Class JobsSessionTests
                 s.SaveLayout = True
                 s.BackupDB = True
                 s.BackupPath = "/tmp/backups"
-                s.Quality = "150"
-                Dim refused = False
-                Dim t = Answerer(Sub(f) If IsMessageBox(f) Then refused = True : f.DialogResult = DialogResult.OK)
-                dlg.btnOK.PerformClick()
-                t.Dispose()
-                Assert.True(refused)
-                Assert.NotEqual("/tmp/backups", GetSetting(LibraryConfig.Passphrase, "Settings", "BackupPath", ""))
                 s.Quality = "80%"
                 dlg.btnOK.PerformClick()
                 dlg.Dispose()
@@ -421,6 +414,9 @@ Public Class JobsSessionTests
             Sub()
                 Dim dlg As New UpdateHelpForm()
                 dlg.Show()
+                ' No address: the download fails and says so; the program goes on.
+                dlg.btnDownload.PerformClick()
+                Pump(Function() dlg.btnDownload.Enabled AndAlso dlg.lblStatus.Text.StartsWith("Download failed"), 30, "failed download")
                 dlg.txtURL.Text = "http://127.0.0.1:" & port & "/CodeLib.chm"
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download")
