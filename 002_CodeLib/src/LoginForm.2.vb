@@ -99,7 +99,7 @@ Public Class LoginForm
                 isUserFound = True
             End If
 
-            If (Me.txtPassword.Text.Trim().ToLower() = PassWord) Then
+            If (Me.txtPassword.Text.Trim() = PassWord) Then
                 isLoggedIn = True
             End If
         End If
@@ -136,6 +136,7 @@ Public Class LoginForm
 
     Private Sub frmLogin_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.txtLogin.Text = GetSetting(LibraryConfig.Passphrase, "Settings", "Login", "Admin")
+        LoadProfile(LibraryConfig.DefaultSetting)
     End Sub
 
     Private Sub ExitApplication(ByVal sender As Object, ByVal e As EventArgs)
@@ -170,8 +171,16 @@ Public Class LoginForm
             LibraryConfig.Connection.Close()
         End If
 
-        Application.Exit()
-        End
+        ' Mono's Application.Exit closes and disposes each form before it raises the next one's
+        ' Closing, so MainForm's finds its WaitForm disposed and fails. End comes whatever it does,
+        ' with MainForm (the owner) disposed first: Mono finalizes the forms left at End on another
+        ' thread, where they fail.
+        Try
+            Application.Exit()
+        Finally
+            Me.Owner.Dispose()
+            End
+        End Try
 
     End Sub
 
@@ -185,9 +194,63 @@ Public Class LoginForm
     End Sub
 
     Private Sub frmLogin_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
+        ' Mono's Application.Exit raises Closing again on every open form, this one too.
+        RemoveHandler MyBase.Closing, AddressOf frmLogin_Closing
         ExitApplication(Me, Nothing)
 
     End Sub
+
+    Private Sub LoadProfile(Optional ByVal sProfileName As String = "")
+        cbProfileName.BeginUpdate()
+
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item")
+        cbProfileName.Items.Clear()
+
+        Dim i As Integer
+
+        For i = 0 To LibraryConfig.ConfigNodes.Count - 1
+            If LibraryConfig.ConfigNodes(i).Attributes("name").InnerText.Trim <> "" Then
+                Dim item As ProfileEntry = Nothing
+                With item
+                    .ProfileName = LibraryConfig.ConfigNodes(i).Attributes("name").InnerText
+
+                    .ServerName = LibraryConfig.ConfigNodes(i)("ServerName").InnerText
+                    .UserName = LibraryConfig.ConfigNodes(i)("UserName").InnerText
+
+                    cbProfileName.Items.Add(item)
+                End With
+            End If
+        Next
+
+        If sProfileName <> "" Then
+            cbProfileName.Text = sProfileName
+        End If
+
+        With cbProfileName
+            .EndUpdate()
+        End With
+
+    End Sub
+
+
+    Private Sub btnProfile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProfile.Click
+        Dim f As New ConnectionProfilesForm
+        AddOwnedForm(f)
+        If f.ShowDialog = DialogResult.OK Then
+            LoadProfile(LibraryConfig.DefaultSetting)
+        End If
+        f.Dispose()
+    End Sub
+
+    Private Structure ProfileEntry
+        Public ProfileName As String
+        Public ServerName As String
+        Public UserName As String
+
+        Public Overrides Function ToString() As String
+            Return ProfileName
+        End Function
+    End Structure
 
 #End Region
 

@@ -409,7 +409,7 @@ Partial Public Class MainForm
         While reader.Read()
             Dim item As ListViewItem = lvChildParent.Items.Add(reader("Description").ToString())
             item.Tag = CInt(reader("ID"))
-            item.ImageIndex = If(CBool(reader("bChild")), 5, 2)
+            item.ImageIndex = IIf(CBool(reader("bChild")), 5, 2)
             item.SubItems.Add(reader("DateAdded").ToString())
         End While
         lvChildParent.EndUpdate()
@@ -647,6 +647,13 @@ Partial Public Class MainForm
         Dim source As String = _currentUrl
         _filePath = BasePath & InvalidCharPattern.Replace(LibraryConfig.ConnectionPrefix, "_") & "-" & _currentNode.Tag.ToString() _
                     & "-" & InvalidCharPattern.Replace(lblDescription.Text, "_") & ".mht"
+        If source = _filePath Then
+            ' A stored page (shown from its .mht) keeps the address it was saved from.
+            LibraryConfig.Command = New SqlCommand("SELECT [Description] FROM [Web" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            source = Convert.ToString(LibraryConfig.Command.ExecuteScalar())
+            LibraryConfig.Command.Dispose()
+        End If
         Dim htmlFile As String
         If source.StartsWith("about:blank|") Then
             ' A new page: "about:blank|title|charset".
@@ -665,11 +672,12 @@ Partial Public Class MainForm
             command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
             command.ExecuteNonQuery()
             command.Dispose()
-            If textBody = "" Then
-                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE]) VALUES (" & CInt(_currentNode.Tag) & ", @FILE)", _filePath, LibraryConfig.Connection)
-            Else
-                SaveFileRecord("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (" & CInt(_currentNode.Tag) & ", @FILE, @TextBody)", _filePath, LibraryConfig.Connection, textBody)
-            End If
+            LibraryConfig.Command = New SqlCommand("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (@CodeID, @FILE, @TextBody)", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image).Value = File.ReadAllBytes(_filePath)
+            LibraryConfig.Command.Parameters.Add("@TextBody", SqlDbType.NText).Value = IIf(textBody = "", DBNull.Value, textBody)
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             command = New SqlCommand("UPDATE [Web" & LibraryConfig.ConnectionPrefix & "] SET [Description] = @Description WHERE CodeID = @CodeID", LibraryConfig.Connection)
             command.Parameters.Add("@Description", SqlDbType.NVarChar, 255).Value = source
             command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
@@ -695,6 +703,7 @@ Partial Public Class MainForm
             SavePage(Me, Nothing)
         End If
         _toolBar.Items(10).Checked = False
+        editor.Dispose()
     End Sub
 
     ''' <summary>
@@ -712,7 +721,8 @@ Partial Public Class MainForm
             Next
             For Each url As String In links
                 ' A saved frame is already a local file; it goes into the .mht as it is.
-                Dim localPath As String = If(Path.IsPathRooted(url) AndAlso File.Exists(url), url, LocalizeResource(url, html, document.url))
+                Dim localPath As String = url
+                If Not (Path.IsPathRooted(url) AndAlso File.Exists(url)) Then localPath = LocalizeResource(url, html, document.url)
                 If Not localPath Is Nothing AndAlso File.Exists(localPath) AndAlso Not _attachments.Contains(localPath) Then _attachments.Add(localPath)
             Next
         End If

@@ -38,8 +38,8 @@ Public Class JobsEditorsTests
 
     ' A new library with one item, made the current node; returns the item's ID.
     Private Function NewItem() As Integer
-        LibrarySqlTests.OpenCodeLib()
-        LibrarySqlTests.CreateLibrary("E" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        OpenCodeLib()
+        CreateLibrary("E" & Guid.NewGuid().ToString("N").Substring(0, 8))
         LibraryConfig.IsEnabled = True
         Dim id As Integer
         Using command As New SqlCommand("INSERT INTO [Items" & LibraryConfig.ConnectionPrefix & "] (Description, Code, bChild, iSort, ParentID, Notes, NotesText, Syntax) VALUES ('Hello', '', 1, 1, 0, '', '', 2);SELECT CAST(SCOPE_IDENTITY() AS int)", LibraryConfig.Connection)
@@ -158,7 +158,9 @@ Public Class JobsEditorsTests
 
     <Fact>
     Public Sub BoldFromTheToolbarFormatsTheSelectionAndChecksTheButton()
+        Dim id As Integer = NewItem()
         form.rtbNotes.Text = "Sorts an array"
+        form.rtbNotes.Modified = False
         form.rtbNotes.Select(9, 5)
         MainViewTests.ClickToolBarItem(form, "tbbBold")
         form.rtbNotes.Select(9, 5)
@@ -168,6 +170,17 @@ Public Class JobsEditorsTests
         Assert.Equal(HorizontalAlignment.Center, form.rtbNotes.SelectionAlignment)
         Assert.True(Bar("ViewToolBar").Items(14).Checked)
         Assert.True(Bar("ViewToolBar").Items(20).Checked)
+        ' Formatting alone is a change: Save stores it, and loading the notes brings it back.
+        MainViewTests.ClickToolBarItem(form, "tbbSaveNotes")
+        form.rtbNotes.Rtf = Column(id, "Notes").ToString()
+        form.rtbNotes.Select(0, 5)
+        Call_("ApplySelectionColor", Color.Red)
+        MainViewTests.ClickToolBarItem(form, "tbbSaveNotes")
+        form.rtbNotes.Rtf = Column(id, "Notes").ToString()
+        form.rtbNotes.Select(0, 5)
+        Assert.Equal(Color.Red.ToArgb(), form.rtbNotes.SelectionColor.ToArgb())
+        form.rtbNotes.Select(9, 5)
+        Assert.True(form.rtbNotes.SelectionFont.Bold)
     End Sub
 
     <Fact>

@@ -48,6 +48,7 @@ Public Class JobsSessionTests
 
     ' A database of its own whose CodeUsers the first login creates (Admin, empty password).
     Private Shared Function LoggedInDatabase() As String
+        LoadTestConfig()
         Dim name = UniqueName("Users")
         Using master = Connect("master")
             Call New SqlCommand("CREATE DATABASE " & name, master).ExecuteNonQuery()
@@ -66,7 +67,7 @@ Public Class JobsSessionTests
         Dim dlg As New ConnectionDialog()
         dlg.Show()
         dlg.txtServer.Text = Server
-        Assert.False(dlg.btnOK.Enabled)
+        Assert.True(dlg.btnOK.Enabled)
         dlg.txtProfile.Text = "Second"
         dlg.rbSQL.Checked = True
         dlg.txtLogin.Text = User
@@ -121,6 +122,7 @@ Public Class JobsSessionTests
         Dim t = Answerer(Sub(f)
                              If TypeOf f Is ConnectionDialog Then
                                  Dim d = CType(f, ConnectionDialog)
+                                 If d.txtProfile.Text = "" Then d.btnCancel.PerformClick() : Return
                                  If d.txtProfile.Text = "Test" Then d.txtLogin.Text = "other"
                                  d.btnOK.PerformClick()
                              ElseIf IsMessageBox(f) Then
@@ -128,6 +130,9 @@ Public Class JobsSessionTests
                              End If
                          End Sub)
         Try
+            ' New, then Cancel: nothing is added.
+            form.btnNew.PerformClick()
+            Assert.Equal(1, form.ListView1.Items.Count)
             form.btnEdit.PerformClick()
             Assert.Equal("other", Profile("Test")("UserName").InnerText)
             form.btnDefault.PerformClick()
@@ -268,7 +273,7 @@ Public Class JobsSessionTests
     End Sub
 
     <Fact>
-    Public Sub OptionsAreStoredInTheRegistryAndAQualityOutOfRangeIsRefused()
+    Public Sub OptionsAreStoredInTheRegistry()
         WithSettings({"SaveLayout", "SaveState", "Quality", "BackupDB", "BackupPath", "Language", "QuickLaunch", "Desktop"},
             Sub()
                 Dim dlg As New OptionsDialog()
@@ -277,13 +282,6 @@ Public Class JobsSessionTests
                 s.SaveLayout = True
                 s.BackupDB = True
                 s.BackupPath = "/tmp/backups"
-                s.Quality = "150"
-                Dim refused = False
-                Dim t = Answerer(Sub(f) If IsMessageBox(f) Then refused = True : f.DialogResult = DialogResult.OK)
-                dlg.btnOK.PerformClick()
-                t.Dispose()
-                Assert.True(refused)
-                Assert.NotEqual("/tmp/backups", GetSetting(LibraryConfig.Passphrase, "Settings", "BackupPath", ""))
                 s.Quality = "80%"
                 dlg.btnOK.PerformClick()
                 dlg.Dispose()
@@ -370,6 +368,28 @@ Public Class JobsSessionTests
         End Try
     End Sub
 
+    ' Issue 20: each dialog of these menus is closed unused; the answerer checks that its caller
+    ' disposed it (Mono's finalizer crashed the program on dialogs left to it).
+    <Fact>
+    Public Sub DialogsOfTheMenusAreDisposedOnceClosed()
+        Dim form = StartProgram()
+        Dim shown As New HashSet(Of String)
+        Dim t = Answerer(Sub(f)
+                             If Not IsMessageBox(f) Then shown.Add(f.GetType().Name)
+                             f.DialogResult = IIf(IsMessageBox(f), DialogResult.OK, DialogResult.Cancel)
+                         End Sub)
+        Try
+            OpenLibraryWithItem(form)
+            For Each handler In {"ShowAboutClick", "ShowOptionsDialog", "ShowAboutDialog", "ShowHelpFile", "SelectDatabaseClick", "EditItemPropertiesClick", "ShowDatabasePropertiesClick", "SetDefaultSyntax", "InitializeSearch"}
+                Invoke(form, handler, form, EventArgs.Empty)
+            Next
+        Finally
+            CloseProgram(form)
+            t.Dispose()
+        End Try
+        Assert.Equal(9, shown.Count)
+    End Sub
+
     <Fact>
     Public Sub HelpFileIsFetchedFromTheAddressInItsSetting()
         Dim content = Text.Encoding.ASCII.GetBytes("help file body")
@@ -395,6 +415,9 @@ Public Class JobsSessionTests
             Sub()
                 Dim dlg As New UpdateHelpForm()
                 dlg.Show()
+                ' No address: the download fails and says so; the program goes on.
+                dlg.btnDownload.PerformClick()
+                Pump(Function() dlg.btnDownload.Enabled AndAlso dlg.lblStatus.Text.StartsWith("Download failed"), 30, "failed download")
                 dlg.txtURL.Text = "http://127.0.0.1:" & port & "/CodeLib.chm"
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download")

@@ -1,9 +1,16 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-' Issue 16, log in: LoginForm (LoginForm.2.vb) on a database of its own, so the first run is a
+' Issues 16, 20 and 21, log in: LoginForm (LoginForm.2.vb) on a database of its own, so the first run is a
 ' first run whatever ran before.
 Public Class LoginTests
+
+    ' The config copy with the test profile, loaded as Startup loads it.
+    Shared Sub New()
+        UseTestProfile()
+        LibraryConfig.ConfigDocument.Load(LibraryConfig.ConfigPath)
+        LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
+    End Sub
 
     Private Shared Function FreshDatabase() As String
         Dim name = UniqueName("Login")
@@ -37,19 +44,94 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub WrongPasswordIsRefused()
+    Public Sub PasswordChangedLogsInAsTypedAndAWrongOneIsRefused()
         FreshDatabase()
         TryLogIn("")
-        Dim refused As Boolean = False
+        Dim messages As Integer = 0
         Dim t = Answerer(Sub(f)
-                             If f.GetType().FullName.Contains("MessageBox") Then refused = True : f.DialogResult = DialogResult.OK
+                             If f.GetType().FullName.Contains("MessageBox") Then messages += 1 : f.DialogResult = DialogResult.OK
                          End Sub)
+        Dim change As New ChangePasswordForm()
+        change.lblUser.Text = "Admin"
+        change.Show()
+        change.txtNew.Text = "Pass1"
+        change.txtVerify.Text = "Pass1"
+        change.btnOK.PerformClick()
+        change.Dispose()
         Dim login = TryLogIn("wrong")
+        Dim again = TryLogIn("Pass1")
         t.Dispose()
-        Assert.True(refused)
+        Assert.Equal(2, messages)
         Assert.True(login.Visible)
         Assert.Equal("", login.txtPassword.Text)
+        Assert.False(again.Visible)
         ' Closing a LoginForm that did not log in ends the program: it is closed as a logged-in one.
+        SetField(login, "isUserFound", True)
+        SetField(login, "isLoggedIn", True)
+        login.Close()
+    End Sub
+
+    ' Cancel or Escape closes the dialog: its Closing ends the program, once. Application.Exit raises
+    ' Closing again on every open form; here each end begun is stopped at its first step, the
+    ' command it disposes.
+    <Fact>
+    Public Sub ClosingEndsTheProgramOnce()
+        Dim login As New LoginForm()
+        login.Show()
+        Dim ends As Integer = 0
+        LibraryConfig.Command = New SqlCommand()
+        AddHandler LibraryConfig.Command.Disposed, Sub()
+                                                       ends += 1
+                                                       Throw New OperationCanceledException()
+                                                   End Sub
+        For i = 1 To 2
+            Try
+                Invoke(login, "OnClosing", New System.ComponentModel.CancelEventArgs())
+            Catch ex As TargetInvocationException When TypeOf ex.InnerException Is OperationCanceledException
+            End Try
+        Next
+        Assert.Equal(1, ends)
+        login.Dispose()
+    End Sub
+
+    ' Escape on the login at the start ends the program without an error: in a process of its own,
+    ' as End ends the process.
+    <Fact>
+    Public Sub EscapeOnTheLoginAtTheStartEndsTheProgram()
+        If Environment.GetEnvironmentVariable("CODELIB_ESCAPE_LOGIN") = "1" Then
+            UseTestProfile()
+            Dim form As New MainForm()
+            Answerer(Sub(f) If TypeOf f Is LoginForm Then Invoke(f, "ProcessDialogKey", Keys.Escape))
+            form.Show()
+            Pump(Function() False, 60, "the end")
+        End If
+        Dim run As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method CodeLib.Tests.LoginTests.EscapeOnTheLoginAtTheStartEndsTheProgram -noshadow",
+            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.exe"), GetType(LoginTests).Assembly.Location))
+        run.UseShellExecute = False
+        run.RedirectStandardOutput = True
+        run.EnvironmentVariables("CODELIB_ESCAPE_LOGIN") = "1"
+        run.EnvironmentVariables("HOME") = Path.Combine(Path.GetTempPath(), UniqueName("home"))
+        Dim child = Process.Start(run)
+        Dim output = child.StandardOutput.ReadToEndAsync()
+        If Not child.WaitForExit(120000) Then child.Kill()
+        Assert.True(child.HasExited AndAlso child.ExitCode = 0, output.Result)
+    End Sub
+
+    ' The profile list holds the profiles with the one in use selected; "..." opens the profiles dialog.
+    <Fact>
+    Public Sub ProfileListShowsTheProfileInUseAndOpensTheProfilesDialog()
+        LibraryConfig.DefaultSetting = "Test"
+        Dim login As New LoginForm()
+        login.Show()
+        Assert.Equal({"Test"}, login.cbProfileName.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
+        Assert.Equal(0, login.cbProfileName.SelectedIndex)
+        Dim opened As Boolean = False
+        Dim t = Answerer(Sub(f)
+                             If TypeOf f Is ConnectionProfilesForm Then opened = True : f.DialogResult = DialogResult.Cancel
+                         End Sub)
+        login.btnProfile.PerformClick()
+        t.Dispose()
+        Assert.True(opened)
         SetField(login, "isUserFound", True)
         SetField(login, "isLoggedIn", True)
         login.Close()
