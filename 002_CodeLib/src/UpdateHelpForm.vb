@@ -9,6 +9,9 @@ Imports SharpDownload
 Partial Public Class UpdateHelpForm
 
     Private _download As FileDownload
+    ' What the last download event reported, for the form's thread.
+    Private _fileSize As Long
+    Private _failMessage As String
 
     Public Sub New()
         MyBase.New()
@@ -69,16 +72,21 @@ Partial Public Class UpdateHelpForm
     End Sub
 
     Private Sub OnDownloadStarted(ByVal e As FileDownload.DownloadStartedEventArgs)
-        PostToForm(Sub()
-                                          ProgressBar1.Maximum = CInt(Math.Max(1, Math.Min(e.FileSize, Integer.MaxValue)))
-                                          lblStatus.Text = "Downloading " & FormatNumber(e.FileSize, 0) & " bytes..."
-                                      End Sub)
+        _fileSize = e.FileSize
+        PostToForm(AddressOf ShowStarted)
+    End Sub
+
+    Private Sub ShowStarted()
+        ProgressBar1.Maximum = CInt(Math.Max(1, Math.Min(_fileSize, Integer.MaxValue)))
+        lblStatus.Text = "Downloading " & FormatNumber(_fileSize, 0) & " bytes..."
     End Sub
 
     Private Sub OnDataReceived(ByVal e As FileDownload.DataReceivedEventArgs)
-        PostToForm(Sub()
-                                          ProgressBar1.Value = CInt(Math.Min(_download.BytesDownloaded, ProgressBar1.Maximum))
-                                      End Sub)
+        PostToForm(AddressOf ShowProgress)
+    End Sub
+
+    Private Sub ShowProgress()
+        ProgressBar1.Value = CInt(Math.Min(_download.BytesDownloaded, ProgressBar1.Maximum))
     End Sub
 
     Private Sub OnDownloadCompleted(ByVal e As FileDownload.DownloadCompletedEventArgs)
@@ -86,11 +94,14 @@ Partial Public Class UpdateHelpForm
     End Sub
 
     Private Sub OnDownloadFailed(ByVal e As FileDownload.DownloadFailedEventArgs)
-        PostToForm(Sub()
-                                          lblStatus.Text = "Download failed: " & e.Message
-                                          btnDownload.Enabled = True
-                                          txtURL.ReadOnly = False
-                                      End Sub)
+        _failMessage = e.Message
+        PostToForm(AddressOf ShowFailed)
+    End Sub
+
+    Private Sub ShowFailed()
+        lblStatus.Text = "Download failed: " & _failMessage
+        btnDownload.Enabled = True
+        txtURL.ReadOnly = False
     End Sub
 
     ''' <summary>
