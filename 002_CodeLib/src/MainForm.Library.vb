@@ -37,13 +37,13 @@ Partial Public Class MainForm
         ' Parents come before their children in iSort order; rows whose parent is not in the tree
         ' yet (copies keep iSort 99999998) wait for a later pass.
         Dim rows As New ArrayList
-        Dim command As New SqlCommand("SELECT ID, Description, bChild, ParentID, DateAdded FROM [Items" & title & "] ORDER BY iSort, ID", LibraryConfig.Connection)
-        Dim reader As SqlDataReader = command.ExecuteReader()
-        While reader.Read()
-            rows.Add(New Object() {reader("ID"), reader("Description").ToString(), CBool(reader("bChild")), reader("ParentID"), reader("DateAdded").ToString()})
+        LibraryConfig.Command = New SqlCommand("SELECT ID, Description, bChild, ParentID, DateAdded FROM [Items" & title & "] ORDER BY iSort, ID", LibraryConfig.Connection)
+        LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+        While LibraryConfig.Reader.Read()
+            rows.Add(New Object() {LibraryConfig.Reader("ID"), LibraryConfig.Reader("Description").ToString(), CBool(LibraryConfig.Reader("bChild")), LibraryConfig.Reader("ParentID"), LibraryConfig.Reader("DateAdded").ToString()})
         End While
-        reader.Close()
-        command.Dispose()
+        LibraryConfig.Reader.Close()
+        LibraryConfig.Command.Dispose()
         Dim added As Boolean = True
         While rows.Count > 0 AndAlso added
             added = False
@@ -71,14 +71,14 @@ Partial Public Class MainForm
         End While
         tvCodeItems.EndUpdate()
 
-        command = New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & title & "] WHERE Bookmark = @Bookmark ORDER BY iSort, ID", LibraryConfig.Connection)
-        command.Parameters.Add("@Bookmark", SqlDbType.Bit).Value = True
-        reader = command.ExecuteReader()
-        While reader.Read()
-            AddListItem(lvBookmarks, reader("Description").ToString(), title, reader("DateAdded").ToString(), CInt(reader("ID")), CBool(reader("bChild")))
+        LibraryConfig.Command = New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & title & "] WHERE Bookmark = @Bookmark ORDER BY iSort, ID", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@Bookmark", SqlDbType.Bit).Value = True
+        LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+        While LibraryConfig.Reader.Read()
+            AddListItem(lvBookmarks, LibraryConfig.Reader("Description").ToString(), title, LibraryConfig.Reader("DateAdded").ToString(), CInt(LibraryConfig.Reader("ID")), CBool(LibraryConfig.Reader("bChild")))
         End While
-        reader.Close()
-        command.Dispose()
+        LibraryConfig.Reader.Close()
+        LibraryConfig.Command.Dispose()
         _menuControl.MenuCommands(1).MenuCommands(9).Enabled = lvBookmarks.Items.Count > 0
 
         SetLibraryChecked(title, True)
@@ -161,10 +161,10 @@ Partial Public Class MainForm
     ''' True when the library is registered in CodeTable.
     ''' </summary>
     Private Function ValidateDatabase(ByVal title As String, ByVal showMessage As Boolean) As Boolean
-        Dim command As New SqlCommand("SELECT bCheck FROM [CodeTable] WHERE TableName = @TableName", LibraryConfig.Connection)
-        command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
-        Dim found As Boolean = Not command.ExecuteScalar() Is Nothing
-        command.Dispose()
+        LibraryConfig.Command = New SqlCommand("SELECT bCheck FROM [CodeTable] WHERE TableName = @TableName", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
+        Dim found As Boolean = Not LibraryConfig.Command.ExecuteScalar() Is Nothing
+        LibraryConfig.Command.Dispose()
         If Not found AndAlso showMessage Then
             MessageBox.Show("The library " & title & " does not exist.", "Open Library", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
@@ -251,11 +251,11 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SetLibraryChecked(ByVal title As String, ByVal isOpen As Boolean)
-        Dim command As New SqlCommand("UPDATE [CodeTable] SET bCheck = @bCheck" & IIf(isOpen, ", LastOpenTime = GETDATE()", "").ToString() & " WHERE TableName = @TableName", LibraryConfig.Connection)
-        command.Parameters.Add("@bCheck", SqlDbType.Bit).Value = isOpen
-        command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
-        command.ExecuteNonQuery()
-        command.Dispose()
+        LibraryConfig.Command = New SqlCommand("UPDATE [CodeTable] SET bCheck = @bCheck" & IIf(isOpen, ", LastOpenTime = GETDATE()", "").ToString() & " WHERE TableName = @TableName", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@bCheck", SqlDbType.Bit).Value = isOpen
+        LibraryConfig.Command.Parameters.Add("@TableName", SqlDbType.NVarChar, 50).Value = title
+        LibraryConfig.Command.ExecuteNonQuery()
+        LibraryConfig.Command.Dispose()
     End Sub
 
     ''' <summary>
@@ -339,16 +339,16 @@ Partial Public Class MainForm
             Dim code As String = ""
             Dim notes As String = ""
             Dim syntax As Integer = -1
-            Dim command As New SqlCommand("SELECT Code, Notes, Syntax FROM [Items" & doc.Title & "] WHERE ID = @ID", LibraryConfig.Connection)
-            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(node.Tag)
-            Dim reader As SqlDataReader = command.ExecuteReader()
-            If reader.Read() Then
-                code = reader("Code").ToString()
-                notes = reader("Notes").ToString()
-                syntax = CInt(reader("Syntax"))
+            LibraryConfig.Command = New SqlCommand("SELECT Code, Notes, Syntax FROM [Items" & doc.Title & "] WHERE ID = @ID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(node.Tag)
+            LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+            If LibraryConfig.Reader.Read() Then
+                code = LibraryConfig.Reader("Code").ToString()
+                notes = LibraryConfig.Reader("Notes").ToString()
+                syntax = CInt(LibraryConfig.Reader("Syntax"))
             End If
-            reader.Close()
-            command.Dispose()
+            LibraryConfig.Reader.Close()
+            LibraryConfig.Command.Dispose()
 
             If syntax >= 0 AndAlso syntax < tcbCodeType.Items.Count Then
                 tcbCodeType.SelectedIndex = syntax
@@ -402,19 +402,19 @@ Partial Public Class MainForm
     Private Sub ReloadCodeItems()
         lvChildParent.Items.Clear()
         If _currentItem Is Nothing OrElse tvCodeItems.SelectedNode Is Nothing OrElse tvCodeItems.SelectedNode.Tag Is Nothing Then Return
-        Dim command As New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & _currentItem.Title & "] WHERE ParentID = @ParentID ORDER BY iSort, ID", LibraryConfig.Connection)
-        command.Parameters.Add("@ParentID", SqlDbType.Int).Value = CInt(tvCodeItems.SelectedNode.Tag)
-        Dim reader As SqlDataReader = command.ExecuteReader()
+        LibraryConfig.Command = New SqlCommand("SELECT ID, Description, bChild, DateAdded FROM [Items" & _currentItem.Title & "] WHERE ParentID = @ParentID ORDER BY iSort, ID", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@ParentID", SqlDbType.Int).Value = CInt(tvCodeItems.SelectedNode.Tag)
+        LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
         lvChildParent.BeginUpdate()
-        While reader.Read()
-            Dim item As ListViewItem = lvChildParent.Items.Add(reader("Description").ToString())
-            item.Tag = CInt(reader("ID"))
-            item.ImageIndex = IIf(CBool(reader("bChild")), 5, 2)
-            item.SubItems.Add(reader("DateAdded").ToString())
+        While LibraryConfig.Reader.Read()
+            Dim item As ListViewItem = lvChildParent.Items.Add(LibraryConfig.Reader("Description").ToString())
+            item.Tag = CInt(LibraryConfig.Reader("ID"))
+            item.ImageIndex = IIf(CBool(LibraryConfig.Reader("bChild")), 5, 2)
+            item.SubItems.Add(LibraryConfig.Reader("DateAdded").ToString())
         End While
         lvChildParent.EndUpdate()
-        reader.Close()
-        command.Dispose()
+        LibraryConfig.Reader.Close()
+        LibraryConfig.Command.Dispose()
     End Sub
 
     ''' <summary>
@@ -431,18 +431,18 @@ Partial Public Class MainForm
     Private Sub pLoadItemsToTree(ByVal tableKind As String)
         lvFile.Items.Clear()
         If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing OrElse CInt(_currentNode.Tag) <= 0 Then Return
-        Dim command As New SqlCommand("SELECT ID, Description, OrigDateTime, DateAdded, [Size] FROM [" & tableKind & "s" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID ORDER BY ID", LibraryConfig.Connection)
-        command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
-        Dim reader As SqlDataReader = command.ExecuteReader()
+        LibraryConfig.Command = New SqlCommand("SELECT ID, Description, OrigDateTime, DateAdded, [Size] FROM [" & tableKind & "s" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID ORDER BY ID", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+        LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
         lvFile.BeginUpdate()
-        While reader.Read()
+        While LibraryConfig.Reader.Read()
             Dim size As Integer = 0
-            If Not reader("Size") Is DBNull.Value Then size = CInt(reader("Size"))
-            AddFileItem(reader("Description").ToString(), CInt(reader("ID")), reader("OrigDateTime").ToString(), reader("DateAdded").ToString(), size)
+            If Not LibraryConfig.Reader("Size") Is DBNull.Value Then size = CInt(LibraryConfig.Reader("Size"))
+            AddFileItem(LibraryConfig.Reader("Description").ToString(), CInt(LibraryConfig.Reader("ID")), LibraryConfig.Reader("OrigDateTime").ToString(), LibraryConfig.Reader("DateAdded").ToString(), size)
         End While
         lvFile.EndUpdate()
-        reader.Close()
-        command.Dispose()
+        LibraryConfig.Reader.Close()
+        LibraryConfig.Command.Dispose()
     End Sub
 
     ''' <summary>
@@ -454,16 +454,16 @@ Partial Public Class MainForm
             If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing Then Return
             codeId = _currentNode.Tag.ToString()
         End If
-        Dim command As New SqlCommand("SELECT d.DepCodeID, i.Description FROM [Depend" & LibraryConfig.ConnectionPrefix & "] d INNER JOIN [Items" & LibraryConfig.ConnectionPrefix & "] i ON i.ID = d.DepCodeID WHERE d.CodeID = @CodeID ORDER BY i.iSort, i.ID", LibraryConfig.Connection)
-        command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(codeId)
-        Dim reader As SqlDataReader = command.ExecuteReader()
+        LibraryConfig.Command = New SqlCommand("SELECT d.DepCodeID, i.Description FROM [Depend" & LibraryConfig.ConnectionPrefix & "] d INNER JOIN [Items" & LibraryConfig.ConnectionPrefix & "] i ON i.ID = d.DepCodeID WHERE d.CodeID = @CodeID ORDER BY i.iSort, i.ID", LibraryConfig.Connection)
+        LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(codeId)
+        LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
         lvDependencies.BeginUpdate()
-        While reader.Read()
-            AddDependencyItem(reader("Description").ToString(), CInt(reader("DepCodeID")))
+        While LibraryConfig.Reader.Read()
+            AddDependencyItem(LibraryConfig.Reader("Description").ToString(), CInt(LibraryConfig.Reader("DepCodeID")))
         End While
         lvDependencies.EndUpdate()
-        reader.Close()
-        command.Dispose()
+        LibraryConfig.Reader.Close()
+        LibraryConfig.Command.Dispose()
     End Sub
 
 #End Region
@@ -553,12 +553,12 @@ Partial Public Class MainForm
         If DownloadFileBlob(fileName, picId, "Pics" & LibraryConfig.ConnectionPrefix) = "" Then Return
         StartProcess(fileName)
         If saveBack AndAlso LibraryConfig.IsEnabled Then
-            Dim command As New SqlCommand("UPDATE [Pics" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE WHERE ID = @ID", LibraryConfig.Connection)
+            LibraryConfig.Command = New SqlCommand("UPDATE [Pics" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE WHERE ID = @ID", LibraryConfig.Connection)
             Dim data() As Byte = File.ReadAllBytes(fileName)
-            command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
-            command.Parameters.Add("@ID", SqlDbType.Int).Value = picId
-            command.ExecuteNonQuery()
-            command.Dispose()
+            LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
+            LibraryConfig.Command.Parameters.Add("@ID", SqlDbType.Int).Value = picId
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             LoadPictures(0)
         End If
     End Sub
@@ -590,11 +590,11 @@ Partial Public Class MainForm
         If Not _pendingItem.Text.ToLower().EndsWith(".zip") OrElse Not LibraryConfig.IsEnabled Then Return
         If MessageBox.Show("Are you sure you want to delete " & FileList.SelectedItems.Count & " file(s) from " & _pendingItem.Text & "?", "Confirm Archive Delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Return
         Try
-            Dim command As New SqlCommand("SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = @ID", LibraryConfig.Connection)
-            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
+            LibraryConfig.Command = New SqlCommand("SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = @ID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
             Dim archive As New MemoryStream()
-            Dim data() As Byte = CType(command.ExecuteScalar(), Byte())
-            command.Dispose()
+            Dim data() As Byte = CType(LibraryConfig.Command.ExecuteScalar(), Byte())
+            LibraryConfig.Command.Dispose()
             archive.Write(data, 0, data.Length)
             Dim zip As New ZipFile(archive)
             zip.IsStreamOwner = False
@@ -607,12 +607,12 @@ Partial Public Class MainForm
             zip.CommitUpdate()
             zip.Close()
             data = archive.ToArray()
-            command = New SqlCommand("UPDATE [Files" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE, [Size] = @Size WHERE ID = @ID", LibraryConfig.Connection)
-            command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
-            command.Parameters.Add("@Size", SqlDbType.Int).Value = data.Length
-            command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
-            command.ExecuteNonQuery()
-            command.Dispose()
+            LibraryConfig.Command = New SqlCommand("UPDATE [Files" & LibraryConfig.ConnectionPrefix & "] SET [FILE] = @FILE, [Size] = @Size WHERE ID = @ID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image, data.Length).Value = data
+            LibraryConfig.Command.Parameters.Add("@Size", SqlDbType.Int).Value = data.Length
+            LibraryConfig.Command.Parameters.Add("@ID", SqlDbType.Int).Value = CInt(_pendingItem.Tag)
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             _pendingItem.SubItems(3).Text = FormatNumber(data.Length, 0).ToString()
             PreviewItem(_pendingItem)
         Catch ex As Exception
@@ -668,21 +668,21 @@ Partial Public Class MainForm
         If htmlFile <> "" Then textBody = SavePageAsMhtml("file://" & Path.GetFullPath(htmlFile))
         If textBody Is Nothing Then textBody = ""
         If File.Exists(_filePath) Then
-            Dim command As New SqlCommand("DELETE FROM [Web" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID", LibraryConfig.Connection)
-            command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
-            command.ExecuteNonQuery()
-            command.Dispose()
+            LibraryConfig.Command = New SqlCommand("DELETE FROM [Web" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             LibraryConfig.Command = New SqlCommand("INSERT INTO [Web" & LibraryConfig.ConnectionPrefix & "] (CodeID, [FILE], TextBody) VALUES (@CodeID, @FILE, @TextBody)", LibraryConfig.Connection)
             LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
             LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image).Value = File.ReadAllBytes(_filePath)
             LibraryConfig.Command.Parameters.Add("@TextBody", SqlDbType.NText).Value = IIf(textBody = "", DBNull.Value, textBody)
             LibraryConfig.Command.ExecuteNonQuery()
             LibraryConfig.Command.Dispose()
-            command = New SqlCommand("UPDATE [Web" & LibraryConfig.ConnectionPrefix & "] SET [Description] = @Description WHERE CodeID = @CodeID", LibraryConfig.Connection)
-            command.Parameters.Add("@Description", SqlDbType.NVarChar, 255).Value = source
-            command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
-            command.ExecuteNonQuery()
-            command.Dispose()
+            LibraryConfig.Command = New SqlCommand("UPDATE [Web" & LibraryConfig.ConnectionPrefix & "] SET [Description] = @Description WHERE CodeID = @CodeID", LibraryConfig.Connection)
+            LibraryConfig.Command.Parameters.Add("@Description", SqlDbType.NVarChar, 255).Value = source
+            LibraryConfig.Command.Parameters.Add("@CodeID", SqlDbType.Int).Value = CInt(_currentNode.Tag)
+            LibraryConfig.Command.ExecuteNonQuery()
+            LibraryConfig.Command.Dispose()
             tpWeb.Disabled = False
             _currentUrl = _filePath
             SetToolBarState(True)
