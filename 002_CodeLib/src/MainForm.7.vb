@@ -183,6 +183,8 @@ Partial Public Class MainForm
     ''' edits are not saved, and the user is not marked as logged off.
     ''' </summary>
     Private Sub OnExitClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The tray icon goes first: at End, Mono's finalizer of a shown icon fails or never ends.
+        niSysTray.Dispose()
         End
     End Sub
 

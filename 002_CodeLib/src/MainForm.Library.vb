@@ -659,6 +659,7 @@ Partial Public Class MainForm
             ' A new page: "about:blank|title|charset".
             Dim parts() As String = source.Split("|"c)
             htmlFile = Path.ChangeExtension(_filePath, ".htm")
+            _attachments = New ArrayList
             File.WriteAllText(htmlFile, "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=" & parts(2) & """><title>" & System.Web.HttpUtility.HtmlEncode(parts(1)) & "</title></head><body></body></html>", Encoding.GetEncoding(parts(2)))
             source = "about:blank"
         Else

@@ -39,7 +39,6 @@ Partial Public Class MainForm
         _menuControl = New MenuControl()
         _menuControl.Dock = DockStyle.Top
         Dim recentMenu As MenuCommand = NewCommand("Recent Libraries", Nothing)
-        ' The popup opens once the menu bar has closed its drop-down (inside it the popup gets no input).
         AddHandler recentMenu.Click, AddressOf OnRecentMenuClick
         _menuControl.MenuCommands.Add(NewMenu("&File", _
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
@@ -439,6 +438,7 @@ Partial Public Class MainForm
         AddHandler lvFile.DragDrop, AddressOf HandleDragDrop2
         AddHandler FileList.MouseUp, AddressOf OnListMouseUp
         AddHandler FileList.KeyDown, AddressOf OnListKeyDown
+        AddHandler FileList.KeyDown, AddressOf OnArchiveListKeyDown
         AddHandler FileList.DoubleClick, AddressOf OpenSelectedItem
 
         ' ----- Pictures
@@ -537,10 +537,6 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnRecentMenuClick(ByVal sender As Object, ByVal e As EventArgs)
-        BeginInvoke(New MethodInvoker(AddressOf ShowRecentMenu))
-    End Sub
-
-    Private Sub ShowRecentMenu()
         DataLoader.ShowPopupMenu(_openMenu, Cursor.Position)
     End Sub
 

@@ -199,9 +199,11 @@ namespace Crownwood.Magic.Menus
             }
         }
 
-        private static void Pick(MenuCommand command)
+        // The command runs once the menu has closed and let go of the mouse, so a popup that it
+        // opens gets the first click.
+        private void Pick(MenuCommand command)
         {
-            if (command.Enabled) command.OnClick(EventArgs.Empty);
+            if (command.Enabled) BeginInvoke((MethodInvoker)(() => command.OnClick(EventArgs.Empty)));
         }
     }
 }

@@ -203,14 +203,17 @@ Public Class JobsFilesTests
         Assert.Equal(data, shown)
     End Sub
 
-    ' Job: delete an entry from a stored .zip; the archive is written back without it.
+    ' Job: delete an entry from a stored .zip, by the popup's Delete and by the Delete key (issue
+    ' 25); the archive is written back without it.
     <Fact>
     Public Sub DeletingAZipEntryRewritesTheStoredArchive()
-        Dim item As ListViewItem = StoreFile("code.zip", ZipOf("readme.txt", "src/a.vb"))
+        Dim item As ListViewItem = StoreFile("code.zip", ZipOf("readme.txt", "src/a.vb", "b.txt"))
         CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
         form.FileList.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "a.vb").Selected = True
         Using AnswerDialogs(DialogResult.Yes)
             CallForm("OnDeleteClick", form, EventArgs.Empty)
+            form.FileList.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "b.txt").Selected = True
+            TestSupport.Invoke(form.FileList, "OnKeyDown", New KeyEventArgs(Keys.Delete))
         End Using
 
         Dim stored() As Byte = CType(Scalar("SELECT [FILE] FROM [Files" & prefix & "] WHERE ID = " & CInt(item.Tag)), Byte())

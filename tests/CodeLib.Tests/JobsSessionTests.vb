@@ -329,9 +329,8 @@ Public Class JobsSessionTests
 
                 Dim again = StartProgram()
                 Try
-                    ' Without a window manager the shown window drifts; the saved place is checked.
-                    Assert.Equal("40", GetSetting(LibraryConfig.Passphrase, "Settings", "PointX", ""))
-                    Assert.Equal("30", GetSetting(LibraryConfig.Passphrase, "Settings", "PointY", ""))
+                    ' Issue 25: the place too, not centred on the screen.
+                    Assert.Equal(New Point(40, 30), again.Location)
                     Assert.Equal(New Size(900, 700), again.Size)
                     Assert.False(CType(GetField(again, "_browserContent"), Crownwood.Magic.Docking.Content).Visible)
                     Assert.Equal(1, again.tbContent.SelectedIndex)
@@ -366,6 +365,19 @@ Public Class JobsSessionTests
         Finally
             CloseProgram(form)
         End Try
+    End Sub
+
+    ' Issue 25: tray menu > Exit ends the process at once (End), in a process of its own.
+    <Fact>
+    Public Sub TrayExitEndsTheProgram()
+        If Environment.GetEnvironmentVariable("CODELIB_CHILD") = "TrayExitEndsTheProgram" Then
+            Dim form = StartProgram()
+            ' Tools > System Tray, then the tray menu's Exit.
+            form._menuControl.MenuCommands(3).MenuCommands(1).OnClick(EventArgs.Empty)
+            form.miSysExit.PerformClick()
+            Pump(Function() False, 60, "the end")
+        End If
+        AssertEndsInOwnProcess("JobsSessionTests.TrayExitEndsTheProgram")
     End Sub
 
     ' Issue 20: each dialog of these menus is closed unused; the answerer checks that its caller

@@ -171,8 +171,11 @@ Public Class JobsWebTests
         Assert.Contains("Right frame text", ShownText())
     End Sub
 
+    ' Issue 25: after a page with a picture was saved, the new page's .mht holds its html alone.
     <Fact>
     Public Sub NewPageIsStoredWithItsTitleInItsCharset()
+        OpenPage("pic.html")
+        SaveWith(0)
         Using WhenFormOpens(Of NewPageDialog)(Sub(dialog)
                                                   dialog.txtTitle.Text = "Nočni"
                                                   dialog.cbCharSet.SelectedValue = "windows-1250"
@@ -181,6 +184,7 @@ Public Class JobsWebTests
             Invoke("EditTitle", form, EventArgs.Empty)
         End Using
         Assert.Equal("about:blank", StoredPage()(0))
+        Assert.DoesNotContain("image/png", CStr(StoredPage()(1)))
         Dim page As String = Path.ChangeExtension(CStr(GetField("_filePath")), ".htm")
         Assert.Contains("<title>Nočni</title>", Text.Encoding.GetEncoding("windows-1250").GetString(File.ReadAllBytes(page)))
     End Sub

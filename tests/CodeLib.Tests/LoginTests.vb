@@ -98,23 +98,14 @@ Public Class LoginTests
     ' as End ends the process.
     <Fact>
     Public Sub EscapeOnTheLoginAtTheStartEndsTheProgram()
-        If Environment.GetEnvironmentVariable("CODELIB_ESCAPE_LOGIN") = "1" Then
+        If Environment.GetEnvironmentVariable("CODELIB_CHILD") = "EscapeOnTheLoginAtTheStartEndsTheProgram" Then
             UseTestProfile()
             Dim form As New MainForm()
             Answerer(Sub(f) If TypeOf f Is LoginForm Then Invoke(f, "ProcessDialogKey", Keys.Escape))
             form.Show()
             Pump(Function() False, 60, "the end")
         End If
-        Dim run As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method CodeLib.Tests.LoginTests.EscapeOnTheLoginAtTheStartEndsTheProgram -noshadow",
-            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.exe"), GetType(LoginTests).Assembly.Location))
-        run.UseShellExecute = False
-        run.RedirectStandardOutput = True
-        run.EnvironmentVariables("CODELIB_ESCAPE_LOGIN") = "1"
-        run.EnvironmentVariables("HOME") = Path.Combine(Path.GetTempPath(), UniqueName("home"))
-        Dim child = Process.Start(run)
-        Dim output = child.StandardOutput.ReadToEndAsync()
-        If Not child.WaitForExit(120000) Then child.Kill()
-        Assert.True(child.HasExited AndAlso child.ExitCode = 0, output.Result)
+        AssertEndsInOwnProcess("LoginTests.EscapeOnTheLoginAtTheStartEndsTheProgram")
     End Sub
 
     ' The profile list holds the profiles with the one in use selected; "..." opens the profiles dialog.

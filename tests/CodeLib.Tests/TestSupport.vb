@@ -95,6 +95,21 @@ Friend Module TestSupport
         Return form
     End Function
 
+    ' Runs the test method again in a process of its own, with CODELIB_CHILD set to its name, for a
+    ' job that ends the process (End): that process must end within a minute, with exit code 0.
+    Friend Sub AssertEndsInOwnProcess(ByVal method As String)
+        Dim run As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method CodeLib.Tests.{2} -noshadow",
+            Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xunit.console.exe"), GetType(TestSupport).Assembly.Location, method))
+        run.UseShellExecute = False
+        run.RedirectStandardOutput = True
+        run.EnvironmentVariables("CODELIB_CHILD") = method.Substring(method.IndexOf("."c) + 1)
+        run.EnvironmentVariables("HOME") = Path.Combine(Path.GetTempPath(), UniqueName("home"))
+        Dim child = Process.Start(run)
+        Dim output = child.StandardOutput.ReadToEndAsync()
+        If Not child.WaitForExit(60000) Then child.Kill()
+        Assert.True(child.HasExited AndAlso child.ExitCode = 0, output.Result)
+    End Sub
+
     Friend Sub Pump(ByVal done As Func(Of Boolean), ByVal seconds As Integer, ByVal what As String)
         Dim deadline = Date.Now.AddSeconds(seconds)
         While Not done()
