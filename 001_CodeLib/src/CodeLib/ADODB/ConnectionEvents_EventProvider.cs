@@ -101,7 +101,7 @@ namespace CodeLib.ADODB
         }
 
         /// <summary>
-        /// Callers hold the lock on this. Every removal counts down by one, whichever event it
+        /// Callers hold the lock on this. Every removal that takes a handler off counts down by one, whichever event it
         /// belongs to.
         /// </summary>
         private void CheckDisconnect()
@@ -147,8 +147,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.InfoMessageEvent;
                         EventSinkHelper.InfoMessageDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.InfoMessageEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -186,8 +188,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.BeginTransCompleteEvent;
                         EventSinkHelper.BeginTransCompleteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.BeginTransCompleteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -225,8 +229,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.CommitTransCompleteEvent;
                         EventSinkHelper.CommitTransCompleteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.CommitTransCompleteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -264,8 +270,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.RollbackTransCompleteEvent;
                         EventSinkHelper.RollbackTransCompleteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.RollbackTransCompleteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -303,8 +311,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.WillExecuteEvent;
                         EventSinkHelper.WillExecuteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.WillExecuteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -342,8 +352,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.ExecuteCompleteEvent;
                         EventSinkHelper.ExecuteCompleteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.ExecuteCompleteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -381,8 +393,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.WillConnectEvent;
                         EventSinkHelper.WillConnectDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.WillConnectEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -420,8 +434,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.ConnectCompleteEvent;
                         EventSinkHelper.ConnectCompleteDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.ConnectCompleteEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {
@@ -459,8 +475,10 @@ namespace CodeLib.ADODB
 
                     try
                     {
+                        object before = EventSinkHelper.DisconnectEvent;
                         EventSinkHelper.DisconnectDelegate -= value;
-                        CheckDisconnect();
+                        if (!ReferenceEquals(before, EventSinkHelper.DisconnectEvent))
+                            CheckDisconnect();
                     }
                     catch
                     {

@@ -14,7 +14,7 @@ namespace CodeLib.ADODB
         /// it stays 0 until the sink is advised.
         /// </summary>
         public int Cookie = 0;
-        private CodeLib.ADODB.ConnectionEvents_InfoMessageEventHandler InfoMessageEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_InfoMessageEventHandler InfoMessageEvent = null;
         /// <summary>
         /// The add and remove accessors lock on this sink instance, which is a different lock from
         /// the one the event provider takes.
@@ -51,7 +51,7 @@ namespace CodeLib.ADODB
                 InfoMessageEvent(pError, ref adStatus, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_BeginTransCompleteEventHandler BeginTransCompleteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_BeginTransCompleteEventHandler BeginTransCompleteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_BeginTransCompleteEventHandler BeginTransCompleteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -76,7 +76,7 @@ namespace CodeLib.ADODB
                 BeginTransCompleteEvent(TransactionLevel, pError, ref adStatus, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_CommitTransCompleteEventHandler CommitTransCompleteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_CommitTransCompleteEventHandler CommitTransCompleteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_CommitTransCompleteEventHandler CommitTransCompleteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -97,7 +97,7 @@ namespace CodeLib.ADODB
                 CommitTransCompleteEvent(pError, ref adStatus, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_RollbackTransCompleteEventHandler RollbackTransCompleteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_RollbackTransCompleteEventHandler RollbackTransCompleteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_RollbackTransCompleteEventHandler RollbackTransCompleteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -122,7 +122,7 @@ namespace CodeLib.ADODB
         /// Unlike the completion notifications, WillExecute passes the command text and cursor,
         /// lock and option settings by ref, so handlers can rewrite them.
         /// </summary>
-        private CodeLib.ADODB.ConnectionEvents_WillExecuteEventHandler WillExecuteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_WillExecuteEventHandler WillExecuteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_WillExecuteEventHandler WillExecuteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -150,7 +150,7 @@ namespace CodeLib.ADODB
                 WillExecuteEvent(ref Source, ref CursorType, ref LockType, ref Options, ref adStatus, pCommand, pRecordset, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_ExecuteCompleteEventHandler ExecuteCompleteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_ExecuteCompleteEventHandler ExecuteCompleteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_ExecuteCompleteEventHandler ExecuteCompleteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -178,7 +178,7 @@ namespace CodeLib.ADODB
                 ExecuteCompleteEvent(RecordsAffected, pError, ref adStatus, pCommand, pRecordset, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_WillConnectEventHandler WillConnectEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_WillConnectEventHandler WillConnectEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_WillConnectEventHandler WillConnectDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -207,7 +207,7 @@ namespace CodeLib.ADODB
                 WillConnectEvent(ref ConnectionString, ref UserID, ref Password, ref Options, ref adStatus, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_ConnectCompleteEventHandler ConnectCompleteEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_ConnectCompleteEventHandler ConnectCompleteEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_ConnectCompleteEventHandler ConnectCompleteDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
@@ -228,7 +228,7 @@ namespace CodeLib.ADODB
                 ConnectCompleteEvent(pError, ref adStatus, pConnection);
         }
 
-        private CodeLib.ADODB.ConnectionEvents_DisconnectEventHandler DisconnectEvent = null;
+        internal CodeLib.ADODB.ConnectionEvents_DisconnectEventHandler DisconnectEvent = null;
         public event CodeLib.ADODB.ConnectionEvents_DisconnectEventHandler DisconnectDelegate
         {
             [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
