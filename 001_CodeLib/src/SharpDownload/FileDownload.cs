@@ -26,6 +26,8 @@ namespace SharpDownload
 		private ArrayList fileParts;
 		private bool deletePartsAfterCombine = false;
 		private bool _SingleFilePart;
+		private readonly object combineLock = new object();
+		private ArrayList combinedParts;
 
 		private FileDownloadCommandEnum downloadCommand = FileDownloadCommandEnum.NoCommand;
 		#endregion
@@ -627,9 +629,18 @@ namespace SharpDownload
 				return;
 			}
 			
-			// This check sits outside the try above, so any exception from CanResume is not
-			// reported through DownloadFailedEvent.
-			downloadInfo.ResumeSupported = protocol.CanResume(downloadInfo.Directory + "/" + downloadInfo.FileName);
+			// Any exception from CanResume closes the client and is reported through
+			// DownloadFailedEvent.
+			try
+			{
+				downloadInfo.ResumeSupported = protocol.CanResume(downloadInfo.Directory + "/" + downloadInfo.FileName);
+			}
+			catch (Exception ex)
+			{
+				protocol.Close();
+				OnDownloadFailedEvent(new DownloadFailedEventArgs(ex.Message));
+				return;
+			}
 			protocol.Close();
 			protocol = null;
 
@@ -760,8 +771,17 @@ namespace SharpDownload
 					}
 				}
 
+				lock (combineLock)
+				{
+					if (combinedParts == fileParts)
+					{
+						return;
+					}
+					combinedParts = fileParts;
+				}
+
 				// All parts of the download are complete, put them together.
-				using (FileStream os = new FileStream(LocalFolder + downloadInfo.FileName, FileMode.Create, FileAccess.Write))
+				using (FileStream os = new FileStream(Path.Combine(LocalFolder, downloadInfo.FileName), FileMode.Create, FileAccess.Write))
 				{
 					using (BinaryWriter bw = new BinaryWriter(os))
 					{
@@ -800,8 +820,10 @@ namespace SharpDownload
 					}
 				}
 			}
-			catch (Exception) 
-			{}		
+			catch (Exception ex) 
+			{
+				OnDownloadFailedEvent(new DownloadFailedEventArgs(ex.Message));
+			}
 		}
 		#endregion
 
