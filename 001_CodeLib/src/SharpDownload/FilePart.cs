@@ -400,10 +400,11 @@ namespace SharpDownload
 
 		/// <summary>
 		/// AsyncState is expected to hold the protocol client, and AsyncDelegate must be the
-		/// download delegate type, or the cast throws and the exception is swallowed.
+		/// download delegate type, or the cast throws and the part is reported as stopped with an error.
 		/// </summary>
 		private void PartDownloadFinished(IAsyncResult result)
 		{
+			ProtocolClient.DownloadResult ret = ProtocolClient.DownloadResult.Error;
 			try
 			{
 				// Get hold of the download delegate and call its EndInvoke method to
@@ -416,8 +417,12 @@ namespace SharpDownload
 				
 				// Next we call the end invoke to
 				// get the return value of the delegate.
-				ProtocolClient.DownloadResult ret = dele.EndInvoke(myResult);
+				ret = dele.EndInvoke(myResult);
+			}
+			catch (Exception) {}
 
+			try
+			{
 				// Next we close the client.
 				ProtocolClient client = (ProtocolClient)result.AsyncState;
 
@@ -428,6 +433,11 @@ namespace SharpDownload
 				}
 
 				client = null;
+			}
+			catch (Exception) {}
+
+			try
+			{
 
 				// Only Finished marks the part complete. Error, Cancelled and Paused all raise the
 				// stopped event with the result attached, and any other value raises no event.
