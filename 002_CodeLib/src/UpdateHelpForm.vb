@@ -50,8 +50,8 @@ Partial Public Class UpdateHelpForm
 
     ''' <summary>
     ''' Runs on the worker thread; an error that FileDownload does not report as an event is
-    ''' reported here, so it cannot end the program. An address that is no http:// address makes
-    ''' the SourceAddress setter throw, so it is set here too.
+    ''' reported here, so it cannot end the program. An address whose port is no number makes the
+    ''' SourceAddress setter throw, so it is set here too.
     ''' </summary>
     Private Sub RunDownload(ByVal url As Object)
         Try

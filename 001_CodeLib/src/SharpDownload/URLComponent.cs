@@ -138,7 +138,7 @@ namespace SharpDownload
 			
 			protocol = proto;
 			serverAddress =url;
-			portNumber =Convert.ToInt32(port);
+			portNumber = port.Length > 0 ? Convert.ToInt32(port) : 0;
 			directory = dir;
 			fileName= file;
 			queryString= query;
