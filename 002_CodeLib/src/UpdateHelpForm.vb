@@ -43,6 +43,7 @@ Partial Public Class UpdateHelpForm
         AddHandler _download.DataReceivedEvent, AddressOf OnDataReceived
         AddHandler _download.DownloadCompletedEvent, AddressOf OnDownloadCompleted
         AddHandler _download.DownloadFailedEvent, AddressOf OnDownloadFailed
+        AddHandler _download.DownloadStoppedEvent, AddressOf OnDownloadStopped
         Dim worker As New System.Threading.Thread(AddressOf RunDownload)
         worker.IsBackground = True
         worker.Start(url)
@@ -95,6 +96,12 @@ Partial Public Class UpdateHelpForm
 
     Private Sub OnDownloadFailed(ByVal e As FileDownload.DownloadFailedEventArgs)
         _failMessage = e.Message
+        PostToForm(AddressOf ShowFailed)
+    End Sub
+
+    ' A part that stops before it is complete leaves the file unfinished.
+    Private Sub OnDownloadStopped(ByVal e As FileDownload.DownloadStoppedEventArgs)
+        _failMessage = "part " & e.PartNumber & " stopped."
         PostToForm(AddressOf ShowFailed)
     End Sub
 
