@@ -320,6 +320,7 @@ namespace SharpDownload {
                     }
                 } while ((stop == false) && (this.command == FileDownload.FileDownloadCommandEnum.NoCommand) && (aDateTimePlusTimeout > DateTime.Now));
             } catch (Exception ) {
+                localFileStream.Close();
                 throw;
             }
 
