@@ -409,12 +409,18 @@ Public Class JobsSessionTests
         Dim port = 18000 + New Random().Next(1000)
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
         listener.Start()
+        Dim busy = True
         Dim server As New Threading.Thread(Sub()
                                                Try
                                                    While listener.IsListening
                                                        Dim ctx = listener.GetContext()
                                                        ctx.Response.ContentLength64 = content.Length
-                                                       If ctx.Request.HttpMethod <> "HEAD" Then ctx.Response.OutputStream.Write(content, 0, content.Length)
+                                                       If busy AndAlso ctx.Request.HttpMethod = "GET" Then
+                                                           ctx.Response.StatusCode = 503
+                                                           ctx.Response.ContentLength64 = 0
+                                                       ElseIf ctx.Request.HttpMethod <> "HEAD" Then
+                                                           ctx.Response.OutputStream.Write(content, 0, content.Length)
+                                                       End If
                                                        ctx.Response.Close()
                                                    End While
                                                Catch ex As Exception
@@ -430,7 +436,11 @@ Public Class JobsSessionTests
                 ' No address: the download fails and says so; the program goes on.
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.btnDownload.Enabled AndAlso dlg.lblStatus.Text.StartsWith("Download failed"), 30, "failed download")
+                ' The server fails the transfer itself: the stopped part is reported as a failure.
                 dlg.txtURL.Text = "http://127.0.0.1:" & port & "/CodeLib.chm"
+                dlg.btnDownload.PerformClick()
+                Pump(Function() dlg.btnDownload.Enabled AndAlso dlg.lblStatus.Text = "Download failed: part 0 stopped.", 30, "stopped download")
+                busy = False
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download")
                 Assert.Equal(content, File.ReadAllBytes(helpFile))
