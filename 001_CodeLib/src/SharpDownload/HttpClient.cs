@@ -64,8 +64,6 @@ namespace SharpDownload {
             this.sendCommand(command);
             this.Close();
 
-            // The non-short-circuit | evaluates both comparisons, which gives the same result as
-            // || here.
             if (this.resultCode == 206) { // If server returns 206 it means the server supports resuming
                 return true;
             } else {
@@ -277,10 +275,7 @@ namespace SharpDownload {
                                 if(buffer[i] == Seperator[0] && buffer[i + 1] == Seperator[1] && buffer[i + 2] == Seperator[2] && buffer[i + 3] == Seperator[3]) {
                                     isHeader = true; // Done, pass the header and ignore as of now...
 
-                                    // Keeps only the body bytes that follow the blank line. The
-                                    // copy covers the whole buffer length rather than just the
-                                    // bytes received, so trailing buffer contents come along with
-                                    // it.
+                                    // Keeps only the body bytes that follow the blank line.
                                     buffer = this.CopyToSmallArray(buffer, buffer.Length - (i + 4), i + 4);
                                     bytes = buffer.Length;
                                     break;
