@@ -54,10 +54,10 @@ namespace SharpDownload {
 
             // The leading slash is added here, so remFileName should not start with one or the
             // path gets a double slash.
-            string command = "HEAD /" + remFileName + " HTTP/1.1\x0D\x0A";
+            string command = "HEAD /" + remFileName + " HTTP/1.1" + CRLF;
             command += "Host: " + Server + CRLF;
-            command += "Range: bytes=0-0\x0D\x0A";
-            command += "Connection: close\x0D\x0A";
+            command += "Range: bytes=0-0" + CRLF;
+            command += "Connection: close" + CRLF;
             // The blank line ends the header block; sendCommand appends one more CRLF after it.
             command += CRLF;
 
@@ -85,9 +85,9 @@ namespace SharpDownload {
                 Login();
             }
 
-            string command = "HEAD /" + fileName + " HTTP/1.1\x0D\x0A";
+            string command = "HEAD /" + fileName + " HTTP/1.1" + CRLF;
             command += "Host: " + Server + CRLF;
-            command += "Connection: keep-alive\x0D\x0A";
+            command += "Connection: keep-alive" + CRLF;
             command += CRLF;
 
             this.sendCommand(command);
@@ -216,7 +216,7 @@ namespace SharpDownload {
                     }
 
 // This is to add a range header onto the request string to specify our resuming point
-                    requestString = "GET /" + remFileName + " HTTP/1.1\x0D\x0A";
+                    requestString = "GET /" + remFileName + " HTTP/1.1" + CRLF;
                     requestString += "Host: " + this.Server + CRLF;
 
                     // Example: 1000 bytes already on disk and byteOffset 5000 give a request
@@ -230,7 +230,7 @@ namespace SharpDownload {
 						requestString += "Range: bytes=" + startPos + "-" + (startPos + byteStopDownload - 1) + CRLF;
                     }
 
-                    requestString += "Connection: close\x0D\x0A";
+                    requestString += "Connection: close" + CRLF;
                     requestString += CRLF;
                 }
 
@@ -238,9 +238,9 @@ namespace SharpDownload {
                 // zero, requestString stays empty and only a CRLF is sent.
                 localFileStream.Seek(existLength, SeekOrigin.Begin);
             } else {        
-                requestString = "GET /" + remFileName + " HTTP/1.1\x0D\x0A";
+                requestString = "GET /" + remFileName + " HTTP/1.1" + CRLF;
                 requestString += "Host: " + this.Server + CRLF;
-                requestString += "Connection: close\x0D\x0A";
+                requestString += "Connection: close" + CRLF;
                 requestString += CRLF;
             }
 
@@ -387,7 +387,7 @@ namespace SharpDownload {
 		/// <param name="command">The HTTP command to send</param>
 		private void sendCommand(string command) {
 			// The extra CRLF is added after whatever terminator the caller already included.
-			byte[] cmdBytes = Encoding.ASCII.GetBytes((command + "\x0D\x0A").ToCharArray());
+			byte[] cmdBytes = Encoding.ASCII.GetBytes((command + CRLF).ToCharArray());
 			clientSocket.Send(cmdBytes, cmdBytes.Length, 0);
 			this.readResponse();
 		}
