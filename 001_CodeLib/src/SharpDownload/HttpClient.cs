@@ -154,15 +154,15 @@ namespace SharpDownload {
         }
 
         public override ProtocolClient.DownloadResult Download(string remFileName, string locFileName, bool resume) {
-            return this.Download(remFileName, locFileName, resume, (long)0);
+            return this.Download(remFileName, locFileName, resume, 0);
         }
 
         public override ProtocolClient.DownloadResult Download(string remFileName, string locFileName, bool resume, long byteOffset) {
-            return this.Download(remFileName, locFileName, resume, byteOffset, (long)0);
+            return this.Download(remFileName, locFileName, resume, byteOffset, 0);
         }
         
         public override ProtocolClient.DownloadResult Download(string remFileName, string locFileName, bool resume, long byteOffset, long byteStopDownload) {
-            return this.Download(remFileName, locFileName, resume, byteOffset, byteStopDownload, (long)0);
+            return this.Download(remFileName, locFileName, resume, byteOffset, byteStopDownload, 0);
         }
 
         public override ProtocolClient.DownloadResult Download(string remFileName, string locFileName, bool resume, long byteOffset, long byteStopDownload, long totalFileSize) {
@@ -184,7 +184,7 @@ namespace SharpDownload {
 			// Finished otherwise.
 			bool isHeader = false;
 			bool stop = false;
-            long existLength = (long)0;
+            long existLength = 0;
             string requestString = string.Empty;
 
 	        ProtocolClient.DataReceivedEventArgs progress;
@@ -248,7 +248,7 @@ namespace SharpDownload {
             Socket socketData = this.createDataSocket();
 
             // The extra CRLF follows the blank line already at the end of requestString.
-            byte[] cmdBytes = Encoding.ASCII.GetBytes((requestString + CRLF).ToCharArray());
+            byte[] cmdBytes = Encoding.ASCII.GetBytes(requestString + CRLF);
             socketData.Send(cmdBytes, cmdBytes.Length, 0);
             
 			try
@@ -387,7 +387,7 @@ namespace SharpDownload {
 		/// <param name="command">The HTTP command to send</param>
 		private void sendCommand(string command) {
 			// The extra CRLF is added after whatever terminator the caller already included.
-			byte[] cmdBytes = Encoding.ASCII.GetBytes((command + CRLF).ToCharArray());
+			byte[] cmdBytes = Encoding.ASCII.GetBytes(command + CRLF);
 			clientSocket.Send(cmdBytes, cmdBytes.Length, 0);
 			this.readResponse();
 		}

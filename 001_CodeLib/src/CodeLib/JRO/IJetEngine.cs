@@ -13,7 +13,7 @@ namespace CodeLib.JRO {
         /// Dispatch id must match the type library entry, since late-bound calls go by id rather
         /// than by name.
         /// </summary>
-        [System.Runtime.InteropServices.DispIdAttribute(((int)(1610743808)))]
+        [System.Runtime.InteropServices.DispIdAttribute(1610743808)]
         void CompactDatabase([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)] string SourceConnection, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)] string Destconnection);
     }
 }
