@@ -576,10 +576,7 @@ namespace SharpDownload
 			try
 			{
 				// The thread is created but not started, so the caller must call Start on it.
-				System.Threading.Thread downloadThread = 
-					new System.Threading.Thread(new System.Threading.ThreadStart(StartDownload));
-
-				return downloadThread;
+				return new System.Threading.Thread(new System.Threading.ThreadStart(StartDownload));
 			}
 			catch (Exception ex)
 			{

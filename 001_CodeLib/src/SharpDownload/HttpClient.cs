@@ -188,8 +188,7 @@ namespace SharpDownload {
             string requestString = string.Empty;
 
 	        ProtocolClient.DataReceivedEventArgs progress;
-            ProtocolClient.DownloadStartedEventArgs downloadStarted = new ProtocolClient.DownloadStartedEventArgs();
-            OnDownloadStartedEvent(downloadStarted);
+            OnDownloadStartedEvent(new ProtocolClient.DownloadStartedEventArgs());
 
             DateTime aDateTimePlusTimeout;
             // The local stream is opened before anything is sent, so an existing partial file
@@ -366,10 +365,8 @@ namespace SharpDownload {
                 this.message += ASCII.GetString(this.buffer, 0, this.bytes);
             } while (this.bytes >= this.buffer.Length);
 
-            string fullMessage = this.message;
-
 			string[] Splitted_Response;
-			Splitted_Response = fullMessage.Split(new char[] { '\r', '\n' });
+			Splitted_Response = this.message.Split(new char[] { '\r', '\n' });
 
             if (Splitted_Response.Length == 0) {
                 this.message = string.Empty;
