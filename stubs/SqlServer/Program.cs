@@ -78,21 +78,21 @@ class Tok
 }
 
 // TDS type info of a column or parameter.
-class TT
+class TypeInfo
 {
     public static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 }; // SQL_Latin1_General_CP1_CI_AS
     public byte Type; public int Len; public byte[] Coll = Collation; public byte Prec, Scale;
-    public static TT Int => new() { Type = 0x26, Len = 4 };
-    public static TT BigInt => new() { Type = 0x26, Len = 8 };
-    public static TT Bit => new() { Type = 0x68, Len = 1 };
-    public static TT Float => new() { Type = 0x6D, Len = 8 };
-    public static TT DateTime => new() { Type = 0x6F, Len = 8 };
-    public static TT NVarChar => new() { Type = 0xE7, Len = 8000 };
-    public static TT NText => new() { Type = 0x63, Len = 0x7FFFFFFF };
-    public static TT Image => new() { Type = 0x22, Len = 0x7FFFFFFF };
+    public static TypeInfo Int => new() { Type = 0x26, Len = 4 };
+    public static TypeInfo BigInt => new() { Type = 0x26, Len = 8 };
+    public static TypeInfo Bit => new() { Type = 0x68, Len = 1 };
+    public static TypeInfo Float => new() { Type = 0x6D, Len = 8 };
+    public static TypeInfo DateTime => new() { Type = 0x6F, Len = 8 };
+    public static TypeInfo NVarChar => new() { Type = 0xE7, Len = 8000 };
+    public static TypeInfo NText => new() { Type = 0x63, Len = 0x7FFFFFFF };
+    public static TypeInfo Image => new() { Type = 0x22, Len = 0x7FFFFFFF };
 }
 
-class W : MemoryStream
+class TdsWriter : MemoryStream
 {
     public void B(int b) => WriteByte((byte)b);
     public void U16(int v) { B(v); B(v >> 8); }
@@ -121,7 +121,7 @@ class Session
     object identity = DBNull.Value;          // @@IDENTITY and SCOPE_IDENTITY() of this connection
     string dateFormat = "mdy";                // SET DATEFORMAT
     Dictionary<string, object> vars;          // parameters and variables of the running request
-    W o;                                      // the response being built
+    TdsWriter o;                              // the response being built
     bool inProc;                              // statements run inside an RPC (DONEINPROC)
 
     public Session(TcpClient c) { client = c; ns = c.GetStream(); }
@@ -179,7 +179,7 @@ class Session
                 {
                     var data = ReadMessage(out byte type, out byte status);
                     if (data == null) break;
-                    o = new W();
+                    o = new TdsWriter();
                     if ((status & 0x18) != 0) Reset();
                     bool keep = true;
                     switch (type)
@@ -210,20 +210,20 @@ class Session
         if (!old.Equals(loginDb, OIC) && Open(loginDb)) Env(1, dbName, old);
         identity = DBNull.Value;
         dateFormat = "mdy";
-        var b = new W(); b.B(18); b.B(0); b.B(0); Token(0xE3, b);
+        var b = new TdsWriter(); b.B(18); b.B(0); b.B(0); Token(0xE3, b);
     }
 
     // ---------------------------------------------------------------- tokens written
 
-    void Token(byte type, W body) { o.B(type); o.U16((int)body.Length); o.Bytes(body.ToArray()); }
+    void Token(byte type, TdsWriter body) { o.B(type); o.U16((int)body.Length); o.Bytes(body.ToArray()); }
 
     void Done(byte tok, int status, int cmd, long count) { o.B(tok); o.U16(status); o.U16(cmd); o.I64(count); }
 
-    void Env(int type, string nv, string ov) { var b = new W(); b.B(type); b.BVarChar(nv); b.BVarChar(ov); Token(0xE3, b); }
+    void Env(int type, string nv, string ov) { var b = new TdsWriter(); b.B(type); b.BVarChar(nv); b.BVarChar(ov); Token(0xE3, b); }
 
     void Error(int number, int cls, string msg)
     {
-        var b = new W();
+        var b = new TdsWriter();
         b.I32(number); b.B(1); b.B(cls); b.USVarChar(msg); b.BVarChar("CODELIB-SQL"); b.BVarChar(""); b.I32(1);
         Token(0xAA, b);
     }
@@ -278,8 +278,8 @@ class Session
         loginDb = dbName;
         Env(1, dbName, "master");
         Env(2, "us_english", "");
-        var c = new W(); c.B(7); c.B(5); c.Bytes(TT.Collation); c.B(0); Token(0xE3, c);
-        var a = new W();
+        var c = new TdsWriter(); c.B(7); c.B(5); c.Bytes(TypeInfo.Collation); c.B(0); Token(0xE3, c);
+        var a = new TdsWriter();
         a.B(1); a.B((int)(ver >> 24)); a.B((int)(ver >> 16)); a.B((int)(ver >> 8)); a.B((int)ver);
         a.BVarChar("Microsoft SQL Server"); a.B(10); a.B(50); a.B(6); a.B(0x40);
         Token(0xAD, a);
@@ -308,7 +308,7 @@ class Session
         string proc = nl == 0xFFFF ? (r.ReadUInt16() == 10 ? "sp_executesql" : "?") : Encoding.Unicode.GetString(r.ReadBytes(nl * 2));
         proc = proc.Split('.').Last().Trim('[', ']');
         r.ReadUInt16();
-        var ps = new List<(string name, byte status, TT type, object value)>();
+        var ps = new List<(string name, byte status, TypeInfo type, object value)>();
         while (r.BaseStream.Position < d.Length)
         {
             string name = Encoding.Unicode.GetString(r.ReadBytes(r.ReadByte() * 2));
@@ -687,7 +687,7 @@ class Session
         if (off < 0 || off > b.Length || off + size > b.Length)
             throw new TsqlError(7124, $"The offset and length specified in the READTEXT statement is greater than the actual data length of {b.Length}.");
         if (size == 0) size = b.Length - off;
-        WriteRows(new[] { (col, TT.Image) }, new List<object[]> { new object[] { b.AsSpan((int)off, (int)size).ToArray() } });
+        WriteRows(new[] { (col, TypeInfo.Image) }, new List<object[]> { new object[] { b.AsSpan((int)off, (int)size).ToArray() } });
     }
 
     void HelpDb(string name)
@@ -707,7 +707,7 @@ class Session
                 "Status=ONLINE, Updateability=READ_WRITE, UserAccess=MULTI_USER, Recovery=SIMPLE, Collation=SQL_Latin1_General_CP1_CI_AS",
                 100L };
         }).ToList();
-        WriteRows(new[] { ("name", TT.NVarChar), ("db_size", TT.NVarChar), ("owner", TT.NVarChar), ("dbid", TT.Int), ("created", TT.NVarChar), ("status", TT.NVarChar), ("compatibility_level", TT.Int) }, rows);
+        WriteRows(new[] { ("name", TypeInfo.NVarChar), ("db_size", TypeInfo.NVarChar), ("owner", TypeInfo.NVarChar), ("dbid", TypeInfo.Int), ("created", TypeInfo.NVarChar), ("status", TypeInfo.NVarChar), ("compatibility_level", TypeInfo.Int) }, rows);
     }
 
     void RefreshSysDatabases()
@@ -791,7 +791,7 @@ class Session
 
     // ---------------------------------------------------------------- result sets
 
-    static (string, TT)[] ReadSet(SqliteDataReader r, out List<object[]> rows)
+    static (string, TypeInfo)[] ReadSet(SqliteDataReader r, out List<object[]> rows)
     {
         rows = new List<object[]>();
         var decl = new string[r.FieldCount];
@@ -802,32 +802,32 @@ class Session
             r.GetValues(a);
             rows.Add(a);
         }
-        var cols = new (string, TT)[r.FieldCount];
+        var cols = new (string, TypeInfo)[r.FieldCount];
         for (int i = 0; i < cols.Length; i++)
         {
             var vals = rows.Select(x => x[i]).Where(x => x is not DBNull).ToList();
             bool shortText = vals.All(x => !(x is string s) || s.Length <= 4000);
             cols[i] = (r.GetName(i), decl[i] switch
             {
-                "bit" => TT.Bit,
-                "datetime" or "smalldatetime" or "date" => TT.DateTime,
-                "ntext" or "text" => TT.NText,
-                "image" => TT.Image,
-                "nvarchar" or "varchar" or "nchar" or "char" => shortText ? TT.NVarChar : TT.NText,
+                "bit" => TypeInfo.Bit,
+                "datetime" or "smalldatetime" or "date" => TypeInfo.DateTime,
+                "ntext" or "text" => TypeInfo.NText,
+                "image" => TypeInfo.Image,
+                "nvarchar" or "varchar" or "nchar" or "char" => shortText ? TypeInfo.NVarChar : TypeInfo.NText,
                 _ => vals.FirstOrDefault() switch
                 {
-                    long => vals.All(x => x is long l && l >= int.MinValue && l <= int.MaxValue) ? TT.Int : TT.BigInt,
-                    double => TT.Float,
-                    string => shortText ? TT.NVarChar : TT.NText,
-                    byte[] => TT.Image,
-                    _ => TT.Int
+                    long => vals.All(x => x is long l && l >= int.MinValue && l <= int.MaxValue) ? TypeInfo.Int : TypeInfo.BigInt,
+                    double => TypeInfo.Float,
+                    string => shortText ? TypeInfo.NVarChar : TypeInfo.NText,
+                    byte[] => TypeInfo.Image,
+                    _ => TypeInfo.Int
                 }
             });
         }
         return cols;
     }
 
-    void WriteRows((string name, TT type)[] cols, List<object[]> rows)
+    void WriteRows((string name, TypeInfo type)[] cols, List<object[]> rows)
     {
         o.B(0x81); o.U16(cols.Length);
         foreach (var (name, type) in cols)
@@ -844,7 +844,7 @@ class Session
         Done(StmtDone, 0x11, 0xC1, rows.Count);
     }
 
-    void WriteTypeInfo(TT t, bool column)
+    void WriteTypeInfo(TypeInfo t, bool column)
     {
         o.B(t.Type);
         switch (t.Type)
@@ -859,7 +859,7 @@ class Session
         }
     }
 
-    void WriteValue(TT t, object v)
+    void WriteValue(TypeInfo t, object v)
     {
         bool nul = v == null || v is DBNull;
         switch (t.Type)
@@ -916,9 +916,9 @@ class Session
 
     // ---------------------------------------------------------------- RPC parameters read
 
-    static TT ReadTypeInfo(BinaryReader r)
+    static TypeInfo ReadTypeInfo(BinaryReader r)
     {
-        var t = new TT { Type = r.ReadByte() };
+        var t = new TypeInfo { Type = r.ReadByte() };
         switch (t.Type)
         {
             case 0x26: case 0x68: case 0x6D: case 0x6F: case 0x6E: case 0x24: t.Len = r.ReadByte(); break;
@@ -934,7 +934,7 @@ class Session
         return t;
     }
 
-    object ReadValue(BinaryReader r, TT t)
+    object ReadValue(BinaryReader r, TypeInfo t)
     {
         byte[] b;
         switch (t.Type)
