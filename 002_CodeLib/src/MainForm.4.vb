@@ -98,11 +98,11 @@ Partial Public Class MainForm
     ''' Keeps the menu command's enabled state in step with toolbar item 10; sender must be a
     ''' MenuCommand or the cast throws.
     ''' </summary>
-    Private Sub UpdateCommandTenEnabled(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UpdateBackEnabled(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim mi As Crownwood.Magic.Menus.MenuCommand = CType(sender, Crownwood.Magic.Menus.MenuCommand)
         mi.Enabled = _mainToolBar.Items(10).Enabled
     End Sub
-    Private Sub UpdateCommandElevenEnabled(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UpdateForwardEnabled(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim mi As Crownwood.Magic.Menus.MenuCommand = CType(sender, Crownwood.Magic.Menus.MenuCommand)
         mi.Enabled = _mainToolBar.Items(11).Enabled
     End Sub

@@ -89,8 +89,8 @@ Partial Public Class MainForm
         End If
         ' PopulateDatabaseMenu and ClearDatabaseMenu keep the first two entries of this menu.
         _menuControl.MenuCommands.Add(NewMenu("&Window", _
-            NewCommand("&Back", AddressOf RestoreLastSelection, Nothing, AddressOf UpdateCommandTenEnabled), _
-            NewCommand("&Forward", AddressOf SyncTreeSelection, Nothing, AddressOf UpdateCommandElevenEnabled)))
+            NewCommand("&Back", AddressOf RestoreLastSelection, Nothing, AddressOf UpdateBackEnabled), _
+            NewCommand("&Forward", AddressOf SyncTreeSelection, Nothing, AddressOf UpdateForwardEnabled)))
         _menuControl.MenuCommands.Add(NewMenu("&Help", _
             NewCommand("Check for Updates", AddressOf OpenProjectSite), _
             NewCommand("&Contents", AddressOf ShowHelpFile), _
