@@ -108,15 +108,15 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub SetViewModeZero(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MoveHereClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Mode = 0
     End Sub
 
-    Private Sub SetViewModeOne(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CopyHereClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Mode = 1
     End Sub
 
-    Private Sub SetViewModeTwo(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CancelMoveCopyClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Mode = 2
     End Sub
 

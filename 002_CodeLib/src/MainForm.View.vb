@@ -207,10 +207,10 @@ Partial Public Class MainForm
             NewCommand("Save HTML Only", AddressOf OnPopupMenuClick, 0))
         ' Move / copy choice for a dropped or pasted node (Mode, read by CopyNodes).
         _codeContextMenu2 = NewPopup( _
-            NewCommand("Move Here", AddressOf SetViewModeZero), _
-            NewCommand("Copy Here", AddressOf SetViewModeOne), _
+            NewCommand("Move Here", AddressOf MoveHereClick), _
+            NewCommand("Copy Here", AddressOf CopyHereClick), _
             NewCommand("-", Nothing), _
-            NewCommand("Cancel", AddressOf SetViewModeTwo))
+            NewCommand("Cancel", AddressOf CancelMoveCopyClick))
 
         ' ----- Main toolbar (indices read by ResetUI, SelectDatabaseClick, ChangeIconClick,
         ' SelectPreviousNode/SelectNextNode, HandleListKeyDown, InitializeSearch)
