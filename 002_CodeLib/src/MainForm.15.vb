@@ -209,13 +209,13 @@ Implements ICodeLibraryView
 
 	End Sub
 
-	Private Sub HandleDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+	Private Sub TreeDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         e.Effect = DragDropEffects.Move
 
     End Sub
 
 
-	Private Sub HandleDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+	Private Sub TreeDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         Dim targetPoint As Point
         Dim targetNode As TreeNode
         Dim food As IDataObject = e.Data

@@ -118,7 +118,7 @@ Partial Public Class MainForm
         Me.HandleListDelete(Me, New KeyEventArgs(Keys.Down))
     End Sub
 
-    Private Sub OnFileDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub PictureDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         ' File lists win over bitmap data. Each file is imported on its own, and an unsupported
         ' one shows its own error without stopping the rest.
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then

@@ -164,7 +164,7 @@ Partial Public Class MainForm
         End If
     End Function
 
-    Private Sub HandleDragEnter2(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub FilesDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         ' Drops are accepted only while the library is enabled. Otherwise the effect is left
         ' as it was.
         If LibraryConfig.IsEnabled Then
@@ -180,8 +180,8 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleDragDrop2(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
-        ' A Link effect, set in HandleDragEnter2 only for matching URL text, selects the
+    Private Sub FilesDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+        ' A Link effect, set in FilesDragEnter only for matching URL text, selects the
         ' download path. Other drops are handled by their data format.
         Select Case e.Effect
             Case DragDropEffects.Link

@@ -405,9 +405,9 @@ Partial Public Class MainForm
         AddHandler tvCodeItems.KeyDown, AddressOf HandleListKeyDown
         AddHandler tvCodeItems.KeyDown, AddressOf HandleNavigationKeys
         AddHandler tvCodeItems.ItemDrag, AddressOf HandleItemDrag
-        AddHandler tvCodeItems.DragEnter, AddressOf HandleDragEnter
+        AddHandler tvCodeItems.DragEnter, AddressOf TreeDragEnter
         AddHandler tvCodeItems.DragOver, AddressOf TreeDragOver
-        AddHandler tvCodeItems.DragDrop, AddressOf HandleDragDrop
+        AddHandler tvCodeItems.DragDrop, AddressOf TreeDragDrop
         AddHandler tvCodeItems.DragLeave, AddressOf ResetDragHighlight
 
         ' ----- Search, bookmarks, dependencies, child items
@@ -434,8 +434,8 @@ Partial Public Class MainForm
         AddHandler lvFile.KeyDown, AddressOf DeleteSelectedFiles
         AddHandler lvFile.KeyDown, AddressOf OpenSelectedFile
         AddHandler lvFile.SelectedIndexChanged, AddressOf ClearListView
-        AddHandler lvFile.DragEnter, AddressOf HandleDragEnter2
-        AddHandler lvFile.DragDrop, AddressOf HandleDragDrop2
+        AddHandler lvFile.DragEnter, AddressOf FilesDragEnter
+        AddHandler lvFile.DragDrop, AddressOf FilesDragDrop
         AddHandler FileList.MouseUp, AddressOf OnListMouseUp
         AddHandler FileList.KeyDown, AddressOf OnListKeyDown
         AddHandler FileList.KeyDown, AddressOf OnArchiveListKeyDown
@@ -446,8 +446,8 @@ Partial Public Class MainForm
         AddHandler PictureList.KeyUp, AddressOf HandleListDelete
         AddHandler PictureList.KeyDown, AddressOf ListEnterKeyDown
         AddHandler PictureList.Click, AddressOf PreviewSelectedPicture
-        AddHandler PictureList.DragEnter, AddressOf HandleDragEnter2
-        AddHandler PictureList.DragDrop, AddressOf OnFileDragDrop
+        AddHandler PictureList.DragEnter, AddressOf FilesDragEnter
+        AddHandler PictureList.DragDrop, AddressOf PictureDragDrop
 
         ' ----- Notes editor
         AddHandler rtbNotes.MouseUp, AddressOf ShowNotesContextMenu

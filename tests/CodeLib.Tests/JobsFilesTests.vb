@@ -117,7 +117,7 @@ Public Class JobsFilesTests
                                  End Sub, Nothing)
         Try
             Dim data As New DataObject("System.String", "http://127.0.0.1:" & port & "/lib/Module.VB")
-            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link))
+            CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link))
         Finally
             listener.Close()
         End Try
@@ -132,18 +132,18 @@ Public Class JobsFilesTests
     Public Sub DroppedFileOfAnAttachedNameIsReplacedOnlyWhenConfirmed()
         Dim file As String = WriteFile("notes.txt", Text.Encoding.ASCII.GetBytes("first"))
         Dim drop As New DataObject(DataFormats.FileDrop, New String() {file})
-        CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         IO.File.WriteAllBytes(file, Text.Encoding.ASCII.GetBytes("second, longer"))
         Dim asked As New List(Of String)
         Using AnswerDialogs(DialogResult.No, Sub(f) asked.Add(f.GetType().Name))
-            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+            CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         End Using
 
         Assert.Equal(New String() {"FileDescriptionDialog"}, asked.ToArray())
         Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
         Assert.Equal(5, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
         Using AnswerDialogs(DialogResult.Yes)
-            CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+            CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(drop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         End Using
         Assert.Equal(14, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'notes.txt'")))
     End Sub
@@ -316,7 +316,7 @@ Public Class JobsFilesTests
         Next
         writer.Write(New Byte() {0, 0, 255, 0, 0, 255, 0, 0, 0, 255, 0, 0, 255, 0, 0, 0})
         Dim data As New DataObject(DataFormats.Dib, dib)
-        CallForm("HandleDragDrop2", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
 
         Dim stored() As Byte = CType(Scalar("SELECT [FILE] FROM [Files" & prefix & "] WHERE Description = '" & Now.ToString("yyyyMMdd") & ".jpg'"), Byte())
         Using picture As Image = Image.FromStream(New MemoryStream(stored))
