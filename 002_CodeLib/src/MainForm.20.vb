@@ -48,11 +48,11 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
             _codeModified = False
 
             ' The undo history is cleared after a successful save, so undo cannot step back
-            ' past the saved state. UpdateMenuState2 must run after this and after the dirty
+            ' past the saved state. UpdateCodeMenuState must run after this and after the dirty
             ' flag is reset so the Save, Undo and Redo items switch off.
             tacCode.Document.UndoStack.ClearAll()
 
-            UpdateMenuState2()
+            UpdateCodeMenuState()
 
             ' Saving empty code disables the code tab.
             tpCode.Disabled = sCode.Length = 0
@@ -93,7 +93,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
         UpdateCaretStatus(Nothing, Nothing)
         UpdateInsertModeStatus(Nothing, Nothing)
-        UpdateMenuState2()
+        UpdateCodeMenuState()
 
     End Sub
 
@@ -102,7 +102,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
     ''' either of them means changing these numbers. Any exception stops the remaining updates
     ''' and is swallowed, so later items keep their previous state.
     ''' </summary>
-    Private Sub UpdateMenuState2()
+    Private Sub UpdateCodeMenuState()
 
         Try
 
@@ -139,7 +139,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
         End Select
 
         ' This runs for every mouse button, not only the right button.
-        UpdateMenuState2()
+        UpdateCodeMenuState()
 
     End Sub
 
@@ -168,7 +168,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
         ' This runs on every key down, so the buttons follow selection and undo changes made
         ' from the keyboard.
-        UpdateMenuState2()
+        UpdateCodeMenuState()
 
     End Sub
 

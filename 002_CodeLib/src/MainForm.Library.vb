@@ -375,7 +375,7 @@ Partial Public Class MainForm
             ReloadCodeItems()
             tpWeb.Disabled = Not ExportPage()
             ApplyPanelVisibility("tbContent")
-            UpdateMenuState2()
+            UpdateCodeMenuState()
             UpdateToolBarState()
         End If
 

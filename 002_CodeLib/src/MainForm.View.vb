@@ -174,7 +174,7 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Select All", AddressOf SelectAllNotes))
         ' The code editor's popup keeps the notes popup's layout (ApplyLanguage and
-        ' UpdateMenuState2 address it by index); the editor's own commands serve it.
+        ' UpdateCodeMenuState address it by index); the editor's own commands serve it.
         ' Each Tag names the command for OnCodeCommandClick, as the code toolbar's tags do.
         _codeContextMenu = NewPopup( _
             NewCommand("Undo", AddressOf OnCodeCommandClick, "tbbCodeUndo"), NewCommand("Redo", AddressOf OnCodeCommandClick, "tbbCodeRedo"), NewCommand("-", Nothing), _
@@ -240,7 +240,7 @@ Partial Public Class MainForm
         _reBar.Bands.Add(_mainToolBar)
         _reBar.Dock = DockStyle.Top
 
-        ' ----- Code editor toolbar (indices read by UpdateMenuState2)
+        ' ----- Code editor toolbar (indices read by UpdateCodeMenuState)
         EditToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveCodeToDatabase, "tbbSaveCode", "Save", "Save"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
@@ -542,7 +542,7 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' The code editor's commands, named by the Tag of the menu command or toolbar button. Each is
-    ''' followed by UpdateMenuState2, so the buttons follow its result.
+    ''' followed by UpdateCodeMenuState, so the buttons follow its result.
     ''' </summary>
     Private Sub OnCodeCommandClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim codeEdit As ICSharpCode.TextEditor.TextAreaClipboardHandler = tacCode.ActiveTextAreaControl.TextArea.ClipboardHandler
@@ -555,7 +555,7 @@ Partial Public Class MainForm
             Case "tbbCodeDelete" : codeEdit.Delete(sender, e)
             Case "tbbCodeSelectAll" : codeEdit.SelectAll(sender, e)
         End Select
-        UpdateMenuState2()
+        UpdateCodeMenuState()
     End Sub
 
     Private Sub OnPrintPreviewClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)

@@ -127,7 +127,7 @@ Public Class JobsEditorsTests
             main.tacCode.Text = "one" & vbCrLf & "two" & vbCrLf & "three"
             area.Select(1, 11)
             ' As the mouse or keys that select do: the popup's Delete follows the selection.
-            Invoke(main, "UpdateMenuState2")
+            Invoke(main, "UpdateCodeMenuState")
             ' Mono's TextBox menu (kept out of ContextMenu) would open first and wait for a pick: it is
             ' noted, and emptied to close at once.
             Dim ownMenu As Boolean = False
