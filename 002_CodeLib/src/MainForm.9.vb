@@ -410,14 +410,14 @@ Partial Public Class MainForm
     End Sub
 
 
-    Public Shared Sub SetViewModeDefault(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Shared Sub PrintClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' PrintMode is Shared, so the value 0, 1 or 2 is the same for every MainForm.
         PrintMode = 0
     End Sub
-    Public Shared Sub SetViewModeFullScreen(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Shared Sub PrintPreviewClick(ByVal sender As Object, ByVal e As System.EventArgs)
         PrintMode = 1
     End Sub
-    Public Shared Sub SetViewModeCompact(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Shared Sub PageSetupClick(ByVal sender As Object, ByVal e As System.EventArgs)
         PrintMode = 2
     End Sub
 

@@ -194,9 +194,9 @@ Partial Public Class MainForm
             NewCommand("Keep Ratio", AddressOf UpdateViewMenuChecks, 2))
         _notesContextMenu.MenuCommands(2).Checked = True
         PagePopupMenu = NewPopup( _
-            NewCommand("Print", AddressOf SetViewModeDefault), _
-            NewCommand("Print Preview", AddressOf SetViewModeFullScreen), _
-            NewCommand("Page Setup", AddressOf SetViewModeCompact))
+            NewCommand("Print", AddressOf PrintClick), _
+            NewCommand("Print Preview", AddressOf PrintPreviewClick), _
+            NewCommand("Page Setup", AddressOf PageSetupClick))
         _openMenu = NewPopup()
         ' Web page open and save modes (toolbar drop-downs "tbbWebOpenMode" and "tbbWebSaveMode").
         _dependencyMenu = NewPopup( _
