@@ -158,7 +158,7 @@ Partial Public Class MainForm
         Me.LoadPictures(0)
     End Sub
 
-    Private Sub OnPrintPage(ByVal sender As Object, ByVal ea As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub OnPicturePrintPage(ByVal sender As Object, ByVal ea As System.Drawing.Printing.PrintPageEventArgs)
 
         Dim newImage As Image = Me.PictureBox1.Image
         ' The image is drawn at its own pixel size from the page origin, and only one page is
@@ -170,7 +170,7 @@ Partial Public Class MainForm
         ea.HasMorePages = False
     End Sub
 
-    Private Sub ShowPrintMenu(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowPicturePrintMenu(ByVal sender As System.Object, ByVal e As System.EventArgs)
         With Me.ItemsToolBar
             Dim rect As Rectangle = .Items(6).ItemRectangle
             ' The menu opens at the bottom-left corner of toolbar item 6, converted to screen

@@ -531,7 +531,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
     End Sub
 
 
-    Private Sub ShowPrintMenu2(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ShowNotesPrintMenu(ByVal sender As Object, ByVal e As EventArgs)
 
         ' -1 matches no case below, so dismissing the popup without a choice does nothing. The
         ' popup's commands must set PrintMode to 0, 1 or 2 before TrackPopup returns, because

@@ -275,7 +275,7 @@ Partial Public Class MainForm
     rtbNotes.FormatRangeDone()
   End Sub
 
-  Private Sub OnPrintPage2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+  Private Sub OnNotesPrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     ' The returned offset starts the next page. With 5000 characters and a first page returning
     ' 2100, page two starts at 2100, and printing stops once the offset reaches TextLength.
     _currentId = rtbNotes.FormatRange(False, e, _currentId, rtbNotes.TextLength)

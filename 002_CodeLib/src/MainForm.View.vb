@@ -262,11 +262,11 @@ Partial Public Class MainForm
         tpCode.Controls.Add(tacCode)
         tpCode.Controls.Add(_editReBar)
 
-        ' ----- Notes toolbar (indices read by UpdateMenuState, UpdateToolBarState, ShowPrintMenu2)
+        ' ----- Notes toolbar (indices read by UpdateMenuState, UpdateToolBarState, ShowNotesPrintMenu)
         ViewToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveNotes, "tbbSaveNotes", "Save", "Save"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf OpenDocument, "tbbOpenNotes", "Open...", "Open"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ShowPrintMenu2, "tbbPrintNotes", "Print", "Print"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf ShowNotesPrintMenu, "tbbPrintNotes", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf UndoNotes, "tbbUndo", "Undo", "Undo"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf RedoNotes, "tbbRedo", "Redo", "Redo"), _
@@ -318,7 +318,7 @@ Partial Public Class MainForm
         tpWeb.Controls.Add(sbWeb)
         tpWeb.Controls.Add(_bottomReBar)
 
-        ' ----- Picture toolbar (indices read by LoadCodeTables, ToggleViewMode, ShowPrintMenu)
+        ' ----- Picture toolbar (indices read by LoadCodeTables, ToggleViewMode, ShowPicturePrintMenu)
         ItemsToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddPictureFiles, "tbbPicAdd", "Add Pictures...", "Add"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf DeleteSelectedClick, "tbbPicDelete", "Delete Picture", "Delete"), _
@@ -326,7 +326,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf ToggleViewMode, "tbbPicEdit", "Edit Picture", "Edit"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf CaptureScreen, "tbbCaptureScreen", "Capture Screen", "Capture"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf CaptureRegion, "tbbCaptureRegion", "Capture Region", "Region"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ShowPrintMenu, "tbbPicPrint", "Print", "Print"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf ShowPicturePrintMenu, "tbbPicPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbPicMode", "Size Mode", "Zoom"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf UpdateZoomChecks, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
@@ -389,8 +389,8 @@ Partial Public Class MainForm
         AddHandler SplitterPicList.Click, AddressOf SaveSplitterPicListState
         AddHandler notesPrintDocument.BeginPrint, AddressOf OnBeginPrint
         AddHandler notesPrintDocument.EndPrint, AddressOf OnEndPrint
-        AddHandler notesPrintDocument.PrintPage, AddressOf OnPrintPage2
-        AddHandler picPrintDocument.PrintPage, AddressOf OnPrintPage
+        AddHandler notesPrintDocument.PrintPage, AddressOf OnNotesPrintPage
+        AddHandler picPrintDocument.PrintPage, AddressOf OnPicturePrintPage
         ' Mono's preview leaves its PreviewPrintController on the document, so later prints made
         ' no job; a standard one is put back when the preview closes.
         AddHandler PrintPreviewDialog1.FormClosed, AddressOf OnPrintPreviewClosed
