@@ -269,9 +269,9 @@ Partial Public Class MainForm
                 Case "tbbPicMode"
                     _notesContextMenu.TrackPopup(Me.ItemsToolBar.PointToScreen(pntLoc))
                 Case "tbbWebOpenMode"
-                    _dependencyMenu.TrackPopup(Me._toolBar.PointToScreen(pntLoc))
+                    _webOpenModeMenu.TrackPopup(Me._toolBar.PointToScreen(pntLoc))
                 Case "tbbWebSaveMode"
-                    _childParentMenu.TrackPopup(_toolBar.PointToScreen(pntLoc))
+                    _webSaveModeMenu.TrackPopup(_toolBar.PointToScreen(pntLoc))
             End Select
         End If
     End Sub

@@ -629,7 +629,7 @@ Partial Public Class MainForm
     ''' ProcessDocumentLinks whether to fetch the page's resources.
     ''' </summary>
     Private Sub ApplyParseState(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        For Each command As Crownwood.Magic.Menus.MenuCommand In New Crownwood.Magic.Menus.MenuCommand() {_childParentMenu.MenuCommands(0), _childParentMenu.MenuCommands(1)}
+        For Each command As Crownwood.Magic.Menus.MenuCommand In New Crownwood.Magic.Menus.MenuCommand() {_webSaveModeMenu.MenuCommands(0), _webSaveModeMenu.MenuCommands(1)}
             command.Checked = CInt(command.Tag) = _parseState
         Next
         SavePage(sender, e)

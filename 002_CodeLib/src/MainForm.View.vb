@@ -199,10 +199,10 @@ Partial Public Class MainForm
             NewCommand("Page Setup", AddressOf PageSetupClick))
         _openMenu = NewPopup()
         ' Web page open and save modes (toolbar drop-downs "tbbWebOpenMode" and "tbbWebSaveMode").
-        _dependencyMenu = NewPopup( _
+        _webOpenModeMenu = NewPopup( _
             NewCommand("Open Address...", AddressOf EditAddress), _
             NewCommand("New Page...", AddressOf EditTitle))
-        _childParentMenu = NewPopup( _
+        _webSaveModeMenu = NewPopup( _
             NewCommand("Save Complete Page", AddressOf OnPopupMenuClick, 1), _
             NewCommand("Save HTML Only", AddressOf OnPopupMenuClick, 0))
         ' Move / copy choice for a dropped or pasted node (Mode, read by CopyNodes).

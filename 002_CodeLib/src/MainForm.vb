@@ -175,8 +175,8 @@ Partial Public Class MainForm
     Friend PagePopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _openMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _bookmarkPopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _dependencyMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _childParentMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _webOpenModeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _webSaveModeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
 
 #End Region
 

@@ -76,7 +76,7 @@ Public Class JobsWebTests
 
     ' Picks an entry of the save-mode drop-down: 0 complete page, 1 HTML only.
     Private Sub SaveWith(ByVal entry As Integer)
-        Invoke("OnPopupMenuClick", form._childParentMenu.MenuCommands(entry), EventArgs.Empty)
+        Invoke("OnPopupMenuClick", form._webSaveModeMenu.MenuCommands(entry), EventArgs.Empty)
     End Sub
 
     Private Function StoredPage() As Object()
@@ -157,7 +157,7 @@ Public Class JobsWebTests
         OpenPage("pic.html")
         SaveWith(1)
         Assert.DoesNotContain("image/png", CStr(StoredPage()(1)))
-        Assert.True(form._childParentMenu.MenuCommands(1).Checked)
+        Assert.True(form._webSaveModeMenu.MenuCommands(1).Checked)
     End Sub
 
     <Fact>
