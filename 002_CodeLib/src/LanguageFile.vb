@@ -228,7 +228,7 @@ Public Class LanguageFile 'Language
                 .MenuCommands.Item(5).Text = coLanguage.Item("about").ToString
             End With
 
-            With form.CodeContextMenu.MenuCommands
+            With form.FileContextMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("add").ToString
                 .Item(1).Text = coLanguage.Item("delete").ToString
                 .Item(2).Text = coLanguage.Item("rename").ToString
@@ -243,7 +243,7 @@ Public Class LanguageFile 'Language
                 .Item(2).Text = coLanguage.Item("export").ToString
             End With
 
-            With form.TreeContextMenu.MenuCommands
+            With form.PictureContextMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("add").ToString
                 .Item(1).Text = coLanguage.Item("delete").ToString
                 .Item(2).Text = coLanguage.Item("rename").ToString
@@ -251,7 +251,7 @@ Public Class LanguageFile 'Language
                 .Item(5).Text = coLanguage.Item("view").ToString
             End With
 
-            With form._contextMenu.MenuCommands
+            With form._notesContextMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("undo").ToString
                 .Item(1).Text = coLanguage.Item("redo").ToString
                 .Item(3).Text = coLanguage.Item("cut").ToString

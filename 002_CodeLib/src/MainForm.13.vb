@@ -194,9 +194,9 @@ Partial Public Class MainForm
         _toolBar.Enabled = LibraryConfig.IsEnabled
         rtbNotes.ReadOnly = Not LibraryConfig.IsEnabled
         tacCode.Document.ReadOnly = Not LibraryConfig.IsEnabled
-        CodeContextMenu.MenuCommands(0).Enabled = LibraryConfig.IsEnabled
-        CodeContextMenu.MenuCommands(7).Enabled = LibraryConfig.IsEnabled
-        TreeContextMenu.MenuCommands(0).Enabled = LibraryConfig.IsEnabled
+        FileContextMenu.MenuCommands(0).Enabled = LibraryConfig.IsEnabled
+        FileContextMenu.MenuCommands(7).Enabled = LibraryConfig.IsEnabled
+        PictureContextMenu.MenuCommands(0).Enabled = LibraryConfig.IsEnabled
 
         _statusReporter.ShowWait("Loading...")
         Dim sql As String = "SELECT TableName, bCheck FROM [CodeTable]"

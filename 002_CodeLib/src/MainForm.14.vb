@@ -317,9 +317,9 @@ Partial Public Class MainForm
         If Not (DisplayBox.Image Is Nothing) Then
             ' The first checked command wins, and FitTheViewPort forces Normal whatever is
             ' checked.
-            If _notesContextMenu.MenuCommands(0).Checked OrElse FitTheViewPort Then
+            If _pictureSizeMenu.MenuCommands(0).Checked OrElse FitTheViewPort Then
                 DisplayBox.ApplySizeMode(PictureBoxEx.SizeModeEx.Normal)
-            ElseIf _notesContextMenu.MenuCommands(1).Checked Then
+            ElseIf _pictureSizeMenu.MenuCommands(1).Checked Then
                 DisplayBox.ApplySizeMode(PictureBoxEx.SizeModeEx.Stretch)
             Else
                 DisplayBox.ApplySizeMode(PictureBoxEx.SizeModeEx.KeepRatio)

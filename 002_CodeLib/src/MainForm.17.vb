@@ -170,17 +170,17 @@ Partial Public Class MainForm
             If Not item Is Nothing Then
                 ' Commands 1 and 2 follow LibraryConfig.IsEnabled, and 4 and 5 need an item under
                 ' the pointer. The other commands keep their state.
-                TreeContextMenu.MenuCommands(1).Enabled = LibraryConfig.IsEnabled
-                TreeContextMenu.MenuCommands(2).Enabled = LibraryConfig.IsEnabled
-                TreeContextMenu.MenuCommands(4).Enabled = True
-                TreeContextMenu.MenuCommands(5).Enabled = True
+                PictureContextMenu.MenuCommands(1).Enabled = LibraryConfig.IsEnabled
+                PictureContextMenu.MenuCommands(2).Enabled = LibraryConfig.IsEnabled
+                PictureContextMenu.MenuCommands(4).Enabled = True
+                PictureContextMenu.MenuCommands(5).Enabled = True
             Else
-                TreeContextMenu.MenuCommands(1).Enabled = False
-                TreeContextMenu.MenuCommands(2).Enabled = False
-                TreeContextMenu.MenuCommands(4).Enabled = False
-                TreeContextMenu.MenuCommands(5).Enabled = False
+                PictureContextMenu.MenuCommands(1).Enabled = False
+                PictureContextMenu.MenuCommands(2).Enabled = False
+                PictureContextMenu.MenuCommands(4).Enabled = False
+                PictureContextMenu.MenuCommands(5).Enabled = False
             End If
-            TreeContextMenu.TrackPopup(listView.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+            PictureContextMenu.TrackPopup(listView.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
         End If
     End Sub
 
@@ -299,12 +299,12 @@ Partial Public Class MainForm
     Private Sub UpdateViewMenuChecks(ByVal sender As Object, ByVal e As System.EventArgs)
         If GetType(Crownwood.Magic.Menus.MenuCommand).IsInstanceOfType(sender) Then
             Dim i As Integer
-            For i = 0 To _notesContextMenu.MenuCommands.Count - 1
-                _notesContextMenu.MenuCommands(i).Checked = False
+            For i = 0 To _pictureSizeMenu.MenuCommands.Count - 1
+                _pictureSizeMenu.MenuCommands(i).Checked = False
             Next
-            ' Each command's Tag holds its own index in _notesContextMenu, which gives radio-style
+            ' Each command's Tag holds its own index in _pictureSizeMenu, which gives radio-style
             ' checking.
-            _notesContextMenu.MenuCommands(CInt(CType(sender, Crownwood.Magic.Menus.MenuCommand).Tag)).Checked = True
+            _pictureSizeMenu.MenuCommands(CInt(CType(sender, Crownwood.Magic.Menus.MenuCommand).Tag)).Checked = True
             ApplySizeMode(PictureBox1, False)
         End If
     End Sub

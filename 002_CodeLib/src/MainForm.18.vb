@@ -96,15 +96,15 @@ Partial Public Class MainForm
 
     Private Sub UpdateZoomChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer
-        For i = 0 To Me._notesContextMenu.MenuCommands.Count - 1
-            If Me._notesContextMenu.MenuCommands.Item(i).Checked = True Then
-                Me._notesContextMenu.MenuCommands.Item(i).Checked = False
+        For i = 0 To Me._pictureSizeMenu.MenuCommands.Count - 1
+            If Me._pictureSizeMenu.MenuCommands.Item(i).Checked = True Then
+                Me._pictureSizeMenu.MenuCommands.Item(i).Checked = False
                 ' The check moves to the next command and wraps after the last one. With four
                 ' commands, index 3 goes back to 0. If no command is checked, nothing moves.
-                If i + 1 <= Me._notesContextMenu.MenuCommands.Count - 1 Then
-                    Me._notesContextMenu.MenuCommands.Item(i + 1).Checked = True
+                If i + 1 <= Me._pictureSizeMenu.MenuCommands.Count - 1 Then
+                    Me._pictureSizeMenu.MenuCommands.Item(i + 1).Checked = True
                 Else
-                    Me._notesContextMenu.MenuCommands(0).Checked = True
+                    Me._pictureSizeMenu.MenuCommands(0).Checked = True
                 End If
                 ' Leaving here stops the next pass from finding the command just checked at i + 1
                 ' and advancing it again.

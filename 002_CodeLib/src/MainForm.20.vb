@@ -179,7 +179,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
         Select Case e.Button
             Case MouseButtons.Right
                 Dim myPoint As New Point(e.X, e.Y)
-                _contextMenu.TrackPopup(rtbNotes.PointToScreen(myPoint))
+                _notesContextMenu.TrackPopup(rtbNotes.PointToScreen(myPoint))
         End Select
 
     End Sub

@@ -185,7 +185,7 @@ Partial Public Class MainForm
       .Items(8).Enabled = rtbNotes.SelectedText.Length > 0
       .Items(10).Enabled = rtbNotes.SelectedText.Length > 0
     End With
-    With Me._contextMenu
+    With Me._notesContextMenu
       .MenuCommands(3).Enabled = rtbNotes.SelectedText.Length > 0
       .MenuCommands(4).Enabled = rtbNotes.SelectedText.Length > 0
       .MenuCommands(6).Enabled = rtbNotes.SelectedText.Length > 0
@@ -235,7 +235,7 @@ Partial Public Class MainForm
           .Items(4).Enabled = rtbNotes.CanUndo
           .Items(5).Enabled = rtbNotes.CanRedo
         End With
-        With Me._contextMenu
+        With Me._notesContextMenu
           .MenuCommands(0).Enabled = rtbNotes.CanUndo
           .MenuCommands(1).Enabled = rtbNotes.CanRedo
         End With

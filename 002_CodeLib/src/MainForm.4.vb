@@ -148,18 +148,18 @@ Partial Public Class MainForm
                 ' sender.
                 lvItem = lvFile.GetItemAt(e.X, e.Y)
                 If Not lvItem Is Nothing Then
-                    CodeContextMenu.MenuCommands(1).Enabled = LibraryConfig.IsEnabled
-                    CodeContextMenu.MenuCommands(2).Enabled = LibraryConfig.IsEnabled
+                    FileContextMenu.MenuCommands(1).Enabled = LibraryConfig.IsEnabled
+                    FileContextMenu.MenuCommands(2).Enabled = LibraryConfig.IsEnabled
                     ' Command 4 is enabled only for entries that are not existing directories.
-                    CodeContextMenu.MenuCommands(4).Enabled = Not Directory.Exists(lvItem.Text)
-                    CodeContextMenu.MenuCommands(5).Enabled = True
+                    FileContextMenu.MenuCommands(4).Enabled = Not Directory.Exists(lvItem.Text)
+                    FileContextMenu.MenuCommands(5).Enabled = True
                 Else
-                    CodeContextMenu.MenuCommands(1).Enabled = False
-                    CodeContextMenu.MenuCommands(2).Enabled = False
-                    CodeContextMenu.MenuCommands(4).Enabled = False
-                    CodeContextMenu.MenuCommands(5).Enabled = False
+                    FileContextMenu.MenuCommands(1).Enabled = False
+                    FileContextMenu.MenuCommands(2).Enabled = False
+                    FileContextMenu.MenuCommands(4).Enabled = False
+                    FileContextMenu.MenuCommands(5).Enabled = False
                 End If
-                CodeContextMenu.TrackPopup(.PointToScreen(New Point(e.X, e.Y)))
+                FileContextMenu.TrackPopup(.PointToScreen(New Point(e.X, e.Y)))
             End With
         End If
     End Sub

@@ -267,7 +267,7 @@ Partial Public Class MainForm
                 Case "tbbOpen"
                     DataLoader.ShowPopupMenu(_openMenu, _mainToolBar.PointToScreen(pntLoc))
                 Case "tbbPicMode"
-                    _notesContextMenu.TrackPopup(Me.ItemsToolBar.PointToScreen(pntLoc))
+                    _pictureSizeMenu.TrackPopup(Me.ItemsToolBar.PointToScreen(pntLoc))
                 Case "tbbWebOpenMode"
                     _webOpenModeMenu.TrackPopup(Me._toolBar.PointToScreen(pntLoc))
                 Case "tbbWebSaveMode"

@@ -142,7 +142,7 @@ Partial Public Class MainForm
             NewCommand("Dependencies...", AddressOf AddDependencies), _
             NewCommand("Properties...", AddressOf EditItemPropertiesClick))
         CodeItemsMenu.MenuCommands(5).Enabled = False
-        CodeContextMenu = NewPopup( _
+        FileContextMenu = NewPopup( _
             NewCommand("Add...", AddressOf AddFiles), _
             NewCommand("Delete", AddressOf DeleteFromMenu), _
             NewCommand("Rename...", AddressOf EditFileProperties), _
@@ -156,14 +156,14 @@ Partial Public Class MainForm
             NewCommand("View", AddressOf OpenSelectedItem), _
             NewCommand("Delete", AddressOf OnDeleteClick), _
             NewCommand("Export...", AddressOf ExtractSelected))
-        TreeContextMenu = NewPopup( _
+        PictureContextMenu = NewPopup( _
             NewCommand("Add...", AddressOf AddPictureFiles), _
             NewCommand("Delete", AddressOf DeleteSelectedClick), _
             NewCommand("Rename...", AddressOf EditPictureProperties), _
             NewCommand("-", Nothing), _
             NewCommand("Export...", AddressOf ChooseExtractFolder2), _
             NewCommand("View", AddressOf RefreshPictureList))
-        _contextMenu = NewPopup( _
+        _notesContextMenu = NewPopup( _
             NewCommand("Undo", AddressOf UndoNotes), _
             NewCommand("Redo", AddressOf RedoNotes), _
             NewCommand("-", Nothing), _
@@ -188,11 +188,11 @@ Partial Public Class MainForm
             NewCommand("Delete", AddressOf DeleteBookmarkClick), _
             NewCommand("Delete All", AddressOf RefreshBookmarkMenu))
         ' Picture size modes; each Tag is the command's own index (UpdateViewMenuChecks).
-        _notesContextMenu = NewPopup( _
+        _pictureSizeMenu = NewPopup( _
             NewCommand("Normal", AddressOf UpdateViewMenuChecks, 0), _
             NewCommand("Stretch", AddressOf UpdateViewMenuChecks, 1), _
             NewCommand("Keep Ratio", AddressOf UpdateViewMenuChecks, 2))
-        _notesContextMenu.MenuCommands(2).Checked = True
+        _pictureSizeMenu.MenuCommands(2).Checked = True
         PagePopupMenu = NewPopup( _
             NewCommand("Print", AddressOf PrintClick), _
             NewCommand("Print Preview", AddressOf PrintPreviewClick), _

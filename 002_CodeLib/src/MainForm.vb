@@ -157,21 +157,21 @@ Partial Public Class MainForm
 #Region " Menus - declarations"
 
     Friend _menuControl As Crownwood.Magic.Menus.MenuControl = Nothing
-    Friend CodeContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend FileContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _dependencyMenu2 As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend TreeContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend PictureContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     ''' <summary>
     ''' Shadows hides Form.ContextMenu only when accessed through the MainForm type. Code holding
     ''' this form as a Control or Form still reaches the base property.
     ''' </summary>
     Friend Shadows ContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _codeContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _contextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _notesContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _bookmarkMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _groupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend CodeItemsMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _codeContextMenu2 As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _notesContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _pictureSizeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend PagePopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _openMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _bookmarkPopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing

@@ -82,8 +82,8 @@ Public Class MainViewTests
                              End Sub)
             ClickToolBarItem(form, "tbbPicMode")
         End Using
-        Assert.True(form._notesContextMenu.MenuCommands(1).Checked)
-        Assert.False(form._notesContextMenu.MenuCommands(2).Checked)
+        Assert.True(form._pictureSizeMenu.MenuCommands(1).Checked)
+        Assert.False(form._pictureSizeMenu.MenuCommands(2).Checked)
     End Sub
 
     <Fact>
