@@ -271,7 +271,7 @@ Public Class LanguageFile 'Language
                 .Item(8).Text = coLanguage.Item("selectall").ToString
             End With
 
-            With form._bookmarkMenu.MenuCommands
+            With form._rootNodeMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("openDB").ToString
                 .Item(1).Text = coLanguage.Item("newDB").ToString
                 .Item(3).Text = coLanguage.Item("closeAll").ToString
@@ -281,7 +281,7 @@ Public Class LanguageFile 'Language
                 .Item(9).Text = coLanguage.Item("properties").ToString
             End With
 
-            With form._groupMenu.MenuCommands
+            With form._libraryNodeMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("expand").ToString
                 .Item(2).Text = coLanguage.Item("add").ToString
                 .Item(3).Text = coLanguage.Item("delete").ToString

@@ -60,31 +60,31 @@ Partial Class MainForm
         ' group menu.
         If SelectedNode.Tag Is Nothing Then
           If NodeRegistry.Count > 0 Then
-            _bookmarkMenu.MenuCommands(3).Enabled = True
-            _bookmarkMenu.MenuCommands(4).Enabled = LibraryConfig.IsEnabled
-            _bookmarkMenu.MenuCommands(6).Enabled = True
-            _bookmarkMenu.MenuCommands(7).Enabled = True
+            _rootNodeMenu.MenuCommands(3).Enabled = True
+            _rootNodeMenu.MenuCommands(4).Enabled = LibraryConfig.IsEnabled
+            _rootNodeMenu.MenuCommands(6).Enabled = True
+            _rootNodeMenu.MenuCommands(7).Enabled = True
           Else
-            _bookmarkMenu.MenuCommands(3).Enabled = False
-            _bookmarkMenu.MenuCommands(4).Enabled = False
-            _bookmarkMenu.MenuCommands(6).Enabled = False
-            _bookmarkMenu.MenuCommands(7).Enabled = False
+            _rootNodeMenu.MenuCommands(3).Enabled = False
+            _rootNodeMenu.MenuCommands(4).Enabled = False
+            _rootNodeMenu.MenuCommands(6).Enabled = False
+            _rootNodeMenu.MenuCommands(7).Enabled = False
           End If
-          _bookmarkMenu.TrackPopup(tvCodeItems.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+          _rootNodeMenu.TrackPopup(tvCodeItems.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
         ElseIf Not (SelectedNode Is Nothing) AndAlso CInt(SelectedNode.Tag) = 0 Then
           If SelectedNode.IsExpanded Then
-            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("collapse")
-            With _groupMenu.MenuCommands(0)
+            _libraryNodeMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("collapse")
+            With _libraryNodeMenu.MenuCommands(0)
               .Image = GetBitmap("Collapse")
             End With
           Else
-            _groupMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("expand")
-            With _groupMenu.MenuCommands(0)
+            _libraryNodeMenu.MenuCommands(0).Text = LibraryConfig.Store.GetText("expand")
+            With _libraryNodeMenu.MenuCommands(0)
               .Image = GetBitmap("Expand")
             End With
           End If
-          _groupMenu.MenuCommands(8).Enabled = LibraryConfig.IsEnabled
-          _groupMenu.TrackPopup(tvCodeItems.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+          _libraryNodeMenu.MenuCommands(8).Enabled = LibraryConfig.IsEnabled
+          _libraryNodeMenu.TrackPopup(tvCodeItems.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
         Else
           ' Tags between 1 and 99999998 enable the item commands, including the 99999998
           ' placeholder set by AddNewNode; any other value gets them disabled.

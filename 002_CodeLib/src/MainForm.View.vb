@@ -100,7 +100,7 @@ Partial Public Class MainForm
             NewCommand("&About...", AddressOf ShowAboutForm)))
 
         ' ----- Popup menus
-        _bookmarkMenu = NewPopup( _
+        _rootNodeMenu = NewPopup( _
             NewCommand("Open...", AddressOf PickAndOpenItemClick), _
             NewCommand("New Library...", AddressOf SelectDatabaseClick), _
             NewCommand("-", Nothing), _
@@ -112,7 +112,7 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Properties...", AddressOf ShowDatabasePropertiesClick), _
             NewCommand("Reload", AddressOf ReloadItems))
-        _groupMenu = NewPopup( _
+        _libraryNodeMenu = NewPopup( _
             NewCommand("Expand", AddressOf ToggleRootNode), _
             NewCommand("-", Nothing), _
             NewCommand("Add", AddressOf AddNewNode), _

@@ -167,8 +167,8 @@ Partial Public Class MainForm
     Friend Shadows ContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _codeContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _notesContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _bookmarkMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _groupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _rootNodeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _libraryNodeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend CodeItemsMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _codeContextMenu2 As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _pictureSizeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
