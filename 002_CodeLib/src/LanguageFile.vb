@@ -304,7 +304,7 @@ Public Class LanguageFile 'Language
                 .Item(12).Text = coLanguage.Item("properties").ToString
             End With
 
-            With form._dependencyMenu2.MenuCommands
+            With form._dependencyContextMenu.MenuCommands
                 .Item(0).Text = coLanguage.Item("add").ToString
                 .Item(1).Text = coLanguage.Item("delete").ToString
             End With

@@ -179,7 +179,7 @@ Partial Public Class MainForm
             ' -1 matches no Case below, so closing the menu without a choice does nothing. The
             ' Select reads PrintMode right after TrackPopup returns.
             PrintMode = -1
-            Me.PagePopupMenu.TrackPopup(.PointToScreen(pt))
+            Me.PrintPopupMenu.TrackPopup(.PointToScreen(pt))
 
             Select Case PrintMode
                 Case 0

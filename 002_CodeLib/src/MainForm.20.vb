@@ -540,7 +540,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
         ' This anchors the popup just below the bottom-left corner of toolbar item 2,
         ' converted from toolbar to screen coordinates.
         Dim oPoint As Point = New Point(ViewToolBar.Items(2).ItemRectangle.X, ViewToolBar.Items(2).ItemRectangle.Y + ViewToolBar.Items(2).ItemRectangle.Height)
-        PagePopupMenu.TrackPopup(ViewToolBar.PointToScreen(oPoint))
+        PrintPopupMenu.TrackPopup(ViewToolBar.PointToScreen(oPoint))
         Select Case PrintMode
             Case 0 'Print
                 Try

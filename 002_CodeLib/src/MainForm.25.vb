@@ -457,7 +457,7 @@ Partial Public Class MainForm
         ' PrintMode is read as soon as TrackPopup returns. Closing the menu without a choice
         ' leaves -1, so nothing is printed.
         PrintMode = -1
-        Me.PagePopupMenu.TrackPopup(Me._toolBar.PointToScreen(pt))
+        Me.PrintPopupMenu.TrackPopup(Me._toolBar.PointToScreen(pt))
         Try
             Select Case PrintMode
                 Case 0

@@ -174,11 +174,11 @@ Partial Public Class MainForm
             If Me.lvDependencies.GetItemAt(e.X, e.Y) Is Nothing Then
                 ' Command 1 is enabled only when the right-click hits an item and
                 ' LibraryConfig.IsEnabled is set.
-                Me._dependencyMenu2.MenuCommands.Item(1).Enabled = False
+                Me._dependencyContextMenu.MenuCommands.Item(1).Enabled = False
             Else
-                Me._dependencyMenu2.MenuCommands.Item(1).Enabled = LibraryConfig.IsEnabled
+                Me._dependencyContextMenu.MenuCommands.Item(1).Enabled = LibraryConfig.IsEnabled
             End If
-            Me._dependencyMenu2.TrackPopup(CType(sender, ListView).PointToScreen(New Point(e.X, e.Y)))
+            Me._dependencyContextMenu.TrackPopup(CType(sender, ListView).PointToScreen(New Point(e.X, e.Y)))
         End If
     End Sub
 

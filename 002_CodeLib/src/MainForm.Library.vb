@@ -482,7 +482,7 @@ Partial Public Class MainForm
         Dim targetDoc As CodeDocument = LibraryOf(target)
         If sourceDoc Is Nothing OrElse targetDoc Is Nothing Then Return
         Mode = 2
-        _codeContextMenu2.TrackPopup(Cursor.Position)
+        _moveCopyMenu.TrackPopup(Cursor.Position)
         If Mode = 2 Then Return
 
         _currentItem = targetDoc

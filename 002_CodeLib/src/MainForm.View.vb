@@ -181,7 +181,7 @@ Partial Public Class MainForm
             NewCommand("Cut", AddressOf OnCodeCommandClick, "tbbCodeCut"), NewCommand("Copy", AddressOf OnCodeCommandClick, "tbbCodeCopy"), _
             NewCommand("Paste", AddressOf OnCodeCommandClick, "tbbCodePaste"), NewCommand("Delete", AddressOf OnCodeCommandClick, "tbbCodeDelete"), _
             NewCommand("-", Nothing), NewCommand("Select All", AddressOf OnCodeCommandClick, "tbbCodeSelectAll"))
-        _dependencyMenu2 = NewPopup( _
+        _dependencyContextMenu = NewPopup( _
             NewCommand("Add...", AddressOf AddDependencies), _
             NewCommand("Delete", AddressOf OnDeleteDependencyClick))
         _bookmarkPopupMenu = NewPopup( _
@@ -193,7 +193,7 @@ Partial Public Class MainForm
             NewCommand("Stretch", AddressOf UpdateViewMenuChecks, 1), _
             NewCommand("Keep Ratio", AddressOf UpdateViewMenuChecks, 2))
         _pictureSizeMenu.MenuCommands(2).Checked = True
-        PagePopupMenu = NewPopup( _
+        PrintPopupMenu = NewPopup( _
             NewCommand("Print", AddressOf PrintClick), _
             NewCommand("Print Preview", AddressOf PrintPreviewClick), _
             NewCommand("Page Setup", AddressOf PageSetupClick))
@@ -206,7 +206,7 @@ Partial Public Class MainForm
             NewCommand("Save Complete Page", AddressOf OnPopupMenuClick, 1), _
             NewCommand("Save HTML Only", AddressOf OnPopupMenuClick, 0))
         ' Move / copy choice for a dropped or pasted node (Mode, read by CopyNodes).
-        _codeContextMenu2 = NewPopup( _
+        _moveCopyMenu = NewPopup( _
             NewCommand("Move Here", AddressOf MoveHereClick), _
             NewCommand("Copy Here", AddressOf CopyHereClick), _
             NewCommand("-", Nothing), _

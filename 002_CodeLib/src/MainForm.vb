@@ -158,7 +158,7 @@ Partial Public Class MainForm
 
     Friend _menuControl As Crownwood.Magic.Menus.MenuControl = Nothing
     Friend FileContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _dependencyMenu2 As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _dependencyContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend PictureContextMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     ''' <summary>
     ''' Shadows hides Form.ContextMenu only when accessed through the MainForm type. Code holding
@@ -170,9 +170,9 @@ Partial Public Class MainForm
     Friend _rootNodeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _libraryNodeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend CodeItemsMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend _codeContextMenu2 As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend _moveCopyMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _pictureSizeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
-    Friend PagePopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
+    Friend PrintPopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _openMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _bookmarkPopupMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
     Friend _webOpenModeMenu As Crownwood.Magic.Menus.PopupMenu = Nothing
