@@ -52,11 +52,11 @@ Partial Public Class MainForm
         dlgOpenProj.Dispose()
     End Sub
 
-    Private Sub ReloadClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbRoot.ClosePressed
+    Private Sub CloseLibraryClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbRoot.ClosePressed
         CloseDocument(True, "", True)
     End Sub
 
-    Private Sub SelectCurrentDatabaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ReloadLibraryClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         OpenDatabase(LibraryConfig.ConnectionPrefix, True)
     End Sub
 
@@ -156,7 +156,7 @@ Partial Public Class MainForm
         dlgRename.Dispose()
     End Sub
 
-    Private Sub SelectDatabaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewLibraryClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Toolbar button 3 stays checked while the dialog is open and is cleared afterwards.
         Dim tbbSelect As ToolBarItem = _mainToolBar.Items(3)
         tbbSelect.Checked = True
@@ -187,14 +187,14 @@ Partial Public Class MainForm
     Private Sub BackupAllClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         _statusReporter.ShowWait("Backup...")
         ' Every registered document is saved with False as the second argument, while
-        ' OpenCurrentItemClick saves only the current one with True.
+        ' BackupLibraryClick saves only the current one with True.
         For Each objNE As CodeDocument In NodeRegistry
             SaveDoc(objNE.Title, False)
         Next objNE
         _statusReporter.Closer()
     End Sub
 
-    Private Sub OpenCurrentItemClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BackupLibraryClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         SaveDoc(_currentItem.Title, True)
     End Sub
 

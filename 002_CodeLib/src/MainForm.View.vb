@@ -42,8 +42,8 @@ Partial Public Class MainForm
         AddHandler recentMenu.Click, AddressOf OnRecentMenuClick
         _menuControl.MenuCommands.Add(NewMenu("&File", _
             NewCommand("&Open...", AddressOf PickAndOpenItemClick), _
-            NewCommand("&Close Library", AddressOf ReloadClick), _
-            NewCommand("&New Library...", AddressOf SelectDatabaseClick), _
+            NewCommand("&Close Library", AddressOf CloseLibraryClick), _
+            NewCommand("&New Library...", AddressOf NewLibraryClick), _
             NewCommand("&Connect...", AddressOf ConnectClick), _
             NewCommand("Close &All", AddressOf CloseAllDocuments), _
             NewCommand("&Backup All", AddressOf BackupAllClick), _
@@ -102,7 +102,7 @@ Partial Public Class MainForm
         ' ----- Popup menus
         _rootNodeMenu = NewPopup( _
             NewCommand("Open...", AddressOf PickAndOpenItemClick), _
-            NewCommand("New Library...", AddressOf SelectDatabaseClick), _
+            NewCommand("New Library...", AddressOf NewLibraryClick), _
             NewCommand("-", Nothing), _
             NewCommand("Close All", AddressOf CloseAllDocuments), _
             NewCommand("Backup All", AddressOf BackupAllClick), _
@@ -122,11 +122,11 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Import...", AddressOf ImportFiles), _
             NewCommand("Default Syntax...", AddressOf SetDefaultSyntax), _
-            NewCommand("Close Library", AddressOf ReloadClick), _
-            NewCommand("Backup Library", AddressOf OpenCurrentItemClick), _
+            NewCommand("Close Library", AddressOf CloseLibraryClick), _
+            NewCommand("Backup Library", AddressOf BackupLibraryClick), _
             NewCommand("-", Nothing), _
             NewCommand("Properties...", AddressOf EditItemPropertiesClick), _
-            NewCommand("Reload", AddressOf SelectCurrentDatabaseClick))
+            NewCommand("Reload", AddressOf ReloadLibraryClick))
         CodeItemsMenu = NewPopup( _
             NewCommand("Add", AddressOf AddNewNode), _
             NewCommand("Delete", AddressOf DeleteSelectedNode), _
@@ -212,13 +212,13 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Cancel", AddressOf CancelMoveCopyClick))
 
-        ' ----- Main toolbar (indices read by ResetUI, SelectDatabaseClick, ChangeIconClick,
+        ' ----- Main toolbar (indices read by ResetUI, NewLibraryClick, ChangeIconClick,
         ' SelectPreviousNode/SelectNextNode, HandleListKeyDown, InitializeSearch)
         _mainToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf PickAndOpenItemClick, "tbbOpenItem", "Open", "Open"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ReloadClick, "tbbClose", "Close Library", "Close"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf OpenCurrentItemClick, "tbbBackup", "Backup Library", "Backup"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf SelectDatabaseClick, "tbbNew", "New Library", "New"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf CloseLibraryClick, "tbbClose", "Close Library", "Close"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf BackupLibraryClick, "tbbBackup", "Backup Library", "Backup"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf NewLibraryClick, "tbbNew", "New Library", "New"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddNewNode, "tbbAdd", "Add Item", "Add"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf DeleteSelectedNode, "tbbDelete", "Delete", "Delete"), _

@@ -98,7 +98,7 @@ Public Class JobsLibrariesTests
         Assert.Equal(first, LibraryConfig.ConnectionPrefix)
         Assert.Equal(first, form.tvCodeItems.SelectedNode.Text)
 
-        Run("ReloadClick", form, EventArgs.Empty)
+        Run("CloseLibraryClick", form, EventArgs.Empty)
         Assert.False(MainForm.NodeRegistry.Contains(first))
         Assert.Equal(1, form.tbRoot.TabPages.Count)
         Assert.False(CBool(Scalar("SELECT bCheck FROM [CodeTable] WHERE TableName = '" & first & "'")))
