@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' In the root namespace this name is the program's own, not System.Drawing's FontConverter. Two
-''' roles: the editor options dialog of MainForm's ChangeIconClick, a PropertyGrid over
+''' roles: the editor options dialog of MainForm's EditorSettingsClick, a PropertyGrid over
 ''' EditorOptions (modSettings.vb) read from and saved to the registry keys that
 ''' MainForm.ApplyEditorSettings reads; and StringToFont/ConvertFont, which turn the
 ''' Font.ToString() text kept in the registry back into a Font.

@@ -322,7 +322,7 @@ Partial Public Class MainForm
 
 #End Region
 
-    Private Sub ChangeIconClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub EditorSettingsClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim sorterForm As FontConverter
         ' Toolbar button 15 stays checked while the dialog is open, and the dialog icon is built
         ' from that button's bitmap.

@@ -78,7 +78,7 @@ Partial Public Class MainForm
             NewCommand("&Users...", AddressOf ShowAboutClick), _
             NewCommand("Change &Password...", AddressOf ShowUserInfoClick), _
             NewCommand("-", Nothing), _
-            NewCommand("&Editor Settings...", AddressOf ChangeIconClick), _
+            NewCommand("&Editor Settings...", AddressOf EditorSettingsClick), _
             NewCommand("Default &Syntax...", AddressOf SetDefaultSyntax, Nothing, AddressOf UpdateDefaultSyntaxEnabled)))
         ' External tools from the config's TOOL entries; each Tag is "file|arguments|directory".
         If ToolRegistry.LoadTools() AndAlso ToolRegistry.Tool.Count > 0 Then
@@ -212,7 +212,7 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Cancel", AddressOf CancelMoveCopyClick))
 
-        ' ----- Main toolbar (indices read by ResetUI, NewLibraryClick, ChangeIconClick,
+        ' ----- Main toolbar (indices read by ResetUI, NewLibraryClick, EditorSettingsClick,
         ' SelectPreviousNode/SelectNextNode, HandleListKeyDown, InitializeSearch)
         _mainToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf PickAndOpenItemClick, "tbbOpenItem", "Open", "Open"), _
@@ -230,7 +230,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddBookmark, "tbbBookmark", "Add Bookmark", "Bookmark"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddDependencies, "tbbDependencies", "Dependencies", "Dependencies"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ChangeIconClick, "tbbSettings", "Editor Settings", "Settings"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf EditorSettingsClick, "tbbSettings", "Editor Settings", "Settings"), _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbOpen", "Recent Libraries", "Recent"), _
             NewComboItem(tcbSearch, "Search"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf InitializeSearch, "tbbSearch", "Search...", "Search"))
