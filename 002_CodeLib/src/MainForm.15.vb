@@ -236,14 +236,14 @@ Implements ICodeLibraryView
     End Sub
 
 
-    Private Sub HandleNodeSelected(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CopyNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
 		_selectedNode = tvCodeItems.SelectedNode
 		CodeItemsMenu.MenuCommands(5).Enabled = True
 
     End Sub
 
-    Private Sub HandleCopyNode(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PasteNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     	' Paste the currently-copied node as a child of the selected node
             If (_selectedNode.TreeView IsNot Nothing) Then

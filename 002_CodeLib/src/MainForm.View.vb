@@ -56,8 +56,8 @@ Partial Public Class MainForm
             NewCommand("&Delete", AddressOf DeleteSelectedNode), _
             NewCommand("&Rename", AddressOf BeginNodeLabelEdit), _
             NewCommand("-", Nothing), _
-            NewCommand("&Copy", AddressOf HandleNodeSelected), _
-            NewCommand("&Paste", AddressOf HandleCopyNode), _
+            NewCommand("&Copy", AddressOf CopyNodeClick), _
+            NewCommand("&Paste", AddressOf PasteNodeClick), _
             NewCommand("-", Nothing), _
             NewCommand("Add &Bookmark", AddressOf AddBookmark), _
             NewCommand("Delete Bookmark", AddressOf DeleteBookmarkClick, Nothing, AddressOf UpdateBookmarkMenuState), _
@@ -118,7 +118,7 @@ Partial Public Class MainForm
             NewCommand("Add", AddressOf AddNewNode), _
             NewCommand("Delete", AddressOf DeleteSelectedNode), _
             NewCommand("-", Nothing), _
-            NewCommand("Paste", AddressOf HandleCopyNode), _
+            NewCommand("Paste", AddressOf PasteNodeClick), _
             NewCommand("-", Nothing), _
             NewCommand("Import...", AddressOf ImportFiles), _
             NewCommand("Default Syntax...", AddressOf SetDefaultSyntax), _
@@ -132,8 +132,8 @@ Partial Public Class MainForm
             NewCommand("Delete", AddressOf DeleteSelectedNode), _
             NewCommand("Rename", AddressOf BeginNodeLabelEdit), _
             NewCommand("-", Nothing), _
-            NewCommand("Copy", AddressOf HandleNodeSelected), _
-            NewCommand("Paste", AddressOf HandleCopyNode), _
+            NewCommand("Copy", AddressOf CopyNodeClick), _
+            NewCommand("Paste", AddressOf PasteNodeClick), _
             NewCommand("-", Nothing), _
             NewCommand("Export...", AddressOf ExportTree), _
             NewCommand("Import...", AddressOf ImportFiles), _
