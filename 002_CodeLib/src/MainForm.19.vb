@@ -19,7 +19,7 @@ Partial Public Class MainForm
 
         Dim ii As Integer
         Dim sTable As String
-        _browserContent.BringToFront()
+        _searchContent.BringToFront()
 
         If sCriteria <> "" Then
             ' This returns before the wait dialog is shown, so nothing is left to clear when no
@@ -156,7 +156,7 @@ Partial Public Class MainForm
                 If LibraryConfig.Reader IsNot Nothing Then LibraryConfig.Reader.Close()
                 If LibraryConfig.Command IsNot Nothing Then LibraryConfig.Command.Dispose()
             Next
-            _browserContent.FullTitle = LibraryConfig.Store.GetText("search") & " : " & sCriteria & " - " & ii & " found"
+            _searchContent.FullTitle = LibraryConfig.Store.GetText("search") & " : " & sCriteria & " - " & ii & " found"
             lvSearch.EndUpdate()
             Me._statusReporter.Closer(Me)
             tcbSearch.Focus()

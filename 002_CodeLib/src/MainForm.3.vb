@@ -215,23 +215,23 @@ Partial Public Class MainForm
         _codeItemsContent.BringToFront()
     End Sub
 
-    Private Sub ToggleCodeViewClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TogglePictureClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim menuItem As MenuCommand
         menuItem = _menuControl.MenuCommands(2).MenuCommands(1)
         If menuItem.Checked = False Then
-            DockManager.ShowContent(_codeContent)
+            DockManager.ShowContent(_pictureContent)
         End If
-        _codeContent.BringToFront()
+        _pictureContent.BringToFront()
     End Sub
 
-    Private Sub ToggleNotesClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToggleSearchClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If _menuControl.MenuCommands(2).MenuCommands(2).Checked = False Then
-            DockManager.ShowContent(_browserContent)
+            DockManager.ShowContent(_searchContent)
         End If
-        _browserContent.BringToFront()
+        _searchContent.BringToFront()
     End Sub
 
-    Private Sub ToggleWebClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToggleBookmarkClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim menuItem As MenuCommand
         menuItem = _menuControl.MenuCommands(2).MenuCommands(3)
         If menuItem.Checked = False Then
@@ -251,19 +251,19 @@ Partial Public Class MainForm
         mnuCsrCodeItems.Checked = _codeItemsContent.Visible
     End Sub
 
-    Private Sub UpdateCodeMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim mnuCsrFunctionItems As MenuCommand = DirectCast(sender, MenuCommand)
-        mnuCsrFunctionItems.Checked = _codeContent.Visible
+    Private Sub UpdatePictureMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim mnuCsrPicture As MenuCommand = DirectCast(sender, MenuCommand)
+        mnuCsrPicture.Checked = _pictureContent.Visible
     End Sub
 
-    Private Sub UpdateNotesMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim mnuCsrNotes As MenuCommand = DirectCast(sender, MenuCommand)
-        mnuCsrNotes.Checked = _browserContent.Visible
+    Private Sub UpdateSearchMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim mnuCsrSearch As MenuCommand = DirectCast(sender, MenuCommand)
+        mnuCsrSearch.Checked = _searchContent.Visible
     End Sub
 
-    Private Sub UpdateWebMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim mnuCsrProperties As MenuCommand = DirectCast(sender, MenuCommand)
-        mnuCsrProperties.Checked = _bookmarksPanel.Visible
+    Private Sub UpdateBookmarkMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim mnuCsrBookmark As MenuCommand = DirectCast(sender, MenuCommand)
+        mnuCsrBookmark.Checked = _bookmarksPanel.Visible
     End Sub
 
     Private Sub UpdateFullScreenMenuChecked(ByVal sender As Object, ByVal e As System.EventArgs)

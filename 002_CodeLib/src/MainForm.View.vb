@@ -66,9 +66,9 @@ Partial Public Class MainForm
             NewCommand("&Find...", AddressOf InitializeSearch)))
         _menuControl.MenuCommands.Add(NewMenu("&View", _
             NewCommand("Contents", AddressOf ToggleTreeViewClick, Nothing, AddressOf UpdateTreeMenuChecked), _
-            NewCommand("Picture", AddressOf ToggleCodeViewClick, Nothing, AddressOf UpdateCodeMenuChecked), _
-            NewCommand("Search", AddressOf ToggleNotesClick, Nothing, AddressOf UpdateNotesMenuChecked), _
-            NewCommand("Bookmark", AddressOf ToggleWebClick, Nothing, AddressOf UpdateWebMenuChecked), _
+            NewCommand("Picture", AddressOf TogglePictureClick, Nothing, AddressOf UpdatePictureMenuChecked), _
+            NewCommand("Search", AddressOf ToggleSearchClick, Nothing, AddressOf UpdateSearchMenuChecked), _
+            NewCommand("Bookmark", AddressOf ToggleBookmarkClick, Nothing, AddressOf UpdateBookmarkMenuChecked), _
             NewCommand("-", Nothing), _
             NewCommand("Full Screen", AddressOf ToggleFullScreenClick, Nothing, AddressOf UpdateFullScreenMenuChecked)))
         _menuControl.MenuCommands.Add(NewMenu("&Tools", _
@@ -358,16 +358,16 @@ Partial Public Class MainForm
 
         ' ----- Docking panels; Contents order 0 picture, 1 contents, 2 search, 3 bookmark
         DockManager = New Crownwood.Magic.Docking.DockingManager(Me)
-        _codeContent = New Crownwood.Magic.Docking.Content(panelRight, "Picture")
-        _codeContent.Dock = DockStyle.Right
-        DockManager.Contents.Add(_codeContent)
+        _pictureContent = New Crownwood.Magic.Docking.Content(panelRight, "Picture")
+        _pictureContent.Dock = DockStyle.Right
+        DockManager.Contents.Add(_pictureContent)
         _codeItemsContent = New Crownwood.Magic.Docking.Content(tvCodeItems, "Contents")
         _codeItemsContent.Dock = DockStyle.Left
         DockManager.Contents.Add(_codeItemsContent)
-        _browserContent = New Crownwood.Magic.Docking.Content(lvSearch, "Search")
-        _browserContent.Dock = DockStyle.Bottom
-        _browserContent.DisplaySize = New Size(200, 100)
-        DockManager.Contents.Add(_browserContent)
+        _searchContent = New Crownwood.Magic.Docking.Content(lvSearch, "Search")
+        _searchContent.Dock = DockStyle.Bottom
+        _searchContent.DisplaySize = New Size(200, 100)
+        DockManager.Contents.Add(_searchContent)
         _bookmarksPanel = New Crownwood.Magic.Docking.Content(lvBookmarks, "Bookmark")
         _bookmarksPanel.Dock = DockStyle.Bottom
         _bookmarksPanel.DisplaySize = New Size(200, 100)

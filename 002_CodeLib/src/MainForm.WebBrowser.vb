@@ -98,8 +98,8 @@ Partial Public Class MainForm 'main form class
             ' full-screen mode is left.
             SaveWindowLayout(True)
             DockManager.HideContent(_codeItemsContent)
-            DockManager.HideContent(_codeContent)
-            DockManager.HideContent(_browserContent)
+            DockManager.HideContent(_pictureContent)
+            DockManager.HideContent(_searchContent)
             DockManager.HideContent(_bookmarksPanel)
             _menuControl.Visible = False
             _reBar.Visible = False

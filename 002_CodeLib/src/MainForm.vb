@@ -110,9 +110,9 @@ Partial Public Class MainForm
     Private _historyLimit As Integer = 26
 
     Public DockManager As Crownwood.Magic.Docking.DockingManager
-    Private _codeContent As Crownwood.Magic.Docking.Content
+    Private _pictureContent As Crownwood.Magic.Docking.Content
     Private _codeItemsContent As Crownwood.Magic.Docking.Content
-    Private _browserContent As Crownwood.Magic.Docking.Content
+    Private _searchContent As Crownwood.Magic.Docking.Content
     Private _bookmarksPanel As Crownwood.Magic.Docking.Content
     Private _webWindowContent As Crownwood.Magic.Docking.WindowContent
 

@@ -319,7 +319,7 @@ Public Class JobsSessionTests
                 Dim node = OpenLibraryWithItem(form)
                 form.tbContent.SelectedIndex = 1
                 ' The Search panel closed from its caption's x; View > Search shows it checked no more.
-                form.DockManager.HideContent(CType(GetField(form, "_browserContent"), Crownwood.Magic.Docking.Content))
+                form.DockManager.HideContent(CType(GetField(form, "_searchContent"), Crownwood.Magic.Docking.Content))
                 Dim searchItem = form._menuControl.MenuCommands(2).MenuCommands(2)
                 searchItem.OnUpdate(EventArgs.Empty)
                 Assert.False(searchItem.Checked)
@@ -332,13 +332,13 @@ Public Class JobsSessionTests
                     ' Issue 25: the place too, not centred on the screen.
                     Assert.Equal(New Point(40, 30), again.Location)
                     Assert.Equal(New Size(900, 700), again.Size)
-                    Assert.False(CType(GetField(again, "_browserContent"), Crownwood.Magic.Docking.Content).Visible)
+                    Assert.False(CType(GetField(again, "_searchContent"), Crownwood.Magic.Docking.Content).Visible)
                     Assert.Equal(1, again.tbContent.SelectedIndex)
                     Assert.Equal(node.Text, again.tvCodeItems.SelectedNode.Text)
                     Assert.Equal(node.Parent.Text, again.tvCodeItems.SelectedNode.Parent.Text)
                     ' View > Search shows the panel again.
                     again._menuControl.MenuCommands(2).MenuCommands(2).OnClick(EventArgs.Empty)
-                    Assert.True(CType(GetField(again, "_browserContent"), Crownwood.Magic.Docking.Content).Visible)
+                    Assert.True(CType(GetField(again, "_searchContent"), Crownwood.Magic.Docking.Content).Visible)
                 Finally
                     CloseProgram(again)
                     File.Delete(Path.Combine(Application.StartupPath, "CodeLib_layout.xml"))
