@@ -341,13 +341,13 @@ Partial Public Class MainForm
         _mainToolBar.Items(15).Checked = False
     End Sub
 
-    Private Sub ShowAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowUsersClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim general As UserManagerForm = New UserManagerForm()
         general.ShowDialog()
         general.Dispose()
     End Sub
 
-    Private Sub ShowUserInfoClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ChangePasswordClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim user As ChangePasswordForm = New ChangePasswordForm()
         user.lblUser.Text = LibraryConfig.LastError
         user.ShowDialog()

@@ -358,7 +358,7 @@ Partial Public Class MainForm
         _mainToolBar.Items(18).Checked = False
     End Sub
 
-    Private Sub ShowAboutDialog(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ReportBugClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim frm As New BugReportForm()
         frm.ShowDialog()
         frm.Dispose()

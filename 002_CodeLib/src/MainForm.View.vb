@@ -75,8 +75,8 @@ Partial Public Class MainForm
             NewCommand("&Options...", AddressOf ShowOptionsDialog), _
             NewCommand("System &Tray", AddressOf ToggleSysTrayClick), _
             NewCommand("-", Nothing), _
-            NewCommand("&Users...", AddressOf ShowAboutClick), _
-            NewCommand("Change &Password...", AddressOf ShowUserInfoClick), _
+            NewCommand("&Users...", AddressOf ShowUsersClick), _
+            NewCommand("Change &Password...", AddressOf ChangePasswordClick), _
             NewCommand("-", Nothing), _
             NewCommand("&Editor Settings...", AddressOf EditorSettingsClick), _
             NewCommand("Default &Syntax...", AddressOf SetDefaultSyntax, Nothing, AddressOf UpdateDefaultSyntaxEnabled)))
@@ -96,7 +96,7 @@ Partial Public Class MainForm
             NewCommand("&Contents", AddressOf ShowHelpFile), _
             NewCommand("&Search", AddressOf ShowHelpFile), _
             NewCommand("-", Nothing), _
-            NewCommand("Report a &Bug...", AddressOf ShowAboutDialog), _
+            NewCommand("Report a &Bug...", AddressOf ReportBugClick), _
             NewCommand("&About...", AddressOf ShowAboutForm)))
 
         ' ----- Popup menus

@@ -392,7 +392,7 @@ Public Class JobsSessionTests
                          End Sub)
         Try
             OpenLibraryWithItem(form)
-            For Each handler In {"ShowAboutClick", "ShowOptionsDialog", "ShowAboutDialog", "ShowHelpFile", "NewLibraryClick", "EditItemPropertiesClick", "ShowDatabasePropertiesClick", "SetDefaultSyntax", "InitializeSearch"}
+            For Each handler In {"ShowUsersClick", "ShowOptionsDialog", "ReportBugClick", "ShowHelpFile", "NewLibraryClick", "EditItemPropertiesClick", "ShowDatabasePropertiesClick", "SetDefaultSyntax", "InitializeSearch"}
                 Invoke(form, handler, form, EventArgs.Empty)
             Next
         Finally
