@@ -246,12 +246,12 @@ Partial Public Class MainForm
     Private Sub ListEnterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Enter Then
             If PictureList.SelectedItems.Count > 0 Then
-                RefreshPictureList(sender, Nothing)
+                ViewPictureClick(sender, Nothing)
             End If
         End If
     End Sub
 
-    Private Sub ChooseExtractFolder2(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ChoosePictureExtractFolder(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The last folder is kept under LibraryConfig.Passphrase, section Settings. It defaults to
         ' the startup path.
         FolderBrowserDialog1.SelectedPath = GetSetting(LibraryConfig.Passphrase, "Settings", "LastExtractPath", Application.StartupPath)
@@ -261,7 +261,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub RefreshPictureList(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ViewPictureClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ShowSelectedPicture(False)
     End Sub
 
@@ -296,7 +296,7 @@ Partial Public Class MainForm
         frm.Dispose()
     End Sub
 
-    Private Sub UpdateViewMenuChecks(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PictureSizeModeClick(ByVal sender As Object, ByVal e As System.EventArgs)
         If GetType(Crownwood.Magic.Menus.MenuCommand).IsInstanceOfType(sender) Then
             Dim i As Integer
             For i = 0 To _pictureSizeMenu.MenuCommands.Count - 1

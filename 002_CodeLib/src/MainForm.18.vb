@@ -94,7 +94,7 @@ Partial Public Class MainForm
         End With
     End Sub
 
-    Private Sub UpdateZoomChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NextPictureSizeModeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer
         For i = 0 To Me._pictureSizeMenu.MenuCommands.Count - 1
             If Me._pictureSizeMenu.MenuCommands.Item(i).Checked = True Then

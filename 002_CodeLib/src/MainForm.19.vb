@@ -238,7 +238,7 @@ Partial Public Class MainForm
     End Sub
 
     'our context menu click events
-    Private Sub RefreshBookmarkMenu(ByVal sender As Object, ByVal e As EventArgs) 'delete all bookmarks
+    Private Sub DeleteAllBookmarksClick(ByVal sender As Object, ByVal e As EventArgs) 'delete all bookmarks
         _bookmarksPanel.BringToFront()
         lvBookmarks.BeginUpdate()
         ' Every bookmark is selected and the Delete-key path is reused to remove them all.

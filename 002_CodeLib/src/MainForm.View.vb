@@ -61,7 +61,7 @@ Partial Public Class MainForm
             NewCommand("-", Nothing), _
             NewCommand("Add &Bookmark", AddressOf AddBookmark), _
             NewCommand("Delete Bookmark", AddressOf DeleteBookmarkClick, Nothing, AddressOf UpdateBookmarkMenuState), _
-            NewCommand("Delete All Bookmarks", AddressOf RefreshBookmarkMenu), _
+            NewCommand("Delete All Bookmarks", AddressOf DeleteAllBookmarksClick), _
             NewCommand("-", Nothing), _
             NewCommand("&Find...", AddressOf InitializeSearch)))
         _menuControl.MenuCommands.Add(NewMenu("&View", _
@@ -161,8 +161,8 @@ Partial Public Class MainForm
             NewCommand("Delete", AddressOf DeleteSelectedClick), _
             NewCommand("Rename...", AddressOf EditPictureProperties), _
             NewCommand("-", Nothing), _
-            NewCommand("Export...", AddressOf ChooseExtractFolder2), _
-            NewCommand("View", AddressOf RefreshPictureList))
+            NewCommand("Export...", AddressOf ChoosePictureExtractFolder), _
+            NewCommand("View", AddressOf ViewPictureClick))
         _notesContextMenu = NewPopup( _
             NewCommand("Undo", AddressOf UndoNotes), _
             NewCommand("Redo", AddressOf RedoNotes), _
@@ -186,12 +186,12 @@ Partial Public Class MainForm
             NewCommand("Delete", AddressOf OnDeleteDependencyClick))
         _bookmarkPopupMenu = NewPopup( _
             NewCommand("Delete", AddressOf DeleteBookmarkClick), _
-            NewCommand("Delete All", AddressOf RefreshBookmarkMenu))
-        ' Picture size modes; each Tag is the command's own index (UpdateViewMenuChecks).
+            NewCommand("Delete All", AddressOf DeleteAllBookmarksClick))
+        ' Picture size modes; each Tag is the command's own index (PictureSizeModeClick).
         _pictureSizeMenu = NewPopup( _
-            NewCommand("Normal", AddressOf UpdateViewMenuChecks, 0), _
-            NewCommand("Stretch", AddressOf UpdateViewMenuChecks, 1), _
-            NewCommand("Keep Ratio", AddressOf UpdateViewMenuChecks, 2))
+            NewCommand("Normal", AddressOf PictureSizeModeClick, 0), _
+            NewCommand("Stretch", AddressOf PictureSizeModeClick, 1), _
+            NewCommand("Keep Ratio", AddressOf PictureSizeModeClick, 2))
         _pictureSizeMenu.MenuCommands(2).Checked = True
         PrintPopupMenu = NewPopup( _
             NewCommand("Print", AddressOf PrintClick), _
@@ -329,7 +329,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf ShowPicturePrintMenu, "tbbPicPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbPicMode", "Size Mode", "Zoom"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf UpdateZoomChecks, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureSizeModeClick, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnDownArrowClick, "tbbPicNext", "Next Picture", "Down"))
         _toolsReBar.Bands.Add(ItemsToolBar)
         _toolsReBar.Dock = DockStyle.Top

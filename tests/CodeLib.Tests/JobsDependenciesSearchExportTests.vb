@@ -308,7 +308,7 @@ Public Class JobsDependenciesSearchExportTests
         Assert.Equal(New String() {"Alpha sort"}, Titles(form.lvBookmarks))
         Assert.False(CBool(Sql("SELECT Bookmark FROM [Items" & library & "] WHERE ID = @a", beta)))
         Using AnswerMessageBox(DialogResult.Yes)
-            Run("RefreshBookmarkMenu", form, EventArgs.Empty)
+            Run("DeleteAllBookmarksClick", form, EventArgs.Empty)
         End Using
         Assert.Empty(form.lvBookmarks.Items)
         Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM [Items" & library & "] WHERE Bookmark = 1")))

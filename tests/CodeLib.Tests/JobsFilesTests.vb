@@ -279,7 +279,7 @@ Public Class JobsFilesTests
                                                  paged = viewer.pbViewer.Image.Size
                                                  box = viewer.pbViewer.Controls(0).Size
                                              End Sub)
-            CallForm("RefreshPictureList", form, EventArgs.Empty)
+            CallForm("ViewPictureClick", form, EventArgs.Empty)
         End Using
 
         Assert.Equal("2/2", position)

@@ -74,7 +74,7 @@ Public Class MainViewTests
 
     <Fact>
     Public Sub SizeModePickIsCheckedWhenTheMenuCloses()
-        ' ShowToolBarMenu pops the size modes; the pick's Click (UpdateViewMenuChecks) moves the
+        ' ShowToolBarMenu pops the size modes; the pick's Click (PictureSizeModeClick) moves the
         ' check to it before the toolbar click returns.
         Using WhenPopupOpens(Sub(strip)
                                  strip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Stretch").PerformClick()
