@@ -145,7 +145,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
     ''' <summary>
     ''' Ctrl+F replaces any open find window with one bound to the code editor. There is one
-    ''' _notesWindow shared by the code and notes editors.
+    ''' _findWindow shared by the code and notes editors.
     ''' </summary>
     Private Sub HandleShortcutKeys(ByVal sender As Object, ByVal e As KeyEventArgs)
 
@@ -153,13 +153,13 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
             Select Case e.KeyCode
                 Case Windows.Forms.Keys.F
-                    If _notesWindow IsNot Nothing Then
-                        _notesWindow.Close()
+                    If _findWindow IsNot Nothing Then
+                        _findWindow.Close()
                     End If
-                    _notesWindow = New FindReplaceForm(tacCode, Bounds)
-                    _notesWindow._documentType = "Code"
-                    AddOwnedForm(_notesWindow)
-                    _notesWindow.Show()
+                    _findWindow = New FindReplaceForm(tacCode, Bounds)
+                    _findWindow._documentType = "Code"
+                    AddOwnedForm(_findWindow)
+                    _findWindow.Show()
                 Case Windows.Forms.Keys.S
                     SaveCodeToDatabase(Me, Nothing)
             End Select
@@ -511,21 +511,21 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
     ''' Focus moves to the notes first. Both branches end with a new find window bound to the
     ''' notes. Any existing window, including one opened for the code editor, is closed first.
     ''' </summary>
-    Private Sub ToggleNotesWindow(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ShowNotesFindWindow(ByVal sender As Object, ByVal e As EventArgs)
 
         rtbNotes.Focus()
 
-        If _notesWindow Is Nothing Then
-            _notesWindow = New FindReplaceForm(rtbNotes, Me.Bounds)
-            _notesWindow._documentType = "Notes"
-            Me.AddOwnedForm(_notesWindow)
-            _notesWindow.Show()
+        If _findWindow Is Nothing Then
+            _findWindow = New FindReplaceForm(rtbNotes, Me.Bounds)
+            _findWindow._documentType = "Notes"
+            Me.AddOwnedForm(_findWindow)
+            _findWindow.Show()
         Else
-            _notesWindow.Close()
-            _notesWindow = New FindReplaceForm(rtbNotes, Me.Bounds)
-            _notesWindow._documentType = "Notes"
-            Me.AddOwnedForm(_notesWindow)
-            _notesWindow.Show()
+            _findWindow.Close()
+            _findWindow = New FindReplaceForm(rtbNotes, Me.Bounds)
+            _findWindow._documentType = "Notes"
+            Me.AddOwnedForm(_findWindow)
+            _findWindow.Show()
         End If
 
     End Sub

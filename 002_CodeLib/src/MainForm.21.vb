@@ -116,7 +116,7 @@ Partial Public Class MainForm
   Private Sub OnNotesKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
     If Not _isBusy Then
       If e.Control AndAlso e.KeyCode = Keys.F Then
-        ToggleNotesWindow(Me, Nothing)
+        ShowNotesFindWindow(Me, Nothing)
       ElseIf e.Control AndAlso e.KeyCode = Keys.I Then
         rtbNotes.Undo()
       ElseIf e.Control AndAlso e.KeyCode = Keys.S Then

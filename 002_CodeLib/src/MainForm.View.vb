@@ -288,7 +288,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf AlignNotesRight, "tbbRight", "Align Right", "Right"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ToggleNotesBullets, "tbbBullets", "Bullets", "Bullets"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ToggleNotesWindow, "tbbFind", "Find...", "Find"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf ShowNotesFindWindow, "tbbFind", "Find...", "Find"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf InsertDateTime, "tbbDate", "Insert Date/Time", "Date"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf PasteImage, "tbbPasteImage", "Paste Image", "Image"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ResetNotesFormatting, "tbbPlain", "Clear Formatting", "Plain"), _

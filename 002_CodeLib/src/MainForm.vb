@@ -145,7 +145,7 @@ Partial Public Class MainForm
     Private _statusReporter As New WaitForm()
     Private _pendingCount As Integer
     Private _currentItem As CodeDocument
-    Private _notesWindow As FindReplaceForm
+    Private _findWindow As FindReplaceForm
     ''' <summary>
     ''' This runs during field initialization, before the constructor body and its wait message. The
     ''' trailing separator lets file names be appended directly.

@@ -111,7 +111,7 @@ Public Class JobsEditorsTests
         Code().Text = "Hello world; hello again"
         Code().ActiveTextAreaControl.Caret.Position = New Point(1, 0)
         Call_("HandleShortcutKeys", Code(), New KeyEventArgs(Keys.Control Or Keys.F))
-        Dim finder As FindReplaceForm = CType(Field("_notesWindow"), FindReplaceForm)
+        Dim finder As FindReplaceForm = CType(Field("_findWindow"), FindReplaceForm)
         finder.txtFind.Text = "hello"
         finder.txtReplace.Text = "Bye"
         finder.btnReplace.PerformClick()
