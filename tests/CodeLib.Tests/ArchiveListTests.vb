@@ -3,7 +3,7 @@ Imports ICSharpCode.SharpZipLib.GZip
 Imports ICSharpCode.SharpZipLib.Tar
 Imports ICSharpCode.SharpZipLib.Zip
 
-' Issue 4: a stored archive's entries listed in FileList by the program (PreviewItem).
+' A stored archive's entries listed in FileList by the program (PreviewItem).
 Public Class ArchiveListTests
 
     Private Shared Function Listed(ByVal archive As String) As String()

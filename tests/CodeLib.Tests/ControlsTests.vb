@@ -1,4 +1,4 @@
-' Issue 7: the program's own controls and helpers (NotesTextBox, PictureBoxEx, FontConverter).
+' The program's own controls and helpers (NotesTextBox, PictureBoxEx, FontConverter).
 Public Class ControlsTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-' Issue 15: dependencies, search, bookmarks, export and import, run through MainForm's own
+' Dependencies, search, bookmarks, export and import, run through MainForm's own
 ' handlers on a library made by NewTableForm on the SQL Server stand-in. Dialogs and message
 ' boxes are worked by a timer while they wait, as a user would answer them.
 Public Class JobsDependenciesSearchExportTests

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-' Issue 12: the notes editor (rtbNotes) and the code editor (tacCode) of the main window, built
+' The notes editor (rtbNotes) and the code editor (tacCode) of the main window, built
 ' by InitializeMainView, reached through their toolbars, popups and keys; saves go to a library
 ' made by NewTableForm on the SQL Server stand-in.
 Public Class JobsEditorsTests

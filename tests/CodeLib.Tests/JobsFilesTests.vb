@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Net
 Imports ICSharpCode.SharpZipLib.Zip
 
-' Issue 13: the Files tab (attached files, links and URLs), archive contents and pictures, run
+' The Files tab (attached files, links and URLs), archive contents and pictures, run
 ' through MainForm's own handlers on a library made by NewTableForm on the SQL Server stand-in.
 ' Dialogs the handlers open are answered by a timer, as a user would answer them.
 Public Class JobsFilesTests
@@ -203,8 +203,8 @@ Public Class JobsFilesTests
         Assert.Equal(data, shown)
     End Sub
 
-    ' Job: delete an entry from a stored .zip, by the popup's Delete and by the Delete key (issue
-    ' 25); the archive is written back without it.
+    ' Job: delete an entry from a stored .zip, by the popup's Delete and by the Delete key; the
+    ' archive is written back without it.
     <Fact>
     Public Sub DeletingAZipEntryRewritesTheStoredArchive()
         Dim item As ListViewItem = StoreFile("code.zip", ZipOf("readme.txt", "src/a.vb", "b.txt"))

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-' Issue 11: libraries and tree items as the user reaches them, on the SQL Server stand-in:
+' Libraries and tree items as the user reaches them, on the SQL Server stand-in:
 ' NewTableForm's Enter key, MainForm.OpenDatabase, selecting an item, the Window menu and the
 ' tab's close button.
 Public Class JobsLibrariesTests

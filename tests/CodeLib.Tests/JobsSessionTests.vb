@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Net
 Imports System.Windows.Forms
 
-' Issue 16: connection profiles, reconnect and log off with the menus following the rights,
+' Connection profiles, reconnect and log off with the menus following the rights,
 ' users, one's own password, options, backup at start, layout and state, tray, help download,
 ' about, bug report and external tools, each through the program's own forms and handlers.
 Public Class JobsSessionTests
@@ -329,7 +329,7 @@ Public Class JobsSessionTests
 
                 Dim again = StartProgram()
                 Try
-                    ' Issue 25: the place too, not centred on the screen.
+                    ' The place too, not centred on the screen.
                     Assert.Equal(New Point(40, 30), again.Location)
                     Assert.Equal(New Size(900, 700), again.Size)
                     Assert.False(CType(GetField(again, "_searchContent"), Crownwood.Magic.Docking.Content).Visible)
@@ -367,7 +367,7 @@ Public Class JobsSessionTests
         End Try
     End Sub
 
-    ' Issue 25: tray menu > Exit ends the process at once (End), in a process of its own.
+    ' Tray menu > Exit ends the process at once (End), in a process of its own.
     <Fact>
     Public Sub TrayExitEndsTheProgram()
         If Environment.GetEnvironmentVariable("CODELIB_CHILD") = "TrayExitEndsTheProgram" Then
@@ -380,7 +380,7 @@ Public Class JobsSessionTests
         AssertEndsInOwnProcess("JobsSessionTests.TrayExitEndsTheProgram")
     End Sub
 
-    ' Issue 20: each dialog of these menus is closed unused; the answerer checks that its caller
+    ' Each dialog of these menus is closed unused; the answerer checks that its caller
     ' disposed it (Mono's finalizer crashed the program on dialogs left to it).
     <Fact>
     Public Sub DialogsOfTheMenusAreDisposedOnceClosed()

@@ -1,4 +1,4 @@
-' Issue 17: the notes toolbar's Insert Date/Time (InsertDateTime; DateTimeForm stays unjoined).
+' The notes toolbar's Insert Date/Time (InsertDateTime; DateTimeForm stays unjoined).
 ' WebEditorForm's test is JobsWebTests' edit-page test. No database is needed for this path.
 Public Class JobsUnjoinedTests
     Implements IDisposable

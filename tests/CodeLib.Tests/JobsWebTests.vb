@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-' Issue 14: the web page tab. Each test runs one job through MainForm's own handlers on an item of
+' The web page tab. Each test runs one job through MainForm's own handlers on an item of
 ' a library made by NewTableForm on the SQL Server stand-in, with pages made in a temp folder.
 Public Class JobsWebTests
     Implements IDisposable
@@ -171,7 +171,7 @@ Public Class JobsWebTests
         Assert.Contains("Right frame text", ShownText())
     End Sub
 
-    ' Issue 25: after a page with a picture was saved, the new page's .mht holds its html alone.
+    ' After a page with a picture was saved, the new page's .mht holds its html alone.
     <Fact>
     Public Sub NewPageIsStoredWithItsTitleInItsCharset()
         OpenPage("pic.html")

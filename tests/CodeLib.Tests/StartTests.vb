@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 
-' Issue 10: the program starts from Sub Main to the main window with its libraries in the tree.
+' The program starts from Sub Main to the main window with its libraries in the tree.
 Public Class StartTests
 
     <Fact>
