@@ -215,13 +215,13 @@ Public Class ViewerForm
 
         viewToolBar = New ToolBarEx()
         viewToolBar.Name = "viewToolBar"
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf PictureBox1_Click, "tbbPrevious", "<", "Previous picture").Enabled = False
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf PictureBox2_Click, "tbbNext", ">", "Next picture").Enabled = False
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf PreviousPictureClick, "tbbPrevious", "<", "Previous picture").Enabled = False
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf NextPictureClick, "tbbNext", ">", "Next picture").Enabled = False
         AddToolItem(ToolBarItemStyle.DropDownButton, AddressOf ShowPopup, "tbbPicMode", "Fit", "Fit mode")
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage1, "tbbRotateLeft", "Rotate left", "Rotate left")
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage2, "tbbRotateRight", "Rotate right", "Rotate right")
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage3, "tbbFlipX", "Flip horizontal", "Flip horizontal")
-        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateImage4, "tbbFlipY", "Flip vertical", "Flip vertical")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateLeftClick, "tbbRotateLeft", "Rotate left", "Rotate left")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf RotateRightClick, "tbbRotateRight", "Rotate right", "Rotate right")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf FlipHorizontalClick, "tbbFlipX", "Flip horizontal", "Flip horizontal")
+        AddToolItem(ToolBarItemStyle.PushButton, AddressOf FlipVerticalClick, "tbbFlipY", "Flip vertical", "Flip vertical")
         rebTools.Bands.Add(viewToolBar)
         rebTools.Dock = DockStyle.Top
         Me.Controls.Add(rebTools)
@@ -488,13 +488,13 @@ Public Class ViewerForm
         End If
     End Sub
 
-    Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PreviousPictureClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' A delta of 120 is one wheel notch, so these clicks page exactly like one notch up or
         ' down.
         MouseScroll(Me, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 120))
     End Sub
 
-    Private Sub PictureBox2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub NextPictureClick(ByVal sender As Object, ByVal e As System.EventArgs)
         MouseScroll(Me, New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120))
     End Sub
 
@@ -552,19 +552,19 @@ Public Class ViewerForm
         Cursor.Current = Cursors.Default
     End Sub
 
-    Private Sub RotateImage1(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RotateLeftClick(ByVal sender As Object, ByVal e As System.EventArgs)
         RotateImage(RotateFlipType.Rotate270FlipNone)
     End Sub
 
-    Private Sub RotateImage2(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RotateRightClick(ByVal sender As Object, ByVal e As System.EventArgs)
         RotateImage(RotateFlipType.Rotate90FlipNone)
     End Sub
 
-    Private Sub RotateImage3(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FlipHorizontalClick(ByVal sender As Object, ByVal e As System.EventArgs)
         RotateImage(RotateFlipType.RotateNoneFlipX)
     End Sub
 
-    Private Sub RotateImage4(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FlipVerticalClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Rotate180FlipX gives the same result as a vertical flip (RotateNoneFlipY).
         RotateImage(RotateFlipType.Rotate180FlipX)
     End Sub
