@@ -34,7 +34,7 @@ Public Class ViewerForm
     Public ChangesSaved As Boolean
     Private viewToolBar As ToolBarEx
     Private rebTools As ReBar
-    Friend _viewMenu As Crownwood.Magic.Menus.PopupMenu
+    Friend _fitModeMenu As Crownwood.Magic.Menus.PopupMenu
     Private lvPics As ListView
     Private CmPPopup As FindReplaceForm
     Friend _shortcutMenu As Crownwood.Magic.Menus.PopupMenu
@@ -226,19 +226,19 @@ Public Class ViewerForm
         rebTools.Dock = DockStyle.Top
         Me.Controls.Add(rebTools)
 
-        ' The Tag of each command is its index, which ChangeViewMode1 checks; the order is that of
+        ' The Tag of each command is its index, which FitModeClick checks; the order is that of
         ' PictureBoxEx.SizeModeEx.
-        _viewMenu = New PopupMenu()
+        _fitModeMenu = New PopupMenu()
         Dim captions() As String = {"Normal", "Stretch", "Keep ratio"}
         For i As Integer = 0 To captions.Length - 1
             Dim cmd As New Crownwood.Magic.Menus.MenuCommand(captions(i))
             cmd.Tag = i
             cmd.Checked = (i = CInt(pbViewer.SizeMode))
-            AddHandler cmd.Click, AddressOf ChangeViewMode1
-            _viewMenu.MenuCommands.Add(cmd)
+            AddHandler cmd.Click, AddressOf FitModeClick
+            _fitModeMenu.MenuCommands.Add(cmd)
         Next
         ' A double-click steps to the next fit mode; resizing refits the picture.
-        AddHandler pbViewer.DoubleClicked, AddressOf ChangeViewMode
+        AddHandler pbViewer.DoubleClicked, AddressOf NextFitMode
         AddHandler Me.Resize, AddressOf ResetImg
 
         StatusBar1.Panels.AddRange(New StatusBarPanel() {PositionPanel, SizePanel, TypePanel, InfoPanel, ZoomPanel})
@@ -504,21 +504,21 @@ Public Class ViewerForm
             Select Case CStr(tbi.Tag)
                 Case "tbbPicMode"
                     ' Opens the menu just below the button's bottom-left corner.
-                    _viewMenu.TrackPopup(viewToolBar.PointToScreen(New Point(tbi.ItemRectangle.X, tbi.ItemRectangle.Y + tbi.ItemRectangle.Height)))
+                    _fitModeMenu.TrackPopup(viewToolBar.PointToScreen(New Point(tbi.ItemRectangle.X, tbi.ItemRectangle.Y + tbi.ItemRectangle.Height)))
             End Select
 
         End If
     End Sub
 
-    Private Sub ChangeViewMode1(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FitModeClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
         If TypeOf sender Is Crownwood.Magic.Menus.MenuCommand Then
-            For i As Integer = 0 To _viewMenu.MenuCommands.Count - 1
-                _viewMenu.MenuCommands(i).Checked = False
+            For i As Integer = 0 To _fitModeMenu.MenuCommands.Count - 1
+                _fitModeMenu.MenuCommands(i).Checked = False
             Next
-            ' Each menu command's Tag holds its own index in _viewMenu, so exactly one entry
+            ' Each menu command's Tag holds its own index in _fitModeMenu, so exactly one entry
             ' ends up checked.
-            _viewMenu.MenuCommands(CInt(CType(sender, Crownwood.Magic.Menus.MenuCommand).Tag)).Checked = True
+            _fitModeMenu.MenuCommands(CInt(CType(sender, Crownwood.Magic.Menus.MenuCommand).Tag)).Checked = True
             ChangeFitMode(pbViewer, False)
         End If
     End Sub
@@ -527,14 +527,14 @@ Public Class ViewerForm
     ''' Moves the check to the next entry, wrapping from the last back to the first. If nothing
     ''' is checked, nothing gets checked and the fit falls to KeepRatio.
     ''' </summary>
-    Private Sub ChangeViewMode(ByVal sender As Object, ByVal e As System.EventArgs)
-        For i As Integer = 0 To _viewMenu.MenuCommands.Count - 1
-            If _viewMenu.MenuCommands(i).Checked = True Then
-                _viewMenu.MenuCommands(i).Checked = False
-                If i + 1 <= _viewMenu.MenuCommands.Count - 1 Then
-                    _viewMenu.MenuCommands(i + 1).Checked = True
+    Private Sub NextFitMode(ByVal sender As Object, ByVal e As System.EventArgs)
+        For i As Integer = 0 To _fitModeMenu.MenuCommands.Count - 1
+            If _fitModeMenu.MenuCommands(i).Checked = True Then
+                _fitModeMenu.MenuCommands(i).Checked = False
+                If i + 1 <= _fitModeMenu.MenuCommands.Count - 1 Then
+                    _fitModeMenu.MenuCommands(i + 1).Checked = True
                 Else
-                    _viewMenu.MenuCommands(0).Checked = True
+                    _fitModeMenu.MenuCommands(0).Checked = True
                 End If
                 Exit For
             End If
@@ -576,9 +576,9 @@ Public Class ViewerForm
 
         ' Menu order: entry 0 is Normal and entry 1 is Stretch; anything else gives KeepRatio.
         ' Passing urrah as True forces Normal.
-        If _viewMenu.MenuCommands(0).Checked OrElse urrah Then
+        If _fitModeMenu.MenuCommands(0).Checked OrElse urrah Then
             pb.ApplySizeMode(PictureBoxEx.SizeModeEx.Normal)
-        ElseIf _viewMenu.MenuCommands(1).Checked Then
+        ElseIf _fitModeMenu.MenuCommands(1).Checked Then
             pb.ApplySizeMode(PictureBoxEx.SizeModeEx.Stretch)
         Else
             pb.ApplySizeMode(PictureBoxEx.SizeModeEx.KeepRatio)
