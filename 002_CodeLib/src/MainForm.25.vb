@@ -339,7 +339,7 @@ Partial Public Class MainForm
         If _currentUrl.Trim <> "" Then NavigateTo(_currentUrl.Trim)
     End Sub
 
-    Private Sub EditAddress(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenAddressClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New OpenWebForm
         If dlg.ShowDialog = DialogResult.OK Then
             Me._currentUrl = dlg.txtAddress.Text
@@ -355,7 +355,7 @@ Partial Public Class MainForm
         dlg.Dispose()
     End Sub
 
-    Private Sub EditTitle(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewPageClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim dlg As New NewPageDialog
         If dlg.ShowDialog = DialogResult.OK Then
             ' The address stores "about:blank|title|charset". A title containing "|" shifts the

@@ -200,8 +200,8 @@ Partial Public Class MainForm
         _openMenu = NewPopup()
         ' Web page open and save modes (toolbar drop-downs "tbbWebOpenMode" and "tbbWebSaveMode").
         _webOpenModeMenu = NewPopup( _
-            NewCommand("Open Address...", AddressOf EditAddress), _
-            NewCommand("New Page...", AddressOf EditTitle))
+            NewCommand("Open Address...", AddressOf OpenAddressClick), _
+            NewCommand("New Page...", AddressOf NewPageClick))
         _webSaveModeMenu = NewPopup( _
             NewCommand("Save Complete Page", AddressOf OnPopupMenuClick, 1), _
             NewCommand("Save HTML Only", AddressOf OnPopupMenuClick, 0))
@@ -297,7 +297,7 @@ Partial Public Class MainForm
         _formatReBar.Dock = DockStyle.Top
         tpNotes.Controls.Add(_formatReBar)
 
-        ' ----- Web page toolbar (indices read by SetToolBarState, EditAddress, EditTitle,
+        ' ----- Web page toolbar (indices read by SetToolBarState, OpenAddressClick, NewPageClick,
         ' PrepareDocumentForSave, PositionLogo, PrintPage)
         _toolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbWebOpenMode", "Open Page", "Open"), _

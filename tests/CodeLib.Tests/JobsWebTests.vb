@@ -119,7 +119,7 @@ Public Class JobsWebTests
                                                 Assert.True(dialog.btnOK.Enabled)
                                                 dialog.btnOK.PerformClick()
                                             End Sub)
-            Invoke("EditAddress", form, EventArgs.Empty)
+            Invoke("OpenAddressClick", form, EventArgs.Empty)
         End Using
         Assert.Contains("A red picture.", ShownText())
         Assert.True(CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
@@ -127,12 +127,12 @@ Public Class JobsWebTests
 
     <Fact>
     Public Sub TooShortAnAddressLeavesSaveOff()
-        ' EditAddress offers saving only for an address longer than 7 characters.
+        ' OpenAddressClick offers saving only for an address longer than 7 characters.
         Using WhenFormOpens(Of OpenWebForm)(Sub(dialog)
                                                 dialog.txtAddress.Text = "nopage"
                                                 dialog.btnOK.PerformClick()
                                             End Sub)
-            Invoke("EditAddress", form, EventArgs.Empty)
+            Invoke("OpenAddressClick", form, EventArgs.Empty)
         End Using
         Assert.False(CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
     End Sub
@@ -181,7 +181,7 @@ Public Class JobsWebTests
                                                   dialog.cbCharSet.SelectedValue = "windows-1250"
                                                   dialog.btnOK.PerformClick()
                                               End Sub)
-            Invoke("EditTitle", form, EventArgs.Empty)
+            Invoke("NewPageClick", form, EventArgs.Empty)
         End Using
         Assert.Equal("about:blank", StoredPage()(0))
         Assert.DoesNotContain("image/png", CStr(StoredPage()(1)))
