@@ -163,7 +163,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub ShowListContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ShowPictureContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If e.Button = MouseButtons.Right AndAlso ItemsToolBar.Enabled Then
             Dim listView As System.Windows.Forms.ListView = CType(sender, System.Windows.Forms.ListView)
             Dim item As System.Windows.Forms.ListViewItem = PictureList.GetItemAt(e.X, e.Y)
@@ -199,10 +199,10 @@ Partial Public Class MainForm
 
     Private Sub DeleteSelectedClick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Passes a synthetic Delete key so menu and keyboard share one confirmation path.
-        HandleListDelete(Me, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
+        PictureListKeyUp(Me, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
     End Sub
 
-    Private Sub HandleListDelete(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub PictureListKeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.PageUp OrElse e.KeyCode = Keys.PageDown OrElse e.KeyCode = Keys.Home OrElse e.KeyCode = Keys.End Then
             If PictureList.SelectedItems.Count > 0 Then
                 ' CInt forces the ID to a number before it is concatenated into the SQL.

@@ -83,7 +83,7 @@ Partial Public Class MainForm
         Me.Visible = True
     End Sub
 
-    Private Sub ToggleViewMode(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub EditPictureClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         With Me.ItemsToolBar.Items.Item(3)
             ' Button 3 is checked only while EditAsText runs, so it behaves as a momentary press.
             .Checked = True
@@ -114,8 +114,8 @@ Partial Public Class MainForm
         Me.ApplySizeMode(Me.PictureBox1, False)
     End Sub
 
-    Private Sub OnDownArrowClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Me.HandleListDelete(Me, New KeyEventArgs(Keys.Down))
+    Private Sub NextPictureClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Me.PictureListKeyUp(Me, New KeyEventArgs(Keys.Down))
     End Sub
 
     Private Sub PictureDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)

@@ -318,19 +318,19 @@ Partial Public Class MainForm
         tpWeb.Controls.Add(sbWeb)
         tpWeb.Controls.Add(_bottomReBar)
 
-        ' ----- Picture toolbar (indices read by LoadCodeTables, ToggleViewMode, ShowPicturePrintMenu)
+        ' ----- Picture toolbar (indices read by LoadCodeTables, EditPictureClick, ShowPicturePrintMenu)
         ItemsToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddPictureFiles, "tbbPicAdd", "Add Pictures...", "Add"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf DeleteSelectedClick, "tbbPicDelete", "Delete Picture", "Delete"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf ToggleViewMode, "tbbPicEdit", "Edit Picture", "Edit"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf EditPictureClick, "tbbPicEdit", "Edit Picture", "Edit"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf CaptureScreen, "tbbCaptureScreen", "Capture Screen", "Capture"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf CaptureRegion, "tbbCaptureRegion", "Capture Region", "Region"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ShowPicturePrintMenu, "tbbPicPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbPicMode", "Size Mode", "Zoom"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureSizeModeClick, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf OnDownArrowClick, "tbbPicNext", "Next Picture", "Down"))
+            NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureClick, "tbbPicNext", "Next Picture", "Down"))
         _toolsReBar.Bands.Add(ItemsToolBar)
         _toolsReBar.Dock = DockStyle.Top
         panelPicList.Controls.Add(PictureList)
@@ -442,8 +442,8 @@ Partial Public Class MainForm
         AddHandler FileList.DoubleClick, AddressOf OpenSelectedItem
 
         ' ----- Pictures
-        AddHandler PictureList.MouseUp, AddressOf ShowListContextMenu
-        AddHandler PictureList.KeyUp, AddressOf HandleListDelete
+        AddHandler PictureList.MouseUp, AddressOf ShowPictureContextMenu
+        AddHandler PictureList.KeyUp, AddressOf PictureListKeyUp
         AddHandler PictureList.KeyDown, AddressOf ListEnterKeyDown
         AddHandler PictureList.Click, AddressOf PreviewSelectedPicture
         AddHandler PictureList.DragEnter, AddressOf FilesDragEnter

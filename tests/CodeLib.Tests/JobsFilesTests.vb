@@ -354,7 +354,7 @@ Public Class JobsFilesTests
         form.LoadPictures(0)
         form.PictureList.Items(0).Selected = False
         form.PictureList.Items(1).Selected = True
-        CallForm("HandleListDelete", form.PictureList, New KeyEventArgs(Keys.Down))
+        CallForm("PictureListKeyUp", form.PictureList, New KeyEventArgs(Keys.Down))
 
         Assert.Equal(New Size(8, 2), form.PictureBox1.Image.Size)
     End Sub
