@@ -179,7 +179,7 @@ Partial Public Class MainForm
         End Select
     End Sub
 
-    Private Sub BookmarksMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub ShowBookmarkContextMenu(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim item As ListView = CType(sender, ListView)
             ' Item 0 is offered only when the click lands on a bookmark. Item 1 is offered when

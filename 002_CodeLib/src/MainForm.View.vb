@@ -418,7 +418,7 @@ Partial Public Class MainForm
             AddHandler lv.KeyDown, AddressOf OnListEnterKey
         Next
         AddHandler lvBookmarks.KeyDown, AddressOf DeleteBookmarks
-        AddHandler lvBookmarks.MouseUp, AddressOf BookmarksMouseDown
+        AddHandler lvBookmarks.MouseUp, AddressOf ShowBookmarkContextMenu
         AddHandler lvDependencies.MouseUp, AddressOf ShowDependencyContextMenu
         AddHandler lvDependencies.MouseDoubleClick, AddressOf OnDependencyDoubleClick
         AddHandler lvDependencies.KeyDown, AddressOf HandleDependencyKeyDown
