@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Find and replace over one of two targets. Each constructor sets only its own field, so
-''' _documentType must match the constructor used: "Notes" reads m_DataProjectX, anything else reads
+''' _documentType must match the constructor used: "Notes" reads m_NotesTextBox, anything else reads
 ''' m_TextEditor.
 ''' </summary>
 Public Class FindReplaceForm
@@ -17,7 +17,7 @@ Public Class FindReplaceForm
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        m_DataProjectX = r
+        m_NotesTextBox = r
         ' Centres the dialog on rec. For example, rec.X = 100, rec.Width = 600 and a form width of
         ' 380 give X = 100 + 220 / 2 = 210.
         Me.Location = New Point(CInt(rec.X + (rec.Width - Me.Width) / 2), CInt(rec.Y + ((rec.Height - Me.Height) / 2)))
@@ -41,7 +41,7 @@ Public Class FindReplaceForm
 
 #Region " Declarations "
 
-    Dim m_DataProjectX As NotesTextBox
+    Dim m_NotesTextBox As NotesTextBox
     Dim m_TextEditor As ICSharpCode.TextEditor.TextEditorControl
     ''' <summary>
     ''' Both public fields are read in Load, so they must be set before the form is shown.
@@ -66,7 +66,7 @@ Public Class FindReplaceForm
         ' editor path below.
         If _documentType = "Notes" Then
             'start of code - get selected text
-            Me.txtFind.Text = m_DataProjectX.SelectedText
+            Me.txtFind.Text = m_NotesTextBox.SelectedText
             Me.chkMatchCase.Visible = True
             Me.chkMatchWord.Visible = True
             ' In notes mode m_TextEditor was never set, so the editor lines below must be skipped.
@@ -92,7 +92,7 @@ Public Class FindReplaceForm
         End If
 
         If _documentType = "Notes" Then
-            LookForText(m_DataProjectX, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Find")
+            LookForText(m_NotesTextBox, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Find")
         Else
             LookForText(m_TextEditor, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Find")
         End If
@@ -113,7 +113,7 @@ Public Class FindReplaceForm
         Me.btnFind.Enabled = False
 
         If _documentType = "Notes" Then
-            LookForText(m_DataProjectX, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Replace")
+            LookForText(m_NotesTextBox, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Replace")
         Else
             LookForText(m_TextEditor, Me.txtFind.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked, "Replace")
         End If
@@ -135,7 +135,7 @@ Public Class FindReplaceForm
         Me.btnFind.Enabled = False
 
         If _documentType = "Notes" Then
-            ReplaceAllText(m_DataProjectX, Me.txtFind.Text, Me.txtReplace.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked)
+            ReplaceAllText(m_NotesTextBox, Me.txtFind.Text, Me.txtReplace.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked)
         Else
             ReplaceAllText(m_TextEditor, Me.txtFind.Text, Me.txtReplace.Text, Me.chkMatchCase.Checked, Me.chkMatchWord.Checked)
         End If
@@ -162,22 +162,22 @@ Public Class FindReplaceForm
         Me.Close()
     End Sub
 
-    Private Sub LookForText(ByVal f0 As NotesTextBox, ByVal a As String, ByVal b As Boolean, _
-        ByVal c As Boolean, ByVal txtHere As String)
+    Private Sub LookForText(ByVal f0 As NotesTextBox, ByVal text As String, ByVal matchCase As Boolean, _
+        ByVal matchWord As Boolean, ByVal txtHere As String)
         Dim myFinds As RichTextBoxFinds
         Dim I As Integer
 
-        If a Is Nothing Then Exit Sub
+        If text Is Nothing Then Exit Sub
 
         Dim p As Boolean = True
         ' Select Case True picks the first case that evaluates to True, so the combined case must
         ' stay first.
         Select Case p
-            Case b And c
+            Case matchCase And matchWord
                 myFinds = RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord
-            Case b
+            Case matchCase
                 myFinds = RichTextBoxFinds.MatchCase
-            Case c
+            Case matchWord
                 myFinds = RichTextBoxFinds.WholeWord
             Case Else
                 myFinds = RichTextBoxFinds.None
@@ -186,12 +186,12 @@ Public Class FindReplaceForm
         ' Replace starts at the selection so the match already selected is found again and
         ' replaced. Find starts one character later so it moves past the current match.
         If txtHere = "Replace" Then
-            I = f0.Find(a, m_DataProjectX.SelectionStart, myFinds)
+            I = f0.Find(text, m_NotesTextBox.SelectionStart, myFinds)
         Else
             Try
                 ' A start past the end of the text makes RichTextBox.Find throw. That is treated
                 ' as not found, which leads to the wrap below.
-                I = f0.Find(a, m_DataProjectX.SelectionStart + 1, myFinds)
+                I = f0.Find(text, m_NotesTextBox.SelectionStart + 1, myFinds)
             Catch ex As Exception
                 I = -1
             End Try
@@ -200,7 +200,7 @@ Public Class FindReplaceForm
         Select Case I
             Case -1
                 ' Wraps around and searches from the start of the text.
-                I = f0.Find(a, 0, myFinds)
+                I = f0.Find(text, 0, myFinds)
                 If I = -1 Then
                     Dim dr As DialogResult = MessageBox.Show("The specified text was not found.", "Find", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
@@ -323,21 +323,21 @@ Public Class FindReplaceForm
         End If
     End Sub
 
-    Private Sub ReplaceAllText(ByRef f0 As NotesTextBox, ByVal a As String, _
-        ByVal b As String, ByVal c As Boolean, ByVal d As Boolean)
+    Private Sub ReplaceAllText(ByRef f0 As NotesTextBox, ByVal findText As String, _
+        ByVal replaceText As String, ByVal matchCase As Boolean, ByVal matchWord As Boolean)
         Dim myFinds As RichTextBoxFinds
         Dim I As Integer
 
-        If a Is Nothing Then Exit Sub
+        If findText Is Nothing Then Exit Sub
 
         Dim p As Boolean = True
 
         Select Case p
-            Case c And d
+            Case matchCase And matchWord
                 myFinds = RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord
-            Case c
+            Case matchCase
                 myFinds = RichTextBoxFinds.MatchCase
-            Case d
+            Case matchWord
                 myFinds = RichTextBoxFinds.WholeWord
             Case Else
                 myFinds = RichTextBoxFinds.None
@@ -345,10 +345,10 @@ Public Class FindReplaceForm
 
         ' Each Find selects its match and assigning SelectedText replaces it. The next Find then
         ' starts from SelectionStart, and the loop ends when Find returns -1.
-        m_DataProjectX.SelectionStart = 0
+        m_NotesTextBox.SelectionStart = 0
         Do
-            I = f0.Find(a, m_DataProjectX.SelectionStart, myFinds)
-            If (I > -1) Then f0.SelectedText = b
+            I = f0.Find(findText, m_NotesTextBox.SelectionStart, myFinds)
+            If (I > -1) Then f0.SelectedText = replaceText
         Loop Until (I <= -1)
     End Sub
 
