@@ -323,13 +323,13 @@ Partial Public Class MainForm
 #End Region
 
     Private Sub EditorSettingsClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim sorterForm As FontConverter
+        Dim settingsForm As FontConverter
         ' Toolbar button 15 stays checked while the dialog is open, and the dialog icon is built
         ' from that button's bitmap.
-        Dim tbbItem_sort As ToolBarItem = Me._mainToolBar.Items(15)
-        tbbItem_sort.Checked = True
-        sorterForm = New FontConverter()
-        With (sorterForm)
+        Dim tbbSettings As ToolBarItem = Me._mainToolBar.Items(15)
+        tbbSettings.Checked = True
+        settingsForm = New FontConverter()
+        With (settingsForm)
             .Icon = System.Drawing.Icon.FromHandle(CType(_mainToolBar.Items(15).Image, Bitmap).GetHicon())
             .Mode = FontConverter.IconPickerMode.Alphabetical
             .Sender = Me

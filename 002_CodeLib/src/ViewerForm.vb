@@ -569,14 +569,14 @@ Public Class ViewerForm
         RotateImage(RotateFlipType.Rotate180FlipX)
     End Sub
 
-    Private Sub ChangeFitMode(ByRef pb As PictureBoxEx, Optional ByVal urrah As Boolean = False)
+    Private Sub ChangeFitMode(ByRef pb As PictureBoxEx, Optional ByVal forceNormal As Boolean = False)
         If pb.Image Is Nothing Then
             Exit Sub
         End If
 
         ' Menu order: entry 0 is Normal and entry 1 is Stretch; anything else gives KeepRatio.
-        ' Passing urrah as True forces Normal.
-        If _fitModeMenu.MenuCommands(0).Checked OrElse urrah Then
+        ' Passing forceNormal as True forces Normal.
+        If _fitModeMenu.MenuCommands(0).Checked OrElse forceNormal Then
             pb.ApplySizeMode(PictureBoxEx.SizeModeEx.Normal)
         ElseIf _fitModeMenu.MenuCommands(1).Checked Then
             pb.ApplySizeMode(PictureBoxEx.SizeModeEx.Stretch)
