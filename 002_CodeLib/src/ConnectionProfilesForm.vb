@@ -114,7 +114,7 @@ Public Class ConnectionProfilesForm
 
             ' Every listed item needs a "selected" attribute, and ServerName and UserName
             ' children, or this loop throws.
-            If CStr(LibraryConfig.ConfigNodes(n).Attributes("selected").InnerText) = "1" Then
+            If LibraryConfig.ConfigNodes(n).Attributes("selected").InnerText = "1" Then
                 item.SubItems.Add("Yes")
             Else
                 item.SubItems.Add("")

@@ -104,7 +104,7 @@ Partial Class MainForm
 
   Private Sub ToggleRootNode(ByVal sender As System.Object, ByVal e As System.EventArgs)
     Dim b As Boolean
-    _currentNode = _currentItem.collNodeKeys(CStr(0))
+    _currentNode = _currentItem.collNodeKeys("0")
     tvCodeItems.SelectedNode = _currentNode
     b = _currentNode.IsExpanded
     If b = True Then

@@ -401,7 +401,7 @@ NextLoop:
         Dim iStart As Integer, tnNode As TreeNode
 
         ' The key "0" holds the root node. Numbering starts at 0, so the first child gets iSort 1.
-        tnNode = CType(_currentItem.collNodeKeys(CType(0, String)), TreeNode)
+        tnNode = CType(_currentItem.collNodeKeys("0"), TreeNode)
 
         iStart = 0
 

@@ -202,9 +202,8 @@ Partial Public Class MainForm
         Dim ptItem, ptLeft, ptRight As Point
         Dim ColX As Integer
         Dim lv As ListView = CType(sender, ListView)
-        Dim eArgs As MouseEventArgs = CType(e, MouseEventArgs)
 
-        Dim item As ListViewItem = lv.GetItemAt(eArgs.X, e.Y)
+        Dim item As ListViewItem = lv.GetItemAt(e.X, e.Y)
         Dim pos As Point = Control.MousePosition
 
         If item IsNot Nothing Then
@@ -401,12 +400,12 @@ Partial Public Class MainForm
 
     Private Sub OnPanelResize(ByVal sender As Object, ByVal e As System.EventArgs) Handles panelPic.Resize
         ' Unchanged panel sizes are skipped. The size is stored only after ApplySizeMode has run.
-        If CInt(Me.panelPic.Width) = _lastPanelWidth AndAlso CInt(Me.panelPic.Height) = _lastPanelHeight Then Exit Sub
+        If Me.panelPic.Width = _lastPanelWidth AndAlso Me.panelPic.Height = _lastPanelHeight Then Exit Sub
         Dim temp As PictureBoxEx = PictureBox1
         ApplySizeMode(temp, False)
         PictureBox1 = temp
-        _lastPanelWidth = CInt(Me.panelPic.Width)
-        _lastPanelHeight = CInt(Me.panelPic.Height)
+        _lastPanelWidth = Me.panelPic.Width
+        _lastPanelHeight = Me.panelPic.Height
     End Sub
 
 
