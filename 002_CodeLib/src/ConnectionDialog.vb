@@ -155,8 +155,7 @@ Public Class ConnectionDialog
             cn = New SqlConnection(sTest)
             cn.Open()
 
-            Dim sMessage As String = "TESTS COMPLETED SUCCESSFULLY!"
-            MessageBox.Show(sMessage, "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("TESTS COMPLETED SUCCESSFULLY!", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Catch Err As Exception
             MessageBox.Show(Err.Message.ToString(), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -107,8 +107,7 @@ Public Class DependencyForm
         Do While tn IsNot Nothing
             tn.Checked = blChecked
             If tn.Nodes IsNot Nothing Then
-                Dim tmp As TreeNode = tn
-                If tmp.Nodes.Count > 0 Then
+                If tn.Nodes.Count > 0 Then
                     Me.NodeCheck(tn.Nodes(0), blChecked)
                 End If
             End If
@@ -210,8 +209,7 @@ Public Class DependencyForm
     ''' This only runs when BeforeCheck did not cancel, so blocked nodes never change the count.
     ''' </summary>
     Private Sub tvDependencies_AfterCheck(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
-        Dim tnKid As TreeNode = e.Node
-        If tnKid.Checked Then
+        If e.Node.Checked Then
             Me._checkedCount += 1
         Else
             Me._checkedCount -= 1

@@ -46,8 +46,7 @@ Public Class FontPickerComboBox
 			ElseIf GG.IsStyleAvailable(FontStyle.Bold) Then
 				MyFont1 = New System.Drawing.Font(GG, 12, FontStyle.Bold)
 			Else
-				Dim FontFamilyItalic As FontFamily = GG
-				If FontFamilyItalic.IsStyleAvailable(FontStyle.Italic) Then
+				If GG.IsStyleAvailable(FontStyle.Italic) Then
 					Dim sFont As New System.Drawing.Font(GG, 12, FontStyle.Italic)
 					MyFont1 = sFont
 				End If

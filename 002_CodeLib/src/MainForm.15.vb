@@ -40,8 +40,7 @@ Implements ICodeLibraryView
 
                     ' Read the id to the current tag
                     ' ==============================
-                    Dim cmd As SqlCommand = New SqlCommand("SELECT @@IDENTITY", LibraryConfig.Connection)
-                    LibraryConfig.Command = cmd
+                    LibraryConfig.Command = New SqlCommand("SELECT @@IDENTITY", LibraryConfig.Connection)
                     ' From here the Tag holds the new ID as a string instead of the 99999998
                     ' placeholder.
                     e.Node.Tag = LibraryConfig.Command.ExecuteScalar().ToString()
@@ -218,10 +217,9 @@ Implements ICodeLibraryView
 	Private Sub TreeDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         Dim targetPoint As Point
         Dim targetNode As TreeNode
-        Dim food As IDataObject = e.Data
 
         ' Determine whether the dragged data is a TreeNode instance.
-        If (food.GetDataPresent("System.Windows.Forms.TreeNode", True)) Then
+        If (e.Data.GetDataPresent("System.Windows.Forms.TreeNode", True)) Then
 
             _imageDrag.HideDragImage(True)
 

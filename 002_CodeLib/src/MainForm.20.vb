@@ -339,8 +339,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
                 Case 2
                     rtbNotes.Text = file.ReadToEnd
                 Case 3
-                    Dim s As String = file.ReadToEnd
-                    rtbNotes.Xhtml = s
+                    rtbNotes.Xhtml = file.ReadToEnd
                 ' Index 4, All Files, loads as plain text.
                 Case Else
                     rtbNotes.Text = file.ReadToEnd

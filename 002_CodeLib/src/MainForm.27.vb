@@ -236,8 +236,7 @@ Partial Public Class MainForm
                     LibraryConfig.Command = New SqlClient.SqlCommand(String.Concat(query), LibraryConfig.Connection)
                     LibraryConfig.Command.ExecuteNonQuery()
                     LibraryConfig.Command.Dispose()
-                    Dim lvi As ListViewItem = Me.lvDependencies.SelectedItems.Item(0)
-                    lvi.Remove()
+                    Me.lvDependencies.SelectedItems.Item(0).Remove()
                     sqlItem += 1
                 End While
                 Me.ov("")

@@ -43,8 +43,7 @@ Partial Public Class MainForm
         ' opened. RetMode decides for every entry whether it opens an item or a database.
         For I As Integer = 0 To dlgOpenProj.RetVal.Count - 1
             If dlgOpenProj.RetMode = ItemPickerDialog.PickerResult.OpenItem Then
-                Dim strMRUFile As String = dlgOpenProj.RetVal(I).ToString
-                OpenMRUFile(strMRUFile)
+                OpenMRUFile(dlgOpenProj.RetVal(I).ToString)
             ElseIf dlgOpenProj.RetMode = ItemPickerDialog.PickerResult.OpenDatabase Then
                 OpenDatabase(dlgOpenProj.RetVal(I).ToString, True)
             End If

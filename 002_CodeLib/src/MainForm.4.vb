@@ -257,8 +257,7 @@ Partial Public Class MainForm
                         ' the next one into that slot.
                         If lvFile.SelectedItems(0).Text.LastIndexOf(Path.VolumeSeparatorChar) > 0 Then
                             If Directory.Exists(lvFile.SelectedItems(0).Text) Then
-                                Dim prompt20 As String = "Are you sure you want to delete "
-                                dResult = MessageBox.Show(prompt20 & lvFile.SelectedItems(0).Text & " directory on actual media?", "(DIRECTORY) Confirm directory delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+                                dResult = MessageBox.Show("Are you sure you want to delete " & lvFile.SelectedItems(0).Text & " directory on actual media?", "(DIRECTORY) Confirm directory delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
                                 If dResult = DialogResult.Yes Then
                                     ' A failed disk delete is ignored, and the database record
                                     ' below is still removed.
@@ -269,8 +268,7 @@ Partial Public Class MainForm
                                     End Try
                                 End If
                             Else
-                                Dim prompt20 As String = "Are you sure you want to delete "
-                                dResult = MessageBox.Show(prompt20 & lvFile.SelectedItems(0).Text & " file on actual media?", "(FILE) Confirm file delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+                                dResult = MessageBox.Show("Are you sure you want to delete " & lvFile.SelectedItems(0).Text & " file on actual media?", "(FILE) Confirm file delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
                                 If dResult = DialogResult.Yes Then
                                     Try
                                         File.Delete(lvFile.SelectedItems(0).Text)

@@ -177,8 +177,7 @@ Partial Public Class MainForm
             Do Until objZipEntry Is Nothing
                 strCurrZipDir = ""
                 currFilePath = ""
-                Dim currEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry = objZipEntry
-                currFilePath = currEntry.Name
+                currFilePath = objZipEntry.Name
                 ' When recur is False the entry's folder is dropped, so every file lands directly
                 ' in ZipDirPath and same-named files collide.
                 If recur And currFilePath <> "" Then

@@ -19,8 +19,7 @@ Partial Public Class MainForm
         Cursor.Current = Cursors.WaitCursor
         Dim fileData As Byte()
         Dim retval As Object
-        Dim sSQL As String = sStatement
-        LibraryConfig.Command = New SqlCommand(sSQL, oConn)
+        LibraryConfig.Command = New SqlCommand(sStatement, oConn)
         Try
             ' Stream the file to the server.
             Dim oFileStream As New FileStream(sFile, FileMode.Open, FileAccess.Read)

@@ -377,8 +377,7 @@ Public Class ViewerForm
     End Sub
 
     Private Sub SbIns_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim Cm As Boolean = tacCode.ActiveTextAreaControl.Caret.CaretMode = CaretMode.InsertMode
-        InfoPanel.Text = CStr(IIf(Cm, "INS", "OVR"))
+        InfoPanel.Text = CStr(IIf(tacCode.ActiveTextAreaControl.Caret.CaretMode = CaretMode.InsertMode, "INS", "OVR"))
     End Sub
 
     Private Sub StatusBarbtnCount_Click(ByVal sender As Object, ByVal e As System.EventArgs)
