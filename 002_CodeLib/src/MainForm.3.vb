@@ -428,7 +428,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub RestoreLastSelection(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GoBackClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Does nothing while LibraryConfig.IsLoaded is set.
         If LibraryConfig.IsLoaded Then
             Return

@@ -11,7 +11,7 @@ Partial Public Class MainForm
 
 #End Region
 
-    Private Sub SyncTreeSelection(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub GoForwardClick(ByVal sender As Object, ByVal e As EventArgs)
         If LibraryConfig.IsLoaded Then Return
         Dim curIndex As Integer = CurrentIndex
         Dim max As Integer = OpenItemsList.Count

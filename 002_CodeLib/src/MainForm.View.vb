@@ -89,8 +89,8 @@ Partial Public Class MainForm
         End If
         ' PopulateDatabaseMenu and ClearDatabaseMenu keep the first two entries of this menu.
         _menuControl.MenuCommands.Add(NewMenu("&Window", _
-            NewCommand("&Back", AddressOf RestoreLastSelection, Nothing, AddressOf UpdateBackEnabled), _
-            NewCommand("&Forward", AddressOf SyncTreeSelection, Nothing, AddressOf UpdateForwardEnabled)))
+            NewCommand("&Back", AddressOf GoBackClick, Nothing, AddressOf UpdateBackEnabled), _
+            NewCommand("&Forward", AddressOf GoForwardClick, Nothing, AddressOf UpdateForwardEnabled)))
         _menuControl.MenuCommands.Add(NewMenu("&Help", _
             NewCommand("Check for Updates", AddressOf OpenProjectSite), _
             NewCommand("&Contents", AddressOf ShowHelpFile), _
@@ -225,8 +225,8 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SelectPreviousNode, "tbbPrevious", "Previous Item", "Up"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SelectNextNode, "tbbNext", "Next Item", "Down"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf RestoreLastSelection, "tbbBack", "Back", "Back"), _
-            NewItem(ToolBarItemStyle.PushButton, AddressOf SyncTreeSelection, "tbbForward", "Forward", "Forward"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf GoBackClick, "tbbBack", "Back", "Back"), _
+            NewItem(ToolBarItemStyle.PushButton, AddressOf GoForwardClick, "tbbForward", "Forward", "Forward"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddBookmark, "tbbBookmark", "Add Bookmark", "Bookmark"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddDependencies, "tbbDependencies", "Dependencies", "Dependencies"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
