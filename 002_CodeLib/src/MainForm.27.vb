@@ -133,7 +133,7 @@ Partial Public Class MainForm
                 removedIndex += 1
             End While
 
-            Me.ov("")
+            Me.LoadDependencyList("")
         End If
         dependencyForm.Dispose()
     End Sub
@@ -239,7 +239,7 @@ Partial Public Class MainForm
                     Me.lvDependencies.SelectedItems.Item(0).Remove()
                     sqlItem += 1
                 End While
-                Me.ov("")
+                Me.LoadDependencyList("")
         End Select
 
     End Sub

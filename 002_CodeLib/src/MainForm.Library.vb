@@ -371,7 +371,7 @@ Partial Public Class MainForm
             LoadNotes(0)
             FileList.Items.Clear()
             pLoadItemsToTree("File")
-            ov("")
+            LoadDependencyList("")
             ReloadCodeItems()
             tpWeb.Disabled = Not ExportPage()
             ApplyPanelVisibility("tbContent")
@@ -448,7 +448,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Reloads the dependency list of an item (the current item when the ID is empty).
     ''' </summary>
-    Private Sub ov(ByVal codeId As String)
+    Private Sub LoadDependencyList(ByVal codeId As String)
         lvDependencies.Items.Clear()
         If codeId = "" Then
             If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing Then Return

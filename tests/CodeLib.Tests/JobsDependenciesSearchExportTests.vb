@@ -156,11 +156,11 @@ Public Class JobsDependenciesSearchExportTests
 
     <Fact>
     Public Sub DependencyListLeavesOutItemsThatNoLongerExist()
-        ' ov (the dependency list) joins Depend to Items, so a dependency on a deleted item is not shown.
+        ' LoadDependencyList joins Depend to Items, so a dependency on a deleted item is not shown.
         Sql("INSERT INTO [Depend" & library & "] (CodeID, DepCodeID) VALUES (@a, " & beta & ")", alpha)
         Sql("INSERT INTO [Depend" & library & "] (CodeID, DepCodeID) VALUES (@a, 99999)", alpha)
         SelectItem(alpha)
-        Run("ov", CStr(alpha))
+        Run("LoadDependencyList", CStr(alpha))
         Assert.Equal(New String() {"Beta search"}, Titles(form.lvDependencies))
     End Sub
 
@@ -168,7 +168,7 @@ Public Class JobsDependenciesSearchExportTests
     Public Sub DependencyDeletedFromThePopupIsRemovedAfterYes()
         Sql("INSERT INTO [Depend" & library & "] (CodeID, DepCodeID) VALUES (@a, " & beta & ")", alpha)
         SelectItem(alpha)
-        Run("ov", "")
+        Run("LoadDependencyList", "")
         form.lvDependencies.Items(0).Selected = True
         Using AnswerMessageBox(DialogResult.Yes)
             Run("OnDeleteDependencyClick", form, EventArgs.Empty)
@@ -181,7 +181,7 @@ Public Class JobsDependenciesSearchExportTests
     Public Sub DependencyPreviewShowsItsNotesAndPicturesAndEnterJumpsToIt()
         Sql("INSERT INTO [Depend" & library & "] (CodeID, DepCodeID) VALUES (@a, " & beta & ")", alpha)
         SelectItem(alpha)
-        Run("ov", "")
+        Run("LoadDependencyList", "")
         Dim item As ListViewItem = form.lvDependencies.Items(0)
         item.Selected = True
         Run("OnDependencyDoubleClick", form.lvDependencies, New MouseEventArgs(MouseButtons.Left, 2, item.Bounds.X + 2, item.Bounds.Y + 2, 0))
