@@ -202,7 +202,7 @@ Partial Public Class MainForm
                             FileList.Items.Clear()
                             FileList.Invalidate()
                             _pendingItem = Nothing
-                            pLoadItemsToTree("File")
+                            LoadFileList("File")
                             ' Stepping back makes the next pass look at the item that shifted
                             ' into this position.
                             count -= 1
@@ -229,7 +229,7 @@ Partial Public Class MainForm
                     addedFiles = addedFiles & OpenFileDialog1.FileNames(i) & ControlChars.CrLf
                 End If
             Next
-            pLoadItemsToTree("File")
+            LoadFileList("File")
         End If
     End Sub
     Private Sub AddFolder(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -238,7 +238,7 @@ Partial Public Class MainForm
                 FileList.Items.Clear()
                 FileList.Invalidate()
                 SaveFile(.SelectedPath, True)
-                pLoadItemsToTree("File")
+                LoadFileList("File")
             End If
         End With
     End Sub
@@ -316,7 +316,7 @@ Partial Public Class MainForm
         LibraryConfig.Command.ExecuteNonQuery()
         LibraryConfig.Command.Dispose()
         lvFile.SelectedItems(index).Remove()
-        pLoadItemsToTree("File")
+        LoadFileList("File")
     End Sub
     Private Sub DeleteFromMenu(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The menu path raises a synthetic Delete key so it goes through the same

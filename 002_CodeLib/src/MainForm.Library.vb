@@ -370,7 +370,7 @@ Partial Public Class MainForm
             LoadPictures(0)
             LoadNotes(0)
             FileList.Items.Clear()
-            pLoadItemsToTree("File")
+            LoadFileList("File")
             LoadDependencyList("")
             ReloadCodeItems()
             tpWeb.Disabled = Not ExportPage()
@@ -428,7 +428,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Reloads the Files tab list of the current item from Files&lt;library&gt;.
     ''' </summary>
-    Private Sub pLoadItemsToTree(ByVal tableKind As String)
+    Private Sub LoadFileList(ByVal tableKind As String)
         lvFile.Items.Clear()
         If _currentNode Is Nothing OrElse _currentNode.Tag Is Nothing OrElse CInt(_currentNode.Tag) <= 0 Then Return
         LibraryConfig.Command = New SqlCommand("SELECT ID, Description, OrigDateTime, DateAdded, [Size] FROM [" & tableKind & "s" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = @CodeID ORDER BY ID", LibraryConfig.Connection)
