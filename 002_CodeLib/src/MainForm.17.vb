@@ -142,7 +142,7 @@ Partial Public Class MainForm
         _imageDrag.HideDragImage(True)
     End Sub
 
-    Private Sub HandleListKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Each shortcut runs only when its menu command or toolbar button is enabled, so the
         ' keyboard cannot bypass the UI state.
         If e.KeyCode = Keys.F2 AndAlso _menuControl.MenuCommands(1).MenuCommands(2).Enabled Then

@@ -213,7 +213,7 @@ Partial Public Class MainForm
             NewCommand("Cancel", AddressOf CancelMoveCopyClick))
 
         ' ----- Main toolbar (indices read by ResetUI, NewLibraryClick, EditorSettingsClick,
-        ' SelectPreviousNode/SelectNextNode, HandleListKeyDown, InitializeSearch)
+        ' SelectPreviousNode/SelectNextNode, TreeKeyDown, InitializeSearch)
         _mainToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf PickAndOpenItemClick, "tbbOpenItem", "Open", "Open"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf CloseLibraryClick, "tbbClose", "Close Library", "Close"), _
@@ -402,7 +402,7 @@ Partial Public Class MainForm
         AddHandler tvCodeItems.AfterSelect, AddressOf OnCodeItemsSelect
         AddHandler tvCodeItems.AfterLabelEdit, AddressOf HandleNodeLabelEdit
         AddHandler tvCodeItems.MouseDown, AddressOf TreeMouseDown
-        AddHandler tvCodeItems.KeyDown, AddressOf HandleListKeyDown
+        AddHandler tvCodeItems.KeyDown, AddressOf TreeKeyDown
         AddHandler tvCodeItems.KeyDown, AddressOf HandleNavigationKeys
         AddHandler tvCodeItems.ItemDrag, AddressOf HandleItemDrag
         AddHandler tvCodeItems.DragEnter, AddressOf TreeDragEnter
