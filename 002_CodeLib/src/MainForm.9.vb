@@ -8,7 +8,7 @@ Partial Public Class MainForm
 #Region "Members"
 
     Private Shared _hoverLeft As Integer
-    Private Shared _clickCount As Integer
+    Private Shared _hoverRight As Integer
     Private Shared _hoverTop As Integer
     Private _lastPanelWidth As Integer
     Private Shared _hoverHeight As Integer
@@ -209,10 +209,10 @@ Partial Public Class MainForm
         If item IsNot Nothing Then
 
             ' The hover fields are Shared, so one cached cell serves every list view. While the
-            ' mouse stays inside the last measured cell (left _hoverLeft, right _clickCount, top
+            ' mouse stays inside the last measured cell (left _hoverLeft, right _hoverRight, top
             ' _hoverTop, height _hoverHeight), nothing is measured again.
             If pos.Y > _hoverTop + _hoverHeight OrElse pos.Y < _hoverTop OrElse _
-            pos.X < _hoverLeft OrElse pos.X > _clickCount Then
+            pos.X < _hoverLeft OrElse pos.X > _hoverRight Then
 
                 Dim itemBounds As Rectangle = item.Bounds
                 Dim bounds As Rectangle, ColumnHeader As ColumnHeader
@@ -265,7 +265,7 @@ Partial Public Class MainForm
                     ColX += ColumnHeader.Width
                 Next
                 _hoverLeft = ptLeft.X
-                _clickCount = ptRight.X
+                _hoverRight = ptRight.X
                 _hoverTop = ptItem.Y
                 _hoverHeight = item.Bounds.Height
             End If
