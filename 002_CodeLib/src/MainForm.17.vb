@@ -164,7 +164,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ShowPictureContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        If e.Button = MouseButtons.Right AndAlso ItemsToolBar.Enabled Then
+        If e.Button = MouseButtons.Right AndAlso PictureToolBar.Enabled Then
             Dim listView As System.Windows.Forms.ListView = CType(sender, System.Windows.Forms.ListView)
             Dim item As System.Windows.Forms.ListViewItem = PictureList.GetItemAt(e.X, e.Y)
             If Not item Is Nothing Then

@@ -84,12 +84,12 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub EditPictureClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        With Me.ItemsToolBar.Items.Item(3)
+        With Me.PictureToolBar.Items.Item(3)
             ' Button 3 is checked only while EditAsText runs, so it behaves as a momentary press.
             .Checked = True
             Me.EditAsText(True)
         End With
-        With Me.ItemsToolBar.Items.Item(3)
+        With Me.PictureToolBar.Items.Item(3)
             .Checked = False
         End With
     End Sub
@@ -171,7 +171,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ShowPicturePrintMenu(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        With Me.ItemsToolBar
+        With Me.PictureToolBar
             Dim rect As Rectangle = .Items(6).ItemRectangle
             ' The menu opens at the bottom-left corner of toolbar item 6, converted to screen
             ' coordinates.

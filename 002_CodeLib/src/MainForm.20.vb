@@ -98,7 +98,7 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
     End Sub
 
     ''' <summary>
-    ''' The item indexes are fixed positions in EditToolBar and _codeContextMenu. Reordering
+    ''' The item indexes are fixed positions in CodeToolBar and _codeContextMenu. Reordering
     ''' either of them means changing these numbers. Any exception stops the remaining updates
     ''' and is swallowed, so later items keep their previous state.
     ''' </summary>
@@ -108,13 +108,13 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
 
             ' Toolbar Items
 
-            EditToolBar.Items(0).Enabled = _codeModified
+            CodeToolBar.Items(0).Enabled = _codeModified
 
-            EditToolBar.Items(4).Enabled = tacCode.Document.UndoStack.CanUndo
-            EditToolBar.Items(5).Enabled = tacCode.Document.UndoStack.CanRedo
-            EditToolBar.Items(7).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
-            EditToolBar.Items(8).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
-            EditToolBar.Items(10).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
+            CodeToolBar.Items(4).Enabled = tacCode.Document.UndoStack.CanUndo
+            CodeToolBar.Items(5).Enabled = tacCode.Document.UndoStack.CanRedo
+            CodeToolBar.Items(7).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
+            CodeToolBar.Items(8).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
+            CodeToolBar.Items(10).Enabled = tacCode.ActiveTextAreaControl.SelectionManager.SelectedText.Length > 0
 
             ' Context Menu Items
 
@@ -538,8 +538,8 @@ Partial Public Class MainForm : Inherits Form : Implements ICodeLibraryView
         PrintMode = -1
         ' This anchors the popup just below the bottom-left corner of toolbar item 2,
         ' converted from toolbar to screen coordinates.
-        Dim oPoint As Point = New Point(ViewToolBar.Items(2).ItemRectangle.X, ViewToolBar.Items(2).ItemRectangle.Y + ViewToolBar.Items(2).ItemRectangle.Height)
-        PrintPopupMenu.TrackPopup(ViewToolBar.PointToScreen(oPoint))
+        Dim oPoint As Point = New Point(NotesToolBar.Items(2).ItemRectangle.X, NotesToolBar.Items(2).ItemRectangle.Y + NotesToolBar.Items(2).ItemRectangle.Height)
+        PrintPopupMenu.TrackPopup(NotesToolBar.PointToScreen(oPoint))
         Select Case PrintMode
             Case 0 'Print
                 Try

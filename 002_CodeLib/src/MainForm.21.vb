@@ -178,7 +178,7 @@ Partial Public Class MainForm
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub UpdateMenuState()
-    With Me.ViewToolBar
+    With Me.NotesToolBar
       ' Toolbar and menu indices are positional, so reordering items breaks these bindings. Items
       ' 7, 8 and 10 and menu commands 3, 4 and 6 need a selection.
       .Items(7).Enabled = rtbNotes.SelectedText.Length > 0
@@ -200,13 +200,13 @@ Partial Public Class MainForm
     ' Nothing is updated until both the size box and the toolbar exist.
     If Not Me.tcbNotesSize Is Nothing Then
       Dim Toolbar As ToolBarEx
-      Toolbar = ViewToolBar
+      Toolbar = NotesToolBar
       If Not Toolbar Is Nothing Then
         ' SelectionFont is Nothing when the selection mixes fonts. Size, style and alignment
         ' buttons are then cleared.
         If rtbNotes.SelectionFont Is Nothing Then
           Me.tcbNotesSize.SelectedIndex = -1
-          With ViewToolBar
+          With NotesToolBar
             .Items(14).Checked = False
             .Items(15).Checked = False
             .Items(16).Checked = False
@@ -218,7 +218,7 @@ Partial Public Class MainForm
         Else
           ' A size of 10 selects the item "10".
           Me.tcbNotesSize.SelectedItem = rtbNotes.SelectionFont.Size.ToString
-          With ViewToolBar
+          With NotesToolBar
             .Items(14).Checked = ((rtbNotes.SelectionFont.Style And FontStyle.Bold) = FontStyle.Bold)
             .Items(15).Checked = ((rtbNotes.SelectionFont.Style And FontStyle.Italic) = FontStyle.Italic)
             .Items(16).Checked = ((rtbNotes.SelectionFont.Style And FontStyle.Underline) = FontStyle.Underline)
@@ -227,7 +227,7 @@ Partial Public Class MainForm
             .Items(21).Checked = (rtbNotes.SelectionAlignment = HorizontalAlignment.Right)
           End With
         End If
-        With ViewToolBar
+        With NotesToolBar
           Dim itm As ToolBarItem
           itm = .Items(22)
           itm.Checked = rtbNotes.SelectionBullet

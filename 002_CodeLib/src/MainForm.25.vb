@@ -241,7 +241,7 @@ Partial Public Class MainForm
     ''' this toggles.
     ''' </summary>
     Private Sub SetToolBarState(ByVal hasContent As Boolean)
-        With Me._toolBar
+        With Me._webToolBar
             If hasContent Then
                 .Items.Item(1).Enabled = False
                 .Items.Item(2).Enabled = LibraryConfig.IsEnabled
@@ -274,7 +274,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SetExtraItemsEnabled(ByVal bl_enable As Boolean)
-        With _toolBar
+        With _webToolBar
             .Items(11).Enabled = bl_enable
             .Items(13).Enabled = bl_enable
             .Items(14).Enabled = bl_enable
@@ -346,10 +346,10 @@ Partial Public Class MainForm
 
             NavigateToAddress(Me, Nothing)
 
-            If Me._currentUrl.Trim.Length > 7 AndAlso Me._currentUrl.Trim <> "about:blank" AndAlso Me._toolBar.Items.Item(0).Enabled Then
-                Me._toolBar.Items.Item(1).Enabled = True
+            If Me._currentUrl.Trim.Length > 7 AndAlso Me._currentUrl.Trim <> "about:blank" AndAlso Me._webToolBar.Items.Item(0).Enabled Then
+                Me._webToolBar.Items.Item(1).Enabled = True
             Else
-                Me._toolBar.Items.Item(1).Enabled = False
+                Me._webToolBar.Items.Item(1).Enabled = False
             End If
         End If
         dlg.Dispose()
@@ -366,7 +366,7 @@ Partial Public Class MainForm
                     dlg.cbCharSet.SelectedValue.ToString
 
             Me.AxWebBrowser1.webBrowser.Clear()
-            Me._toolBar.Items.Item(10).Enabled = True
+            Me._webToolBar.Items.Item(10).Enabled = True
 
             SavePage(Me, Nothing)
         End If
@@ -452,12 +452,12 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub PrintPage(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim itemRect As Rectangle = Me._toolBar.Items.Item(8).ItemRectangle
+        Dim itemRect As Rectangle = Me._webToolBar.Items.Item(8).ItemRectangle
         Dim pt As New Point(itemRect.X, itemRect.Y + itemRect.Height)
         ' PrintMode is read as soon as TrackPopup returns. Closing the menu without a choice
         ' leaves -1, so nothing is printed.
         PrintMode = -1
-        Me.PrintPopupMenu.TrackPopup(Me._toolBar.PointToScreen(pt))
+        Me.PrintPopupMenu.TrackPopup(Me._webToolBar.PointToScreen(pt))
         Try
             Select Case PrintMode
                 Case 0

@@ -267,11 +267,11 @@ Partial Public Class MainForm
                 Case "tbbOpen"
                     DataLoader.ShowPopupMenu(_openMenu, _mainToolBar.PointToScreen(pntLoc))
                 Case "tbbPicMode"
-                    _pictureSizeMenu.TrackPopup(Me.ItemsToolBar.PointToScreen(pntLoc))
+                    _pictureSizeMenu.TrackPopup(Me.PictureToolBar.PointToScreen(pntLoc))
                 Case "tbbWebOpenMode"
-                    _webOpenModeMenu.TrackPopup(Me._toolBar.PointToScreen(pntLoc))
+                    _webOpenModeMenu.TrackPopup(Me._webToolBar.PointToScreen(pntLoc))
                 Case "tbbWebSaveMode"
-                    _webSaveModeMenu.TrackPopup(_toolBar.PointToScreen(pntLoc))
+                    _webSaveModeMenu.TrackPopup(_webToolBar.PointToScreen(pntLoc))
             End Select
         End If
     End Sub

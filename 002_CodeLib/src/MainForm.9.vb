@@ -308,10 +308,10 @@ Partial Public Class MainForm
 
 
     Private Sub PositionLogo(ByVal sender As Object, ByVal e As System.EventArgs)
-        If _toolBar IsNot Nothing Then
+        If _webToolBar IsNot Nothing Then
             ' In full screen, or when the seventh toolbar item is checked, the logo sits 24 px
             ' from the form's right edge; otherwise it sits 32 px away.
-            If FullScreen OrElse _toolBar.Items(6).Checked Then
+            If FullScreen OrElse _webToolBar.Items(6).Checked Then
                 pbLogo.Location = New Point(Me.Width - 24, 0)
             Else
                 pbLogo.Location = New Point(Me.Width - 32, 0)

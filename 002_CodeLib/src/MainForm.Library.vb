@@ -698,12 +698,12 @@ Partial Public Class MainForm
     Private Sub EditPageSource(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim editor As New WebEditorForm
         editor.tacCode.Text = AxWebBrowser1.webBrowser.Html
-        _toolBar.Items(10).Checked = True
+        _webToolBar.Items(10).Checked = True
         If editor.ShowDialog(Me) = DialogResult.OK Then
             AxWebBrowser1.webBrowser.Html = editor.tacCode.Text
             SavePage(Me, Nothing)
         End If
-        _toolBar.Items(10).Checked = False
+        _webToolBar.Items(10).Checked = False
         editor.Dispose()
     End Sub
 

@@ -241,7 +241,7 @@ Partial Public Class MainForm
         _reBar.Dock = DockStyle.Top
 
         ' ----- Code editor toolbar (indices read by UpdateCodeMenuState)
-        EditToolBar = NewToolBar( _
+        CodeToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveCodeToDatabase, "tbbSaveCode", "Save", "Save"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewComboItem(tcbCodeType, "Syntax"))
@@ -255,15 +255,15 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeCopy", "Copy", "Copy"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodePaste", "Paste", "Paste"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeDelete", "Delete", "Delete")}
-            EditToolBar.Items.Add(item)
+            CodeToolBar.Items.Add(item)
         Next
-        _editReBar.Bands.Add(EditToolBar)
+        _editReBar.Bands.Add(CodeToolBar)
         _editReBar.Dock = DockStyle.Top
         tpCode.Controls.Add(tacCode)
         tpCode.Controls.Add(_editReBar)
 
         ' ----- Notes toolbar (indices read by UpdateMenuState, UpdateToolBarState, ShowNotesPrintMenu)
-        ViewToolBar = NewToolBar( _
+        NotesToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveNotes, "tbbSaveNotes", "Save", "Save"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf OpenDocument, "tbbOpenNotes", "Open...", "Open"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ShowNotesPrintMenu, "tbbPrintNotes", "Print", "Print"), _
@@ -293,13 +293,13 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf PasteImage, "tbbPasteImage", "Paste Image", "Image"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ResetNotesFormatting, "tbbPlain", "Clear Formatting", "Plain"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveDocumentAs, "tbbSaveAs", "Save As...", "SaveAs"))
-        _formatReBar.Bands.Add(ViewToolBar)
+        _formatReBar.Bands.Add(NotesToolBar)
         _formatReBar.Dock = DockStyle.Top
         tpNotes.Controls.Add(_formatReBar)
 
         ' ----- Web page toolbar (indices read by SetToolBarState, OpenAddressClick, NewPageClick,
         ' PrepareDocumentForSave, PositionLogo, PrintPage)
-        _toolBar = NewToolBar( _
+        _webToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbWebOpenMode", "Open Page", "Open"), _
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbWebSaveMode", "Save Page", "Save"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ConfirmDeletePage, "tbbWebDelete", "Delete Page", "Delete"), _
@@ -311,7 +311,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf PrintPage, "tbbWebPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf EditPageSource, "tbbWebEdit", "Edit Page", "Edit"))
-        _bottomReBar.Bands.Add(_toolBar)
+        _bottomReBar.Bands.Add(_webToolBar)
         _bottomReBar.Dock = DockStyle.Top
         sbWeb.Dock = DockStyle.Bottom
         tpWeb.Controls.Add(AxWebBrowser1)
@@ -319,7 +319,7 @@ Partial Public Class MainForm
         tpWeb.Controls.Add(_bottomReBar)
 
         ' ----- Picture toolbar (indices read by LoadCodeTables, EditPictureClick, ShowPicturePrintMenu)
-        ItemsToolBar = NewToolBar( _
+        PictureToolBar = NewToolBar( _
             NewItem(ToolBarItemStyle.PushButton, AddressOf AddPictureFiles, "tbbPicAdd", "Add Pictures...", "Add"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf DeleteSelectedClick, "tbbPicDelete", "Delete Picture", "Delete"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
@@ -331,7 +331,7 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbPicMode", "Size Mode", "Zoom"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureSizeModeClick, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureClick, "tbbPicNext", "Next Picture", "Down"))
-        _toolsReBar.Bands.Add(ItemsToolBar)
+        _toolsReBar.Bands.Add(PictureToolBar)
         _toolsReBar.Dock = DockStyle.Top
         panelPicList.Controls.Add(PictureList)
         panelPicList.Controls.Add(_toolsReBar)

@@ -91,7 +91,7 @@ Partial Public Class MainForm 'main form class
         ' between the two modes.
         Static _isInitialized As Boolean = Not _isInitialized
 
-        _toolBar.Items(6).Checked = _isInitialized
+        _webToolBar.Items(6).Checked = _isInitialized
 
         If _isInitialized Then
             ' The layout is saved before the panels are hidden, so LoadLayout can restore it when
@@ -166,7 +166,7 @@ Partial Public Class MainForm 'main form class
 
         ' Design mode and its toolbar check are cleared whether or not anything was saved.
         _htmlDocument.designMode = "Off"
-        _toolBar.Items(10).Checked = False
+        _webToolBar.Items(10).Checked = False
 
         Return result
 

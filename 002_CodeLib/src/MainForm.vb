@@ -128,10 +128,10 @@ Partial Public Class MainForm
 #Region " Toolbars and statusbars - declarations"
 
     Private _mainToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
-    Private EditToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
-    Private ViewToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
-    Private _toolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
-    Private ItemsToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
+    Private CodeToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
+    Private NotesToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
+    Private _webToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
+    Private PictureToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
     Private _reBar As New UtilityLibrary.CommandBars.ReBar()
     Private _editReBar As New UtilityLibrary.CommandBars.ReBar()
     Private _formatReBar As New UtilityLibrary.CommandBars.ReBar()

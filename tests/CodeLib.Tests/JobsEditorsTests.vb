@@ -76,7 +76,7 @@ Public Class JobsEditorsTests
         MainViewTests.ClickToolBarItem(form, "tbbSaveCode")
         Assert.Equal("Console.WriteLine(1)", Column(id, "Code").ToString())
         Assert.False(CBool(Field("_codeModified")))
-        Assert.False(Bar("EditToolBar").Items(0).Enabled)
+        Assert.False(Bar("CodeToolBar").Items(0).Enabled)
     End Sub
 
     <Fact>
@@ -165,11 +165,11 @@ Public Class JobsEditorsTests
         MainViewTests.ClickToolBarItem(form, "tbbBold")
         form.rtbNotes.Select(9, 5)
         Assert.True(form.rtbNotes.SelectionFont.Bold)
-        Assert.True(Bar("ViewToolBar").Items(14).Checked)
+        Assert.True(Bar("NotesToolBar").Items(14).Checked)
         MainViewTests.ClickToolBarItem(form, "tbbCenter")
         Assert.Equal(HorizontalAlignment.Center, form.rtbNotes.SelectionAlignment)
-        Assert.True(Bar("ViewToolBar").Items(14).Checked)
-        Assert.True(Bar("ViewToolBar").Items(20).Checked)
+        Assert.True(Bar("NotesToolBar").Items(14).Checked)
+        Assert.True(Bar("NotesToolBar").Items(20).Checked)
         ' Formatting alone is a change: Save stores it, and loading the notes brings it back.
         MainViewTests.ClickToolBarItem(form, "tbbSaveNotes")
         form.rtbNotes.Rtf = Column(id, "Notes").ToString()

@@ -122,7 +122,7 @@ Public Class JobsWebTests
             Invoke("OpenAddressClick", form, EventArgs.Empty)
         End Using
         Assert.Contains("A red picture.", ShownText())
-        Assert.True(CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
+        Assert.True(CType(GetField("_webToolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
     End Sub
 
     <Fact>
@@ -134,7 +134,7 @@ Public Class JobsWebTests
                                             End Sub)
             Invoke("OpenAddressClick", form, EventArgs.Empty)
         End Using
-        Assert.False(CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
+        Assert.False(CType(GetField("_webToolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
     End Sub
 
     <Fact>
@@ -236,7 +236,7 @@ Public Class JobsWebTests
     ' Edit Page (toolbar item 10, checked while editing): WebEditorForm gets the page's HTML, and OK
     ' stores the edit with its picture under the page's own address.
     Private Function EditPage(ByVal word As String, ByVal replacement As String) As String
-        Dim bar As UtilityLibrary.CommandBars.ToolBarEx = CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx)
+        Dim bar As UtilityLibrary.CommandBars.ToolBarEx = CType(GetField("_webToolBar"), UtilityLibrary.CommandBars.ToolBarEx)
         Dim shown As String = Nothing
         Using WhenFormOpens(Of WebEditorForm)(Sub(editor)
                                                   Assert.True(bar.Items(10).Checked)
@@ -268,7 +268,7 @@ Public Class JobsWebTests
 
     <Fact>
     Public Sub FullScreenHidesTheFrameAndComesBack()
-        Dim bar As UtilityLibrary.CommandBars.ToolBarEx = CType(GetField("_toolBar"), UtilityLibrary.CommandBars.ToolBarEx)
+        Dim bar As UtilityLibrary.CommandBars.ToolBarEx = CType(GetField("_webToolBar"), UtilityLibrary.CommandBars.ToolBarEx)
         Invoke("ToggleFullScreen", form, EventArgs.Empty)
         Assert.Equal(FormBorderStyle.None, form.FormBorderStyle)
         Assert.True(bar.Items(6).Checked)
