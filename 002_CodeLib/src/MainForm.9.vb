@@ -298,12 +298,12 @@ Partial Public Class MainForm
     End Function
 
 
-    Private Sub ResetTopReBarLocation(ByVal sender As Object, ByVal e As System.EventArgs) Handles tpCode.Resize
+    Private Sub ResetCodeReBarLocation(ByVal sender As Object, ByVal e As System.EventArgs) Handles tpCode.Resize
         ' Pins the rebar back to the top left corner after each resize of tpCode.
-        _editReBar.Location = New System.Drawing.Point(0, 0)
+        _codeReBar.Location = New System.Drawing.Point(0, 0)
     End Sub
-    Private Sub ResetBottomReBarLocation(ByVal sender As Object, ByVal e As System.EventArgs)
-        _bottomReBar.Location = New System.Drawing.Point(0, 0)
+    Private Sub ResetWebReBarLocation(ByVal sender As Object, ByVal e As System.EventArgs)
+        _webReBar.Location = New System.Drawing.Point(0, 0)
     End Sub
 
 

@@ -257,10 +257,10 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf OnCodeCommandClick, "tbbCodeDelete", "Delete", "Delete")}
             CodeToolBar.Items.Add(item)
         Next
-        _editReBar.Bands.Add(CodeToolBar)
-        _editReBar.Dock = DockStyle.Top
+        _codeReBar.Bands.Add(CodeToolBar)
+        _codeReBar.Dock = DockStyle.Top
         tpCode.Controls.Add(tacCode)
-        tpCode.Controls.Add(_editReBar)
+        tpCode.Controls.Add(_codeReBar)
 
         ' ----- Notes toolbar (indices read by UpdateMenuState, UpdateToolBarState, ShowNotesPrintMenu)
         NotesToolBar = NewToolBar( _
@@ -293,9 +293,9 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf PasteImage, "tbbPasteImage", "Paste Image", "Image"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf ResetNotesFormatting, "tbbPlain", "Clear Formatting", "Plain"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf SaveDocumentAs, "tbbSaveAs", "Save As...", "SaveAs"))
-        _formatReBar.Bands.Add(NotesToolBar)
-        _formatReBar.Dock = DockStyle.Top
-        tpNotes.Controls.Add(_formatReBar)
+        _notesReBar.Bands.Add(NotesToolBar)
+        _notesReBar.Dock = DockStyle.Top
+        tpNotes.Controls.Add(_notesReBar)
 
         ' ----- Web page toolbar (indices read by SetToolBarState, OpenAddressClick, NewPageClick,
         ' PrepareDocumentForSave, PositionLogo, PrintPage)
@@ -311,12 +311,12 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.PushButton, AddressOf PrintPage, "tbbWebPrint", "Print", "Print"), _
             NewItem(ToolBarItemStyle.Separator, Nothing, "", ""), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf EditPageSource, "tbbWebEdit", "Edit Page", "Edit"))
-        _bottomReBar.Bands.Add(_webToolBar)
-        _bottomReBar.Dock = DockStyle.Top
+        _webReBar.Bands.Add(_webToolBar)
+        _webReBar.Dock = DockStyle.Top
         sbWeb.Dock = DockStyle.Bottom
         tpWeb.Controls.Add(AxWebBrowser1)
         tpWeb.Controls.Add(sbWeb)
-        tpWeb.Controls.Add(_bottomReBar)
+        tpWeb.Controls.Add(_webReBar)
 
         ' ----- Picture toolbar (indices read by LoadCodeTables, EditPictureClick, ShowPicturePrintMenu)
         PictureToolBar = NewToolBar( _
@@ -331,10 +331,10 @@ Partial Public Class MainForm
             NewItem(ToolBarItemStyle.DropDownButton, AddressOf ShowToolBarMenu, "tbbPicMode", "Size Mode", "Zoom"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureSizeModeClick, "tbbPicZoom", "Next Size Mode", "ZoomNext"), _
             NewItem(ToolBarItemStyle.PushButton, AddressOf NextPictureClick, "tbbPicNext", "Next Picture", "Down"))
-        _toolsReBar.Bands.Add(PictureToolBar)
-        _toolsReBar.Dock = DockStyle.Top
+        _pictureReBar.Bands.Add(PictureToolBar)
+        _pictureReBar.Dock = DockStyle.Top
         panelPicList.Controls.Add(PictureList)
-        panelPicList.Controls.Add(_toolsReBar)
+        panelPicList.Controls.Add(_pictureReBar)
 
         Me.Controls.Add(_reBar)
         Me.Controls.Add(_menuControl)
@@ -384,7 +384,7 @@ Partial Public Class MainForm
         AddHandler miSysShow.Click, AddressOf OnTrayRestoreClick
         AddHandler miSysExit.Click, AddressOf OnExitClick
         AddHandler pbLogo.Paint, AddressOf PaintLogoBackground
-        AddHandler tpWeb.Resize, AddressOf ResetBottomReBarLocation
+        AddHandler tpWeb.Resize, AddressOf ResetWebReBarLocation
         AddHandler SplitterPic.Click, AddressOf SaveSplitterPicState
         AddHandler SplitterPicList.Click, AddressOf SaveSplitterPicListState
         AddHandler notesPrintDocument.BeginPrint, AddressOf OnBeginPrint

@@ -133,10 +133,10 @@ Partial Public Class MainForm
     Private _webToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
     Private PictureToolBar As UtilityLibrary.CommandBars.ToolBarEx = Nothing
     Private _reBar As New UtilityLibrary.CommandBars.ReBar()
-    Private _editReBar As New UtilityLibrary.CommandBars.ReBar()
-    Private _formatReBar As New UtilityLibrary.CommandBars.ReBar()
-    Private _bottomReBar As New UtilityLibrary.CommandBars.ReBar()
-    Private _toolsReBar As New UtilityLibrary.CommandBars.ReBar()
+    Private _codeReBar As New UtilityLibrary.CommandBars.ReBar()
+    Private _notesReBar As New UtilityLibrary.CommandBars.ReBar()
+    Private _webReBar As New UtilityLibrary.CommandBars.ReBar()
+    Private _pictureReBar As New UtilityLibrary.CommandBars.ReBar()
 
 #End Region ' Declarations
 
