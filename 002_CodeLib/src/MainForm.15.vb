@@ -236,7 +236,7 @@ Implements ICodeLibraryView
 
     Private Sub CopyNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
-		_selectedNode = tvCodeItems.SelectedNode
+		_copiedNode = tvCodeItems.SelectedNode
 		CodeItemsMenu.MenuCommands(5).Enabled = True
 
     End Sub
@@ -244,9 +244,9 @@ Implements ICodeLibraryView
     Private Sub PasteNodeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     	' Paste the currently-copied node as a child of the selected node
-            If (_selectedNode.TreeView IsNot Nothing) Then
-          		Me.SelectedNode = _selectedNode
-            	CopyNodes(_selectedNode, Me.tvCodeItems.SelectedNode)
+            If (_copiedNode.TreeView IsNot Nothing) Then
+          		Me.SelectedNode = _copiedNode
+            	CopyNodes(_copiedNode, Me.tvCodeItems.SelectedNode)
           	Else
      			' A node removed from its tree has no TreeView to copy from.
      			MessageBox.Show("Cannot copy node: Cannot read from the source node.", "Error Copying Node", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -110,11 +110,11 @@ Partial Public Class MainForm
   Private Sub SetSuppressKeys(ByVal sender As Object, ByVal e As System.EventArgs)
     ' The next KeyDown or KeyUp skips its shortcut handling. Both handlers clear the flag
     ' afterwards.
-    _isBusy = True
+    _suppressKeys = True
   End Sub
 
   Private Sub OnNotesKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-    If Not _isBusy Then
+    If Not _suppressKeys Then
       If e.Control AndAlso e.KeyCode = Keys.F Then
         ShowNotesFindWindow(Me, Nothing)
       ElseIf e.Control AndAlso e.KeyCode = Keys.I Then
@@ -123,7 +123,7 @@ Partial Public Class MainForm
         SaveNotes(Me, Nothing)
       End If
     End If
-    _isBusy = False
+    _suppressKeys = False
   End Sub
 
 #End Region
@@ -131,7 +131,7 @@ Partial Public Class MainForm
 #Region " Keyboard "
 
   Private Sub OnNotesKeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-    If Not _isBusy Then
+    If Not _suppressKeys Then
       If e.KeyCode = Keys.Insert Then
         ' This is toggled on key up. UpdateToolBarState shows it as OVR or INS.
         Me._isNavigating = Not Me._isNavigating
@@ -143,7 +143,7 @@ Partial Public Class MainForm
       End If
       UpdateToolBarState()
     End If
-    _isBusy = False
+    _suppressKeys = False
   End Sub
 
 #End Region
@@ -267,8 +267,8 @@ Partial Public Class MainForm
 #Region " Printing "
 
   Private Sub OnBeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
-    ' During printing, _currentId holds the character offset where the next page starts.
-    _currentId = 0
+    ' During printing, _printOffset holds the character offset where the next page starts.
+    _printOffset = 0
   End Sub
 
   Private Sub OnEndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
@@ -278,8 +278,8 @@ Partial Public Class MainForm
   Private Sub OnNotesPrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     ' The returned offset starts the next page. With 5000 characters and a first page returning
     ' 2100, page two starts at 2100, and printing stops once the offset reaches TextLength.
-    _currentId = rtbNotes.FormatRange(False, e, _currentId, rtbNotes.TextLength)
-    If _currentId < rtbNotes.TextLength Then
+    _printOffset = rtbNotes.FormatRange(False, e, _printOffset, rtbNotes.TextLength)
+    If _printOffset < rtbNotes.TextLength Then
       e.HasMorePages = True
     Else
       e.HasMorePages = False

@@ -184,11 +184,11 @@ Partial Public Class MainForm
 
     Private _fullScreenEnabled As Boolean
     Private DataLoader As CatalogManager
-    Private _currentId As Integer
-    Private _selectedNode As System.Windows.Forms.TreeNode
+    Private _printOffset As Integer
+    Private _copiedNode As System.Windows.Forms.TreeNode
     Private _dragItemNode As System.Windows.Forms.TreeNode
     Private _fileSize As Long
-    Private _isBusy As Boolean
+    Private _suppressKeys As Boolean
     Private _isNavigating As Boolean
     Private _currentFolder As String
     Private _htmlDocument As CodeLib.Html.IHTMLDocument2
