@@ -53,7 +53,7 @@ Public Class BugReportForm
         End Try
     End Sub
 
-    Private Sub txtIssue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rtbBug.TextChanged
+    Private Sub UpdateSendEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles rtbBug.TextChanged
         ' Whitespace alone counts as a description and enables Send.
         If Me.rtbBug.Text = "" Then
             Me.btnSend.Enabled = False

@@ -60,21 +60,21 @@ Public Class PhotosPane
     ''' The index changes only when exactly one item is selected, so a multi-selection keeps the
     ''' previous index. The key is forwarded either way.
     ''' </summary>
-    Private Sub listPics_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles listView.KeyUp
+    Private Sub listView_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles listView.KeyUp
         If listView.SelectedItems.Count = 1 Then
             itemIndex = listView.SelectedItems(0).Index
         End If
         RaiseEvent KeyUp(sender, e)
     End Sub
 
-    Private Sub listPics_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles listView.KeyDown
+    Private Sub listView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles listView.KeyDown
         RaiseEvent KeyDown(sender, e)
     End Sub
 
     ''' <summary>
     ''' A double-click on the list is raised to the host as ItemMouseClick.
     ''' </summary>
-    Private Sub listPics_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles listView.MouseDoubleClick
+    Private Sub listView_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles listView.MouseDoubleClick
         RaiseEvent ItemMouseClick(sender, e)
     End Sub
 
@@ -82,7 +82,7 @@ Public Class PhotosPane
         RaiseEvent BeforeLabelEdit(sender, e)
     End Sub
 
-    Private Sub listPics_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles listView.AfterLabelEdit
+    Private Sub listView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles listView.AfterLabelEdit
         RaiseEvent AfterLabelEdit(sender, e)
     End Sub
 

@@ -386,7 +386,7 @@ Public Class ViewerForm
         SbIns_Click(Nothing, Nothing)
     End Sub
 
-    Private Sub PrintPage1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles picPrintDocument.PrintPage
+    Private Sub picPrintDocument_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles picPrintDocument.PrintPage
         Dim strCounter As Graphics = e.Graphics
         With pbViewer
             ' Prints the picture at its own pixel size from the page's top-left corner, always
