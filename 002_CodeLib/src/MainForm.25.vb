@@ -300,10 +300,10 @@ Partial Public Class MainForm
         End With
     End Sub
 
-    Private Sub OnPopupMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WebSaveModeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The menu item's Tag must hold an integer state for CInt to succeed.
-        _parseState = CInt(CType(sender, MenuCommand).Tag)
-        ApplyParseState(Me, Nothing)
+        _webSaveMode = CInt(CType(sender, MenuCommand).Tag)
+        ApplySaveMode(Me, Nothing)
     End Sub
 
     Private Sub ExportPage(ByVal sender As System.Object, ByVal e As System.EventArgs)

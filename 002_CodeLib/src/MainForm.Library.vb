@@ -625,12 +625,12 @@ Partial Public Class MainForm
 #Region " Web page "
 
     ''' <summary>
-    ''' Saves the page chosen in the save-mode popup; _parseState (set by OnPopupMenuClick) tells
+    ''' Saves the page chosen in the save-mode popup; _webSaveMode (set by WebSaveModeClick) tells
     ''' ProcessDocumentLinks whether to fetch the page's resources.
     ''' </summary>
-    Private Sub ApplyParseState(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ApplySaveMode(ByVal sender As System.Object, ByVal e As System.EventArgs)
         For Each command As Crownwood.Magic.Menus.MenuCommand In New Crownwood.Magic.Menus.MenuCommand() {_webSaveModeMenu.MenuCommands(0), _webSaveModeMenu.MenuCommands(1)}
-            command.Checked = CInt(command.Tag) = _parseState
+            command.Checked = CInt(command.Tag) = _webSaveMode
         Next
         SavePage(sender, e)
     End Sub
@@ -710,10 +710,10 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Points the resources a page refers to (src, href of style sheets, background) at local
     ''' copies through LocalizeResource and collects them as attachments for the .mht. With
-    ''' _parseState 0 (HTML only) the links are left as they are.
+    ''' _webSaveMode 0 (HTML only) the links are left as they are.
     ''' </summary>
     Private Function ProcessDocumentLinks(ByVal document As CodeLib.Html.IHTMLDocument2, ByVal html As StringBuilder, ByVal isTopLevel As Boolean) As String
-        If _parseState <> 0 Then
+        If _webSaveMode <> 0 Then
             Dim links As New ArrayList
             Dim pattern As New Regex("(?:src|background|<link[^>]*href)\s*=\s*[""']?([^""'\s>]+)", RegexOptions.IgnoreCase)
             For Each found As Match In pattern.Matches(html.ToString())

@@ -203,8 +203,8 @@ Partial Public Class MainForm
             NewCommand("Open Address...", AddressOf OpenAddressClick), _
             NewCommand("New Page...", AddressOf NewPageClick))
         _webSaveModeMenu = NewPopup( _
-            NewCommand("Save Complete Page", AddressOf OnPopupMenuClick, 1), _
-            NewCommand("Save HTML Only", AddressOf OnPopupMenuClick, 0))
+            NewCommand("Save Complete Page", AddressOf WebSaveModeClick, 1), _
+            NewCommand("Save HTML Only", AddressOf WebSaveModeClick, 0))
         ' Move / copy choice for a dropped or pasted node (Mode, read by CopyNodes).
         _moveCopyMenu = NewPopup( _
             NewCommand("Move Here", AddressOf MoveHereClick), _

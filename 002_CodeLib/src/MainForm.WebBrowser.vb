@@ -229,7 +229,7 @@ Partial Public Class MainForm 'main form class
 
         ' Only the top-level document passes True.
         result = ProcessDocumentLinks(document, html, True)
-        _parseState = 1
+        _webSaveMode = 1
 
         Return result
 

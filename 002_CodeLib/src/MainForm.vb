@@ -193,7 +193,7 @@ Partial Public Class MainForm
     Private _currentFolder As String
     Private _htmlDocument As CodeLib.Html.IHTMLDocument2
     Private _description As String
-    Private _parseState As Integer = 1
+    Private _webSaveMode As Integer = 1
     Private _attachments As ArrayList
     Private _baseUrlPath As String
     Private _frameCounter As Integer

@@ -76,7 +76,7 @@ Public Class JobsWebTests
 
     ' Picks an entry of the save-mode drop-down: 0 complete page, 1 HTML only.
     Private Sub SaveWith(ByVal entry As Integer)
-        Invoke("OnPopupMenuClick", form._webSaveModeMenu.MenuCommands(entry), EventArgs.Empty)
+        Invoke("WebSaveModeClick", form._webSaveModeMenu.MenuCommands(entry), EventArgs.Empty)
     End Sub
 
     Private Function StoredPage() As Object()
