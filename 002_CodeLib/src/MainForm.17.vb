@@ -38,21 +38,21 @@ Partial Public Class MainForm
                     ' _dragItemNode still holds the node highlighted on the previous tick, so this
                     ' is true only while the pointer stays on the same node.
                     If CInt(targetNode.Tag) = CInt(_dragItemNode.Tag) AndAlso Not targetNode.LastNode Is Nothing AndAlso Not targetNode.IsExpanded Then
-                        ' _fileSize holds the hover start time in ticks here, and 0 means no timer
+                        ' _hoverStartTicks holds the hover start time in ticks here, and 0 means no timer
                         ' is running. Ticks are 100 ns, so 15000000 is 1.5 seconds.
-                        If _fileSize = 0 Then
-                            _fileSize = DateTime.Now.Ticks
+                        If _hoverStartTicks = 0 Then
+                            _hoverStartTicks = DateTime.Now.Ticks
                         Else
-                            elapsed = DateTime.Now.Ticks - _fileSize
+                            elapsed = DateTime.Now.Ticks - _hoverStartTicks
                             If elapsed > 15000000.0 Then
                                 targetNode.Expand()
-                                _fileSize = 0
+                                _hoverStartTicks = 0
                             End If
                         End If
                     Else
                         ' Leaving the node or reaching an expanded or childless one restarts the
                         ' hover timer.
-                        _fileSize = 0
+                        _hoverStartTicks = 0
                     End If
                     ' Within a branch, a node cannot be dropped on itself, and tags below 0 or
                     ' from 99999999 up never accept a drop.
@@ -70,17 +70,17 @@ Partial Public Class MainForm
                     ' Across branches the timer does not check for the previously highlighted
                     ' node. It resets only on an expanded or childless target.
                     If Not targetNode.LastNode Is Nothing AndAlso Not targetNode.IsExpanded Then
-                        If _fileSize = 0 Then
-                            _fileSize = DateTime.Now.Ticks
+                        If _hoverStartTicks = 0 Then
+                            _hoverStartTicks = DateTime.Now.Ticks
                         Else
-                            elapsed = DateTime.Now.Ticks - _fileSize
+                            elapsed = DateTime.Now.Ticks - _hoverStartTicks
                             If elapsed > 15000000.0 Then
                                 targetNode.Expand()
-                                _fileSize = 0
+                                _hoverStartTicks = 0
                             End If
                         End If
                     Else
-                        _fileSize = 0
+                        _hoverStartTicks = 0
                     End If
                 End If
 
@@ -116,13 +116,13 @@ Partial Public Class MainForm
                     targetNode.FirstNode.ForeColor = tvCodeItems.ForeColor
                 End If
 
-                ' _lastDepth holds the tag of the highlighted node. When it changes, the old node
+                ' _highlightedNodeId holds the tag of the highlighted node. When it changes, the old node
                 ' is unhighlighted before _dragItemNode is replaced.
                 nodeId = CInt(targetNode.Tag)
-                If nodeId <> _lastDepth Then
+                If nodeId <> _highlightedNodeId Then
                     _dragItemNode.BackColor = tvCodeItems.BackColor
                     _dragItemNode.ForeColor = tvCodeItems.ForeColor
-                    _lastDepth = nodeId
+                    _highlightedNodeId = nodeId
                     _dragItemNode = targetNode
                 End If
                 targetNode.BackColor = System.Drawing.SystemColors.Highlight

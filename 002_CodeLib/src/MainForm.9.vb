@@ -343,9 +343,9 @@ Partial Public Class MainForm
                     End If
                 End If
             Case "lvSearch"
-                If _scrollPosition <> lvSearch.Width AndAlso lvSearch.Columns.Count = 3 Then
-                    _scrollPosition = lvSearch.Width
-                    ColW = _scrollPosition - 261
+                If _searchListWidth <> lvSearch.Width AndAlso lvSearch.Columns.Count = 3 Then
+                    _searchListWidth = lvSearch.Width
+                    ColW = _searchListWidth - 261
                     If ColW < 510 Then
                         ColW = 510
                     End If
@@ -382,12 +382,12 @@ Partial Public Class MainForm
                         lvFile.Columns(0).Width = ColW
                     End If
                 End If
-            ' The "lvView" tag sizes FileList, and its last width is cached in _bookmarkCount.
+            ' The "lvView" tag sizes FileList, and its last width is cached in _archiveListWidth.
             Case "lvView"
-                If _bookmarkCount <> FileList.Width Then
+                If _archiveListWidth <> FileList.Width Then
                     If FileList.Columns.Count = 6 Then
-                        _bookmarkCount = FileList.Width
-                        ColW = _bookmarkCount - 451
+                        _archiveListWidth = FileList.Width
+                        ColW = _archiveListWidth - 451
                         If ColW < 150 Then
                             ColW = 150
                         End If

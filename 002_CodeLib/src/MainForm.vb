@@ -83,9 +83,9 @@ Partial Public Class MainForm
     Private SelectedNode As System.Windows.Forms.TreeNode
     Private _startupStage As Integer = 1
     ''' <summary>
-    ''' -1 lies below any TreeNode.Level, which is 0 for root nodes.
+    ''' The tag of the node highlighted while a node is dragged over the tree; -1 before the first.
     ''' </summary>
-    Private _lastDepth As Integer = -1
+    Private _highlightedNodeId As Integer = -1
     Private _currentPath As String = ""
     Private Mode As Integer
     Private OpenItemsList As New ArrayList()
@@ -98,9 +98,9 @@ Partial Public Class MainForm
     Private _pendingItem As System.Windows.Forms.ListViewItem
     Private _dependenciesWidth As Integer
     Private _fileListWidth As Integer
-    Private _bookmarkCount As Integer
+    Private _archiveListWidth As Integer
     Private _navigationDepth As Integer
-    Private _scrollPosition As Integer
+    Private _searchListWidth As Integer
     Private _bookmarksWidth As Integer
     Private _childParentWidth As Integer
     Private _codeModified As Boolean = False
@@ -187,7 +187,7 @@ Partial Public Class MainForm
     Private _printOffset As Integer
     Private _copiedNode As System.Windows.Forms.TreeNode
     Private _dragItemNode As System.Windows.Forms.TreeNode
-    Private _fileSize As Long
+    Private _hoverStartTicks As Long
     Private _suppressKeys As Boolean
     Private _isNavigating As Boolean
     Private _currentFolder As String
