@@ -9,13 +9,13 @@ Imports System.ComponentModel
 Public Class BlogStore2
 
 #Region "CodeLib.BLOG"
-    Private Shared _Tool As New ArrayList()
-    Public Shared Property Tool() As ArrayList
+    Private Shared _entries As New ArrayList()
+    Public Shared Property Entries() As ArrayList
         Get
-            Return _Tool
+            Return _entries
         End Get
         Set(ByVal Value As ArrayList)
-            _Tool = Value
+            _entries = Value
         End Set
     End Property
 
@@ -30,14 +30,14 @@ Public Class BlogStore2
             ' Only BLOG elements whose WebPageID and WebPageDB both match are read. Entries of
             ' other pages stay in the file.
             LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG[@WebPageID='" & WebPageID & "' and @WebPageDB='" & WebPageDB & "']")
-            Tool = New ArrayList
+            Entries = New ArrayList
             Dim Z As XmlElement
             Dim C As BlogEntry
             For Each Z In LibraryConfig.ConfigNodes
                 C = New BlogEntry(Z)
                 C.WebPageID = WebPageID
                 C.WebPageDB = WebPageDB
-                Tool.Add(C)
+                Entries.Add(C)
             Next
         Catch ex As Exception
             ' Any load failure, such as a missing file, writes a new file holding only an
@@ -72,7 +72,7 @@ Public Class BlogStore2
             LibraryConfig.ConfigNodes.Item(A).ParentNode.RemoveChild(LibraryConfig.ConfigNodes(A))
         Next
         Dim D As BlogEntry
-        For Each D In Tool
+        For Each D In Entries
             D.WebPageID = WebPageID
             D.WebPageDB = WebPageDB
             LibraryConfig.ConfigDocument.DocumentElement.AppendChild(D.ToNode(LibraryConfig.ConfigDocument, "BLOG"))

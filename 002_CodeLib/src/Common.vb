@@ -309,28 +309,28 @@ Public Class PropertyValueEventArgs
     End Property
 End Class
 Public Class BlogStore
-    Private Shared _C_Tool As New ArrayList
+    Private Shared _entries As New ArrayList
 
-    Public Shared Property Tool() As ArrayList
+    Public Shared Property Entries() As ArrayList
         Get
-            Return _C_Tool
+            Return _entries
         End Get
         Set(ByVal Value As ArrayList)
-            _C_Tool = Value
+            _entries = Value
         End Set
     End Property
 
     Public Shared Function LoadBlogs() As Boolean
 
-        ' Any failure returns False. If the file fails to load, Tool keeps its previous list. If a
-        ' failure happens during the loop, Tool holds only the blogs read so far.
+        ' Any failure returns False. If the file fails to load, Entries keeps its previous list. If a
+        ' failure happens during the loop, Entries holds only the blogs read so far.
         Try
             LibraryConfig.ConfigDocument.Load(LibraryConfig.BlogPath)
             LibraryConfig.ConfigNode = LibraryConfig.ConfigDocument.DocumentElement
             LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/BLOG")
-            _C_Tool = New ArrayList
+            _entries = New ArrayList
             For Each a As XmlElement In LibraryConfig.ConfigNodes
-                _C_Tool.Add(New BlogEntry(a))
+                _entries.Add(New BlogEntry(a))
             Next
         Catch ex As Exception
             Return False
@@ -354,8 +354,8 @@ Public Class BlogStore
         Next
 
 
-        ' Every entry in Tool must be a BlogEntry, or the cast in this loop throws.
-        For Each a As BlogEntry In _C_Tool
+        ' Every entry in Entries must be a BlogEntry, or the cast in this loop throws.
+        For Each a As BlogEntry In _entries
             LibraryConfig.ConfigDocument.DocumentElement.AppendChild(a.ToNode(LibraryConfig.ConfigDocument, "BLOG"))
         Next
         LibraryConfig.ConfigDocument.Save(LibraryConfig.BlogPath)
