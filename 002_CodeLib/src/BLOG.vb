@@ -43,8 +43,7 @@ Public Class BlogStore2
             ' Any load failure, such as a missing file, writes a new file holding only an
             ' empty CodeLib root.
             Try
-                Dim W As New XmlTextWriter(XMLFile, System.Text.Encoding.UTF8)
-                Dim X As XmlTextWriter = W
+                Dim X As New XmlTextWriter(XMLFile, System.Text.Encoding.UTF8)
                 X.WriteStartDocument()
                 X.WriteStartElement("CodeLib")
                 X.WriteEndElement()

@@ -27,11 +27,10 @@ Public Class BugReportForm
 
         ' Add the version numbers of all of the loaded assemblies
         For Each assem As System.Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies
-            Dim a As System.Reflection.Assembly = assem
             ' An assembly whose name or version cannot be read is left out of the list rather than
             ' stopping the load.
             Try
-                Dim name As System.Reflection.AssemblyName = a.GetName
+                Dim name As System.Reflection.AssemblyName = assem.GetName
                 Me.rtbComList.AppendText(name.Name & " " & name.Version.ToString & vbCrLf)
             Catch ex As Exception
 

@@ -169,10 +169,9 @@ Public Class FindReplaceForm
 
         If text Is Nothing Then Exit Sub
 
-        Dim p As Boolean = True
         ' Select Case True picks the first case that evaluates to True, so the combined case must
         ' stay first.
-        Select Case p
+        Select Case True
             Case matchCase And matchWord
                 myFinds = RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord
             Case matchCase
@@ -330,9 +329,7 @@ Public Class FindReplaceForm
 
         If findText Is Nothing Then Exit Sub
 
-        Dim p As Boolean = True
-
-        Select Case p
+        Select Case True
             Case matchCase And matchWord
                 myFinds = RichTextBoxFinds.MatchCase Or RichTextBoxFinds.WholeWord
             Case matchCase

@@ -39,9 +39,7 @@ Public Class FontPickerComboBox
 		BeginUpdate()
 
 		For Each GG As FontFamily In fontf
-			Dim FontFamilyNEW As FontFamily = GG
-
-			If FontFamilyNEW.IsStyleAvailable(FontStyle.Regular) Then
+			If GG.IsStyleAvailable(FontStyle.Regular) Then
 				MyFont1 = New System.Drawing.Font(GG, 12)
 			ElseIf GG.IsStyleAvailable(FontStyle.Bold) Then
 				MyFont1 = New System.Drawing.Font(GG, 12, FontStyle.Bold)
