@@ -36,7 +36,7 @@ Public Class ViewerForm
     Private rebTools As ReBar
     Friend _fitModeMenu As Crownwood.Magic.Menus.PopupMenu
     Private lvPics As ListView
-    Private CmPPopup As FindReplaceForm
+    Private _findWindow As FindReplaceForm
     Friend _shortcutMenu As Crownwood.Magic.Menus.PopupMenu
     Private SelectedItem As Integer
 #End Region
@@ -339,15 +339,15 @@ Public Class ViewerForm
 
     Private Sub Serif1_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Only one find form is open at a time; a new request replaces the old one.
-        If Not CmPPopup Is Nothing Then CmPPopup.Close()
+        If Not _findWindow Is Nothing Then _findWindow.Close()
 
-        CmPPopup = New FindReplaceForm(tacCode, Me.Bounds)
-        CmPPopup._documentType = "Code"
-        CmPPopup._showReplaceRow = True
+        _findWindow = New FindReplaceForm(tacCode, Me.Bounds)
+        _findWindow._documentType = "Code"
+        _findWindow._showReplaceRow = True
 
         ' As an owned form it stays above this window and closes with it.
-        Me.AddOwnedForm(CmPPopup)
-        CmPPopup.Show()
+        Me.AddOwnedForm(_findWindow)
+        _findWindow.Show()
     End Sub
 
     Private Sub tacCode_MouseUP(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
