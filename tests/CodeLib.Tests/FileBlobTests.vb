@@ -1,4 +1,4 @@
-' MainForm.8.vb: a file bigger than one 1 MB chunk goes up in chunks (SaveFile ->
+' MainForm.FileBlobs.vb: a file bigger than one 1 MB chunk goes up in chunks (SaveFile ->
 ' UploadFileChunks) and comes back down in chunks (ExtractSelectedFiles -> DownloadFileBlob).
 Public Class FileBlobTests
 
