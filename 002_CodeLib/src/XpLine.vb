@@ -4,7 +4,7 @@ Imports System.Drawing.Drawing2D
 ''' Separator line of the login and connection dialogs: a line LineWidth pixels thick across the
 ''' middle of the control, blending from StartColor to EndColor (plain StartColor when
 ''' UseGradientInterpolation is off). LoginForm.Designer.vb knows it as XpLine, ConnectionDialog
-''' and LoginForm.2.Designer.vb as GradientLine.
+''' and LoginForm.NoProfile.Designer.vb as GradientLine.
 ''' </summary>
 Public Class XpLine
     Inherits System.Windows.Forms.Control

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-' Log in: LoginForm (LoginForm.2.vb) on a database of its own, so the first run is a
+' Log in: LoginForm (LoginForm.UserLogin.vb) on a database of its own, so the first run is a
 ' first run whatever ran before.
 Public Class LoginTests
 
