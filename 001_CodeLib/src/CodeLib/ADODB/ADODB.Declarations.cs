@@ -2,9 +2,9 @@ namespace CodeLib.ADODB
 {
 	using System;
 
-	// ADO types that ADODB.cs, ADODB.2.cs, CymevexWasHere.cs, the sink helpers and CDO name but
-	// no file declared. Only the names are used (as parameter and member types), so they carry
-	// no members.
+	// ADO types that ADODB.cs, ADODB.RecordInterfaces.cs, CymevexWasHere.cs, the sink helpers
+	// and CDO name but no file declared. Only the names are used (as parameter and member
+	// types), so they carry no members.
 
 	public enum EventStatusEnum { }
 	public enum EventReasonEnum { }
