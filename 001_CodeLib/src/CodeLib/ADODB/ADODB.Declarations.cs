@@ -2,7 +2,7 @@ namespace CodeLib.ADODB
 {
 	using System;
 
-	// ADO types that ADODB.cs, ADODB.RecordInterfaces.cs, CymevexWasHere.cs, the sink helpers
+	// ADO types that ADODB.cs, ADODB.RecordInterfaces.cs, AdoEnumsAndEvents.cs, the sink helpers
 	// and CDO name but no file declared. Only the names are used (as parameter and member
 	// types), so they carry no members.
 
