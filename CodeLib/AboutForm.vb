@@ -121,18 +121,24 @@ Public Class AboutForm
             myHttpWebRequest.Headers.Add("Expires", "Tue, 01 Jan 1980 1:00:00 GMT")
             ' Assign the response object of 'myHttpWebRequest' to a
             ' 'WebResponse' variable.
-            Dim myWebResponse As WebResponse = myHttpWebRequest.GetResponse()
-            Dim response As New System.IO.StreamReader(myWebResponse.GetResponseStream())
-            Dim responseFromServer As String = response.ReadToEnd()
-            ' InStr and Mid are both 1-based. The start skips the 8 characters of "Address:" plus
-            ' one more, and the copy stops before "<br>". Trim strips any spaces left at either
-            ' end.
-            Dim OuterIpStartPos As Integer = InStr(responseFromServer, "<br>") - 1
-            Dim OuterIpEndPos As Integer = InStr(responseFromServer, "Address:") + 9
-            Dim OuterIpLen As Integer = OuterIpStartPos - OuterIpEndPos
-            lvItem = ListView1.Items.Add("External IP")
-            lvItem.SubItems.Add(Trim(Mid(responseFromServer, OuterIpEndPos, OuterIpLen)))
-            myWebResponse.Close()
+            Dim myWebResponse As WebResponse = Nothing
+            Dim response As System.IO.StreamReader = Nothing
+            Try
+                myWebResponse = myHttpWebRequest.GetResponse()
+                response = New System.IO.StreamReader(myWebResponse.GetResponseStream())
+                Dim responseFromServer As String = response.ReadToEnd()
+                ' InStr and Mid are both 1-based. The start skips the 8 characters of "Address:" plus
+                ' one more, and the copy stops before "<br>". Trim strips any spaces left at either
+                ' end.
+                Dim OuterIpStartPos As Integer = InStr(responseFromServer, "<br>")
+                Dim OuterIpEndPos As Integer = InStr(responseFromServer, "Address:") + 9
+                Dim OuterIpLen As Integer = OuterIpStartPos - OuterIpEndPos
+                lvItem = ListView1.Items.Add("External IP")
+                lvItem.SubItems.Add(Trim(Mid(responseFromServer, OuterIpEndPos, OuterIpLen)))
+            Finally
+                If Not response Is Nothing Then response.Close()
+                If Not myWebResponse Is Nothing Then myWebResponse.Close()
+            End Try
         Catch ex As Exception
 
             ' Error
@@ -169,10 +175,18 @@ Public Class AboutForm
         ' "1A2B3C4D, 00FF00FF" once the trailing comma is removed.
         For i = 0 To sFile.Length - 1
             value = 0
-            Dim fs As FileStream = New FileStream(sFile.GetValue(i).ToString, FileMode.Open, FileAccess.Read, FileShare.Read, 1024)
-            value = ifo.GetCrc32(fs)
-            fs.Close()
-            CrcLabel.Text = CrcLabel.Text & String.Format("{0:X8}", value) & ", "
+            Try
+                Dim fs As FileStream = New FileStream(sFile.GetValue(i).ToString, FileMode.Open, FileAccess.Read, FileShare.Read, 1024)
+                Try
+                    value = ifo.GetCrc32(fs)
+                Finally
+                    fs.Close()
+                End Try
+                CrcLabel.Text = CrcLabel.Text & String.Format("{0:X8}", value) & ", "
+            Catch ex As Exception
+
+                ' Error
+            End Try
         Next
         ' Trim removes the final space first, so TrimEnd can reach the trailing comma.
         CrcLabel.Text = CrcLabel.Text.Trim().TrimEnd(New Char() {","c})

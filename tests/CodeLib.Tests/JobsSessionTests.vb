@@ -272,6 +272,7 @@ Public Class JobsSessionTests
         Assert.Equal(2, messages)
     End Sub
 
+
     <Fact>
     Public Sub OptionsAreStoredInTheRegistry()
         WithSettings({"SaveLayout", "SaveState", "Quality", "BackupDB", "BackupPath", "Language", "QuickLaunch", "Desktop"},
@@ -463,6 +464,19 @@ Public Class JobsSessionTests
         Assert.Contains("HostName", names)
         Assert.Equal("Version 1.0.0.0", about.lblVersion.Text)
         Invoke(about, "About_DragDrop", about, New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal("CBF43926", about.CrcLabel.Text)
+        about.Dispose()
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheCrcOfAFileDroppedWithAFolder()
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:9")
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, "123456789")
+        Dim about As New AboutForm()
+        about.Show()
+        Invoke(about, "About_DragDrop", about, New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {Path.GetTempPath(), file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         Assert.Equal("CBF43926", about.CrcLabel.Text)
         about.Dispose()
         IO.File.Delete(file)
