@@ -36,13 +36,14 @@ Public Class BugReportForm
             End Try
         Next
 
-        Dim objRegKey As Microsoft.Win32.RegistryKey
+        Dim objRegKey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' A missing key or value throws inside this Try, so a failed Internet Explorer lookup
             ' also skips the DataAccess line.
             objRegKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Internet Explorer")
             Me.rtbComList.AppendText("Internet Explorer Version " _
             & objRegKey.GetValue("Version").ToString() & ControlChars.NewLine)
+            objRegKey.Close()
 
             objRegKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\DataAccess")
             Me.rtbComList.AppendText("DataAccess Version " _
@@ -50,6 +51,10 @@ Public Class BugReportForm
 
             objRegKey.Close()
         Catch ex As Exception
+        Finally
+            If objRegKey IsNot Nothing Then
+                objRegKey.Close()
+            End If
         End Try
     End Sub
 
@@ -90,10 +95,14 @@ Public Class BugReportForm
                 Catch ex As Exception
                     ' This runs only when SmtpMail.Send throws. EscapeDataString percent-encodes
                     ' line breaks, "&" and "?" so they cannot break the mailto query.
-                    System.Diagnostics.Process.Start( _
-                     String.Concat("mailto:bugreports@support.example?subject=", _
-                     Uri.EscapeDataString(Subject), "&body=", Uri.EscapeDataString(body)) _
-                    )
+                    Try
+                        System.Diagnostics.Process.Start( _
+                         String.Concat("mailto:bugreports@support.example?subject=", _
+                         Uri.EscapeDataString(Subject), "&body=", Uri.EscapeDataString(body)) _
+                        )
+                    Catch ex2 As Exception
+                        MessageBox.Show(ex2.Message, "Send Bug", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    End Try
                 End Try
                 Me.Cursor = Cursors.Default
         End Select

@@ -144,10 +144,14 @@ Public Class BugReportForm
 
             System.Web.Mail.SmtpMail.Send(objMail)
         Catch ex As Exception
-            System.Diagnostics.Process.Start( _
-             String.Concat("mailto:bugreports@support.example?subject=", _
-             Uri.EscapeDataString(Subject), "&body=", Uri.EscapeDataString(body)) _
-            )
+            Try
+                System.Diagnostics.Process.Start( _
+                 String.Concat("mailto:bugreports@support.example?subject=", _
+                 Uri.EscapeDataString(Subject), "&body=", Uri.EscapeDataString(body)) _
+                )
+            Catch ex2 As Exception
+                MessageBox.Show(ex2.Message, "Send Bug", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End Try
     End Sub
 
