@@ -38,19 +38,24 @@ Public Class BugReportForm
         Next
 
         'include SP versions in the comlist
-        Dim regKey As Microsoft.Win32.RegistryKey
+        Dim regKey As Microsoft.Win32.RegistryKey = Nothing
         ' The first missing key or value throws, which ends this block. Entries already appended
-        ' stay, and later ones are not listed.
+        ' stay, and later ones are not listed. Each key is closed before the next is opened, and
+        ' Finally closes the one open when a lookup throws.
         Try
             regKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Microsoft\Internet Explorer")
             Me.rtbComList.AppendText("Internet Explorer Version " & regKey.GetValue("Version").ToString & vbCrLf)
+            regKey.Close()
             regKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Microsoft\MSSQLServer\MSSQLServer\CurrentVersion")
             Me.rtbComList.AppendText("SQL Server Version " & regKey.GetValue("CSDVersion").ToString & vbCrLf)
+            regKey.Close()
             regKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Microsoft\DataAccess")
             Me.rtbComList.AppendText("DataAccess Version " & regKey.GetValue("Version").ToString & vbCrLf)
             regKey.Close()
         Catch ex As Exception
 
+        Finally
+            If Not regKey Is Nothing Then regKey.Close()
         End Try
 
     End Sub
