@@ -226,6 +226,7 @@ Public Class CaptureForm
                 ' Put back the pixels under the previous size label before drawing the new one.
                 If Not labelBackup Is Nothing Then
                     newGraph.DrawImage(labelBackup, labelRect)
+                    labelBackup.Dispose()
                 End If
                 ' Shows absolute sizes: a drag from (100,100) to (40,160) reads "60x60".
                 Dim sizeText As String = IIf(selRect.Width < 0, 0 - selRect.Width, selRect.Width).ToString() & "x" & IIf(selRect.Height < 0, -selRect.Height, selRect.Height).ToString()
@@ -279,6 +280,10 @@ Public Class CaptureForm
                 If zoomRect.X + zoomRect.Width >= Me.Width Then
                     zoomRect.X = Me.Width - zoomRect.Width
                 End If
+                Static lastZoom As Bitmap = Nothing
+                If Not selectedImage Is Nothing Then
+                    selectedImage.Dispose()
+                End If
                 selectedImage = screenImage.Clone(zoomRect, PixelFormat.Format32bppArgb)
                 pickerForm.PictureBox1.Image = selectedImage
                 Dim zoomImage As New Bitmap(zoomRect.Width, zoomRect.Height)
@@ -287,6 +292,10 @@ Public Class CaptureForm
                 ' magnifier near screen edges, leaving the rest blank.
                 zoomGraph.DrawImage(selectedImage, New Rectangle(zoomRect.X - oldX, zoomRect.Y - oldY, zoomImage.Width, zoomImage.Height), 0, 0, zoomRect.Width, zoomRect.Height, GraphicsUnit.Pixel)
                 pickerForm.PictureBox1.Image = zoomImage
+                If Not lastZoom Is Nothing Then
+                    lastZoom.Dispose()
+                End If
+                lastZoom = zoomImage
                 zoomGraph.Dispose()
                 pickerForm.Invalidate()
             End If
@@ -374,18 +383,20 @@ Public Class CaptureForm
             '将所选择的图片区域保存到文件,文件名由当前日期构成
             Dim sFileName As String = Now.ToString("yyyyMMdd")
             sFileName = sFileName + ".jpg"
+            Dim saved As Boolean = False
             Try
                 captured = screenImage.Clone(selRect, PixelFormat.Format32bppArgb)
                 ' Quality comes from the "Quality" setting, defaulting to "75". A non-numeric
                 ' value makes CInt throw, which the Catch below reports.
                 LibraryConfig.SaveJpeg(captured, sFileName, CInt(GetSetting(LibraryConfig.Passphrase, "Settings", "Quality", "75")))
+                saved = True
             Catch ex As Exception
                 MessageBox.Show(ex.ToString, "Capture error!!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
 
             newGraph.Dispose()
             ' Import only when the save produced the file.
-            If File.Exists(sFileName) Then
+            If saved AndAlso File.Exists(sFileName) Then
                 mainWindow.PictureBox1.Image = captured
                 Me.mainWindow.ImportPicture(sFileName)
                 File.Delete(sFileName)

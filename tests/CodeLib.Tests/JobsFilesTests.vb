@@ -255,6 +255,28 @@ Public Class JobsFilesTests
         Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Pics" & prefix & "] WHERE CodeID = " & codeId)))
     End Sub
 
+    ' Job: capture the screen into the item's pictures. A capture that can't be saved imports
+    ' nothing; a file already named with today's date stays where it is.
+    <Fact>
+    Public Sub FailedCaptureLeavesTodaysOlderFile()
+        Directory.SetCurrentDirectory(folder)
+        Dim older = Path.Combine(folder, Now.ToString("yyyyMMdd") & ".jpg")
+        Using picture As New Bitmap(4, 3)
+            picture.Save(older, Imaging.ImageFormat.Jpeg)
+        End Using
+        Dim capture As New CaptureForm(form)
+        capture.CaptureMode = CaptureForm.CaptureKind.FULL
+        ' A screen image smaller than the full-screen selection: cutting it out fails.
+        TestSupport.SetField(capture, "screenImage", New Bitmap(4, 3))
+        Using AnswerDialogs(DialogResult.OK)
+            Invoke(capture, "CaptureForm_MouseUp", capture, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        End Using
+        capture.Dispose()
+
+        Assert.True(File.Exists(older))
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM [Pics" & prefix & "] WHERE CodeID = " & codeId)))
+    End Sub
+
     ' Job: view a picture large: the viewer opens on the selected picture and pages the list.
     <Fact>
     Public Sub ViewLargeShowsTheSelectedPictureOfTheList()
