@@ -51,7 +51,7 @@ Partial Class ChangePasswordForm
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Scheme = PinkieControls.ButtonXP.Schemes.Blue
         Me.btnOK.Size = New System.Drawing.Size(64, 26)
-        Me.btnOK.TabIndex = 2
+        Me.btnOK.TabIndex = 6
         Me.btnOK.Text = "OK"
         '
         'btnCancel
@@ -64,7 +64,7 @@ Partial Class ChangePasswordForm
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Scheme = PinkieControls.ButtonXP.Schemes.Blue
         Me.btnCancel.Size = New System.Drawing.Size(64, 26)
-        Me.btnCancel.TabIndex = 3
+        Me.btnCancel.TabIndex = 7
         Me.btnCancel.Text = "Cancel"
         '
         'Label1
@@ -73,7 +73,7 @@ Partial Class ChangePasswordForm
         Me.Label1.Location = New System.Drawing.Point(8, 13)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(63, 16)
-        Me.Label1.TabIndex = 4
+        Me.Label1.TabIndex = 8
         Me.Label1.Text = "User name:"
         '
         'txtNew
@@ -84,7 +84,7 @@ Partial Class ChangePasswordForm
         Me.txtNew.Name = "txtNew"
         Me.txtNew.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtNew.Size = New System.Drawing.Size(160, 20)
-        Me.txtNew.TabIndex = 5
+        Me.txtNew.TabIndex = 3
         Me.txtNew.Text = ""
         '
         'lblNew
@@ -93,7 +93,7 @@ Partial Class ChangePasswordForm
         Me.lblNew.Location = New System.Drawing.Point(8, 73)
         Me.lblNew.Name = "lblNew"
         Me.lblNew.Size = New System.Drawing.Size(82, 16)
-        Me.lblNew.TabIndex = 6
+        Me.lblNew.TabIndex = 2
         Me.lblNew.Text = "New &password:"
         '
         'lblVerify
@@ -102,7 +102,7 @@ Partial Class ChangePasswordForm
         Me.lblVerify.Location = New System.Drawing.Point(8, 104)
         Me.lblVerify.Name = "lblVerify"
         Me.lblVerify.Size = New System.Drawing.Size(36, 16)
-        Me.lblVerify.TabIndex = 8
+        Me.lblVerify.TabIndex = 4
         Me.lblVerify.Text = "&Verify:"
         '
         'txtVerify
@@ -113,7 +113,7 @@ Partial Class ChangePasswordForm
         Me.txtVerify.Name = "txtVerify"
         Me.txtVerify.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtVerify.Size = New System.Drawing.Size(160, 20)
-        Me.txtVerify.TabIndex = 7
+        Me.txtVerify.TabIndex = 5
         Me.txtVerify.Text = ""
         '
         'lblUser
@@ -131,7 +131,7 @@ Partial Class ChangePasswordForm
         Me.lblOld.Location = New System.Drawing.Point(8, 42)
         Me.lblOld.Name = "lblOld"
         Me.lblOld.Size = New System.Drawing.Size(77, 16)
-        Me.lblOld.TabIndex = 11
+        Me.lblOld.TabIndex = 0
         Me.lblOld.Text = "&Old password:"
         '
         'txtOld
@@ -142,7 +142,7 @@ Partial Class ChangePasswordForm
         Me.txtOld.Name = "txtOld"
         Me.txtOld.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtOld.Size = New System.Drawing.Size(160, 20)
-        Me.txtOld.TabIndex = 10
+        Me.txtOld.TabIndex = 1
         Me.txtOld.Text = ""
         '
         'ChangePasswordForm

@@ -272,6 +272,20 @@ Public Class JobsSessionTests
         Assert.Equal(2, messages)
     End Sub
 
+    <Fact>
+    Public Sub ChangePasswordFieldsAreReachedInOrderAndByTheirLabelsKeys()
+        Dim dlg As New ChangePasswordForm()
+        dlg.lblUser.Text = "Admin"
+        dlg.Show()
+        Assert.Same(dlg.txtOld, dlg.ActiveControl)
+        Invoke(dlg, "ProcessMnemonic", "p"c)
+        Assert.Same(dlg.txtNew, dlg.ActiveControl)
+        Invoke(dlg, "ProcessMnemonic", "v"c)
+        Assert.Same(dlg.txtVerify, dlg.ActiveControl)
+        Invoke(dlg, "ProcessMnemonic", "o"c)
+        Assert.Same(dlg.txtOld, dlg.ActiveControl)
+        dlg.Dispose()
+    End Sub
 
     <Fact>
     Public Sub OptionsAreStoredInTheRegistry()
