@@ -3,13 +3,27 @@ Imports System.Data.SqlClient
 Public Class ChangePasswordForm
     Dim szsSQL As String
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub New()
         InitializeComponent()
     End Sub
 
     Private Sub ChangePW_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Set form's icon
-        Me.Icon = System.Drawing.Icon.FromHandle(MainForm.GetBitmap("Key").GetHicon())
+        ' The form keeps a copy of the icon, so the handle made by GetHicon can be destroyed.
+        Dim hIcon As IntPtr = MainForm.GetBitmap("Key").GetHicon()
+        Dim tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+        Try
+            Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        Finally
+            tmpIcon.Dispose()
+            Try
+                DestroyIcon(hIcon)
+            Catch ex As Exception
+                ' No user32 here (Mono): the handle is left to the runtime.
+            End Try
+        End Try
 
         ' Only the admin account must confirm its current password. For other users the
         ' old-password row is hidden and the rows below move up by its height plus 10, e.g. 30 px
