@@ -157,9 +157,9 @@ Friend Class ColorPalette
 	Public Function GetColor(ByVal Index As Integer) As Color
 		' A negative Index gives a negative Mod result and throws.
 		Dim c As Color = m_Colors(Index Mod m_Colors.Length)
-		' "/" divides as floating point and CInt rounds; e.g. Index 20 uses colour 6 with step
-		' 1.43, rounded to 1.
-		Dim BrightnessStep As Integer = CInt(Index / m_Colors.Length)
+		' "\" divides as integers and truncates; e.g. Index 20 uses colour 6 with step
+		' 1.
+		Dim BrightnessStep As Integer = Index \ m_Colors.Length
 		If BrightnessStep > 0 Then
 			' The three-argument FromArgb makes the result opaque, dropping any alpha from the
 			' palette colour.
