@@ -175,11 +175,14 @@ Public Class NativeMethods
         Public _mask As Integer
         Public _index As Integer
         <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPTStr)> Public _text As String
-        Public _lParam As IntPtr
+        Public _bitmap As IntPtr
+        Public _textMax As Integer
         Public _format As Integer
-        Public _order As Integer
+        Public _lParam As IntPtr
         Public _image As Integer
+        Public _order As Integer
         Public _type As Integer
+        Public _filter As IntPtr
         Public _state As Integer
     End Structure
 
