@@ -38,7 +38,7 @@ Public Class ConnectionDialog
 
         '***************
         '** Windows Type Read Dom
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & ProfileName & "']")
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" & LibraryConfig.XPathLiteral(ProfileName) & "]")
         If LibraryConfig.ConfigNodes.Count > 0 Then
 
             '** Display Xml Contenent
@@ -59,8 +59,8 @@ Public Class ConnectionDialog
             txtProfile.Enabled = False
         End If
 
-        ' Edit mode makes a save overwrite the matching item instead of rejecting the name as a
-        ' duplicate.
+        ' Edit mode makes a save overwrite the item opened here (found by this name, also when
+        ' renamed) instead of rejecting the name as a duplicate.
         m_et = ProfileMode.Editing
         m_ProfileName = ProfileName
 
@@ -75,7 +75,8 @@ Public Class ConnectionDialog
         Creating = 1
     End Enum
     ''' <summary>
-    ''' Creating rejects an existing name on save; Editing overwrites it.
+    ''' Creating rejects an existing name on save; Editing overwrites the item it opened and rejects
+    ''' a new name that another item has.
     ''' </summary>
     Private m_et As ProfileMode
     Private m_ProfileName As String
@@ -174,7 +175,15 @@ Public Class ConnectionDialog
         '***************
         '** Windows Type Read Dom
 
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & txtProfile.Text & "']")
+        Dim sName As String = txtProfile.Text.Trim
+        Dim sLookup As String = sName
+        If m_et = ProfileMode.Editing Then sLookup = m_ProfileName
+        If m_et = ProfileMode.Editing AndAlso sName <> m_ProfileName AndAlso LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" & LibraryConfig.XPathLiteral(sName) & "]").Count > 0 Then
+            MessageBox.Show("This Profile Name is exist!", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.DialogResult = DialogResult.None
+            Exit Sub
+        End If
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" & LibraryConfig.XPathLiteral(sLookup) & "]")
         If LibraryConfig.ConfigNodes.Count > 0 Then
             If m_et = ProfileMode.Creating Then
                 MessageBox.Show("This Profile Name is exist!", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -182,7 +191,7 @@ Public Class ConnectionDialog
                 ' Leaves before the Save below, so the file is not written.
                 Exit Sub
             Else
-                LibraryConfig.ConfigNodes(0).Attributes("name").InnerText = txtProfile.Text
+                LibraryConfig.ConfigNodes(0).Attributes("name").InnerText = sName
 
                 '*** Windows authentication
                 LibraryConfig.ConfigNodes(0).Item("UseTrusted").InnerText = CStr(rbWindows.Checked)
@@ -211,7 +220,7 @@ Public Class ConnectionDialog
 
             LibraryConfig.ConfigElement = LibraryConfig.ConfigDocument.CreateElement("item")
             LibraryConfig.ConfigAttribute = LibraryConfig.ConfigDocument.CreateAttribute("name")
-            LibraryConfig.ConfigAttribute.Value = txtProfile.Text
+            LibraryConfig.ConfigAttribute.Value = sName
             LibraryConfig.ConfigElement.SetAttributeNode(LibraryConfig.ConfigAttribute)
             ' New profiles always start unselected ("0").
             LibraryConfig.ConfigAttribute = LibraryConfig.ConfigDocument.CreateAttribute("selected")
@@ -220,7 +229,7 @@ Public Class ConnectionDialog
             LibraryConfig.ConfigNodes(0).AppendChild(LibraryConfig.ConfigElement)
 
             ' Reselects the item just appended so the four child elements below are added to it.
-            LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" & txtProfile.Text & "']")
+            LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" & LibraryConfig.XPathLiteral(sName) & "]")
 
             '*** Windows authentication
 

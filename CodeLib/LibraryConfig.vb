@@ -67,6 +67,15 @@ Public NotInheritable Class LibraryConfig
 #Region " Helpers "
 
     ''' <summary>
+    ''' Quotes a value as an XPath string literal, using concat() when it holds both quote kinds.
+    ''' </summary>
+    Public Shared Function XPathLiteral(ByVal value As String) As String
+        If Not value.Contains("'") Then Return "'" & value & "'"
+        If Not value.Contains("""") Then Return """" & value & """"
+        Return "concat('" & value.Replace("'", "',""'"",'") & "')"
+    End Function
+
+    ''' <summary>
     ''' TripleDES over the UTF-8 text with the MD5 hash of key as the cipher key, as base64. A
     ''' password of up to 15 bytes gives 24 characters, so it fits the 30-character Password column.
     ''' </summary>

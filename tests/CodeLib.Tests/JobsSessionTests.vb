@@ -95,6 +95,33 @@ Public Class JobsSessionTests
     End Sub
 
     <Fact>
+    Public Sub EditingAProfileUnderANewNameRenamesIt()
+        LoadTestConfig()
+        Dim dlg As New ConnectionDialog("Test")
+        dlg.Show()
+        dlg.txtProfile.Text = "Renamed"
+        dlg.btnOK.PerformClick()
+        dlg.Dispose()
+        Assert.Null(Profile("Test"))
+        Assert.Equal(Server, Profile("Renamed")("ServerName").InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub ANewProfileNamedWithAnApostropheIsSavedUnderItsTrimmedName()
+        LoadTestConfig()
+        Dim dlg As New ConnectionDialog()
+        dlg.Show()
+        dlg.txtServer.Text = Server
+        dlg.txtProfile.Text = " O'Brien "
+        dlg.btnOK.PerformClick()
+        Assert.Equal("O'Brien", dlg.ProfileName)
+        dlg.Dispose()
+        Dim doc As New System.Xml.XmlDocument()
+        doc.Load(LibraryConfig.ConfigPath)
+        Assert.Equal(Server, doc.SelectSingleNode("/CodeLib/ConnectionProfileList/item[@name=""O'Brien""]/ServerName").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub TestConnectionReportsAWrongPasswordThenSuccess()
         LoadTestConfig()
         Dim dlg As New ConnectionDialog()
