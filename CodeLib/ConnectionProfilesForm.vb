@@ -137,8 +137,8 @@ Public Class ConnectionProfilesForm
                                             MessageBoxDefaultButton.Button2)
             If result = DialogResult.Yes Then
                 ' Every item with this name is removed, so duplicate profiles go together.
-                LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" _
-                + ListView1.SelectedItems(0).SubItems(0).Text + "']")
+                LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" _
+                + LibraryConfig.XPathLiteral(ListView1.SelectedItems(0).SubItems(0).Text) + "]")
 
                 For n As Integer = 0 To LibraryConfig.ConfigNodes.Count - 1
                     LibraryConfig.ConfigNodes.Item(n).ParentNode.RemoveChild(LibraryConfig.ConfigNodes.Item(n))
@@ -182,8 +182,8 @@ Public Class ConnectionProfilesForm
     Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
 
         With LibraryConfig.ConfigNode
-            LibraryConfig.ConfigNodes = .SelectNodes("/CodeLib/ConnectionProfileList/item[@name='" _
-            + ListView1.SelectedItems(0).SubItems(0).Text + "']")
+            LibraryConfig.ConfigNodes = .SelectNodes("/CodeLib/ConnectionProfileList/item[@name=" _
+            + LibraryConfig.XPathLiteral(ListView1.SelectedItems(0).SubItems(0).Text) + "]")
 
             If LibraryConfig.ConfigNodes.Count > 0 Then
                 ' With ServerName "SRV1" and UseTrusted "True" this gives "initial

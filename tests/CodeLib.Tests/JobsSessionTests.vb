@@ -178,6 +178,28 @@ Public Class JobsSessionTests
     End Sub
 
     <Fact>
+    Public Sub AProfileNamedWithAnApostropheOpensAndIsDeleted()
+        LoadTestConfig()
+        CType(LibraryConfig.ConfigNode.SelectSingleNode("/CodeLib/ConnectionProfileList/item[@name='Test']"), System.Xml.XmlElement).SetAttribute("name", "O'Brien")
+        LibraryConfig.ConfigDocument.Save(LibraryConfig.ConfigPath)
+        Dim form As New ConnectionProfilesForm()
+        form.Show()
+        Dim t = Answerer(Sub(f) If IsMessageBox(f) Then f.DialogResult = DialogResult.Yes)
+        Try
+            form.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "O'Brien").Selected = True
+            form.btnOpen.PerformClick()
+            Assert.Contains("data source=" & Server & ";user id=" & User & ";", form.connString)
+            form.btnDelete.PerformClick()
+            Dim doc As New System.Xml.XmlDocument()
+            doc.Load(LibraryConfig.ConfigPath)
+            Assert.Equal(0, doc.SelectNodes("/CodeLib/ConnectionProfileList/item").Count)
+        Finally
+            t.Dispose()
+            form.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ReconnectLogsTheUserOffAndTheMenusFollowTheNewUsersRights()
         Dim form = StartProgram()
         Dim user = UniqueName("u").ToLower()
