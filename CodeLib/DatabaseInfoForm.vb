@@ -50,14 +50,14 @@ Public Class DatabaseInfoForm
                 ' E.g. 1234567 shows as "1,234,567 bytes" under en-US.
                 Me.ListView1.Items.Add("Size").SubItems.Add(FormatNumber(fi.Length, 0).ToString & " bytes")
                 With Me.ListView1.Items.Add("Created").SubItems
-                    ' hh is the 12-hour hour with no AM/PM marker, so 14:05:09 shows as 02:05:09.
-                    .Add((fi.CreationTime.ToString("yyyy/MM/dd hh:mm:ss")))
+                    ' HH is the 24-hour hour, so 14:05:09 shows as 14:05:09.
+                    .Add((fi.CreationTime.ToString("yyyy/MM/dd HH:mm:ss")))
                 End With
                 With Me.ListView1.Items.Add("Modified").SubItems
-                    .Add(fi.LastWriteTime.ToString("yyyy/MM/dd hh:mm:ss"))
+                    .Add(fi.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss"))
                 End With
                 With Me.ListView1.Items.Add("Accessed").SubItems
-                    .Add(fi.LastAccessTime.ToString("yyyy/MM/dd hh:mm:ss"))
+                    .Add(fi.LastAccessTime.ToString("yyyy/MM/dd HH:mm:ss"))
                 End With
                 With Me.ListView1.Items.Add("Attributes (ReadOnly)").SubItems
                     .Add(((fi.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly))
