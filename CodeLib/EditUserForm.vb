@@ -140,7 +140,7 @@ Public Class EditUserForm
                 ""
 
                 ' remove item from ListView
-                item = ListViewSender.FocusedItem
+                item = ListViewSender.SelectedItems(0)
 
                 ' keep the remaining column values
                 rights = item.SubItems(2).Text

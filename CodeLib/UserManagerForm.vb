@@ -87,7 +87,9 @@ Partial Public Class UserManagerForm
     End Sub
 
     Private Sub EditUser_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim listView As ListViewItem = lvUsers.FocusedItem
+        ' EditUserForm saves to the selected row, so the name shown comes from that row too.
+        Dim listView As ListViewItem = Nothing
+        If lvUsers.SelectedItems.Count > 0 Then listView = lvUsers.SelectedItems(0)
         If Not listView Is Nothing Then
             If listView.SubItems(0).Text.ToLower = "admin" Then
                 MessageBox.Show("Cannot edit the Admin user.", "Code Library for .NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
