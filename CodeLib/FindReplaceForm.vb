@@ -227,6 +227,10 @@ Public Class FindReplaceForm
         Dim m As Match
         If (text Is Nothing) Then Exit Sub
 
+        If (txtHere = "Replace") AndAlso f0.ActiveTextAreaControl.SelectionManager.HasSomethingSelected Then
+            f0.ActiveTextAreaControl.Caret.Position = f0.ActiveTextAreaControl.SelectionManager.SelectionCollection(0).StartPosition
+        End If
+
         Do
             If (matchCase) Then
                 ' The search starts at the caret. The caret is moved to the end of each candidate
@@ -352,9 +356,13 @@ Public Class FindReplaceForm
     Private Sub ReplaceAllText(ByRef f0 As ICSharpCode.TextEditor.TextEditorControl, ByVal findText As String, _
         ByVal replaceText As String, ByVal matchCase As Boolean, ByVal matchWord As Boolean)
 
-        ' String.Replace makes an ordinal, case-sensitive match and replaces every occurrence in
-        ' one pass over the whole text.
-        f0.Text = f0.Text.Replace(findText, replaceText)
+        ' Regex.Replace replaces every occurrence in one pass over the whole text, following the
+        ' match case and whole word options.
+        Dim pattern As String = Regex.Escape(findText)
+        If (matchWord) Then pattern = "(?<![A-Za-z0-9])" & pattern & "(?![A-Za-z0-9])"
+        Dim options As RegexOptions = RegexOptions.None
+        If Not (matchCase) Then options = RegexOptions.IgnoreCase
+        f0.Text = Regex.Replace(f0.Text, pattern, replaceText.Replace("$", "$$"), options)
 
     End Sub
 

@@ -152,6 +152,20 @@ namespace ICSharpCode.TextEditor.Document
 
         public string SelectedText => box.SelectedText;
 
+        public bool HasSomethingSelected => box.SelectionLength > 0;
+
+        // The one selection the TextBox holds, or none.
+        public List<DefaultSelection> SelectionCollection
+        {
+            get
+            {
+                var list = new List<DefaultSelection>();
+                if (HasSomethingSelected)
+                    list.Add(new DefaultSelection(document, document.OffsetToPosition(box.SelectionStart), document.OffsetToPosition(box.SelectionStart + box.SelectionLength)));
+                return list;
+            }
+        }
+
         public void ClearSelection() => box.Select(box.SelectionStart + box.SelectionLength, 0);
 
         // The caret ends up at the end of the selection.

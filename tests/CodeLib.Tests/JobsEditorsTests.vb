@@ -119,6 +119,24 @@ Public Class JobsEditorsTests
     End Sub
 
     <Fact>
+    Public Sub ReplaceAfterFindTakesTheHighlightedMatchAndReplaceAllFollowsTheOptions()
+        Code().Text = "cat catalog Cat cat"
+        Code().ActiveTextAreaControl.Caret.Position = New Point(0, 0)
+        Call_("HandleShortcutKeys", Code(), New KeyEventArgs(Keys.Control Or Keys.F))
+        Dim finder As FindReplaceForm = CType(Field("_findWindow"), FindReplaceForm)
+        finder.txtFind.Text = "cat"
+        finder.btnFind.PerformClick()
+        finder.txtReplace.Text = "dog"
+        finder.btnReplace.PerformClick()
+        Assert.Equal("dog catalog Cat cat", Code().Text)
+        ' Whole word, any case: "catalog" stays, "Cat" goes.
+        finder.chkMatchWord.Checked = True
+        finder.chkMatchCase.Checked = False
+        finder.btnReplaceAll.PerformClick()
+        Assert.Equal("dog catalog dog dog", Code().Text)
+    End Sub
+
+    <Fact>
     Public Sub RightClickInTheCodeOpensItsPopupWhoseDeleteRemovesALinesSpanningSelection()
         Dim main As MainForm = StartProgram()
         Try
