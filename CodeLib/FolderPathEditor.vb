@@ -18,7 +18,7 @@ Public Class FolderPathEditor
             .Style = FolderBrowserStyles.RestrictToSubfolders
             .StartLocation = FolderBrowserFolder.Desktop
             .Description = strComment
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Return String.Empty
             Return .DirectoryPath
         End With
 
