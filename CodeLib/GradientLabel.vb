@@ -35,6 +35,7 @@ Public Class GradientLabel
         ' The right colour is also where the gradient ends, so the band blends into this fill
         ' with no seam.
         g.FillRectangle(sb, 0, 0, Width, Height)
+        sb.Dispose()
 
         If Not ImageList Is Nothing And ImageIndex >= 0 Then
             Dim textSize As SizeF = e.Graphics.MeasureString(Me.Text, Font, 10000)
@@ -47,10 +48,20 @@ Public Class GradientLabel
             End If
 
             ' At the default 23 px height the band runs from y 4 to 20, 16 px high.
-            e.Graphics.FillRectangle(New Drawing2D.LinearGradientBrush(New Rectangle(1, 4, LabelWidth, Me.Height - 7), _leftColor, _rightColor, Drawing2D.LinearGradientMode.Horizontal), 1, 4, LabelWidth, Me.Height - 7)
+            Dim gb As New Drawing2D.LinearGradientBrush(New Rectangle(1, 4, LabelWidth, Me.Height - 7), _leftColor, _rightColor, Drawing2D.LinearGradientMode.Horizontal)
+            Try
+                e.Graphics.FillRectangle(gb, 1, 4, LabelWidth, Me.Height - 7)
+            Finally
+                gb.Dispose()
+            End Try
 
             If Not m_CaptionBorder Then
-                e.Graphics.DrawRectangle(New Pen(SystemColors.Control), 2, 2, 19, Me.Height - 5)
+                Dim cp As New Pen(SystemColors.Control)
+                Try
+                    e.Graphics.DrawRectangle(cp, 2, 2, 19, Me.Height - 5)
+                Finally
+                    cp.Dispose()
+                End Try
             End If
 
             e.Graphics.DrawImage(ImageList.Images(ImageIndex), 4, 4)
@@ -70,9 +81,15 @@ Public Class GradientLabel
             e.Graphics.DrawLine(WhitePen, 0, h + 1, 0, ih + 2)
             e.Graphics.DrawLine(WhitePen, w - 1, h + 1, w - 1, ih + 2)
         End If
+        WhitePen.Dispose()
 
         ' Drawn last so the text sits over the gradient and the image.
-        e.Graphics.DrawString(Me.Text, Font, New SolidBrush(ForeColor), mRect)
+        Dim tb As New SolidBrush(ForeColor)
+        Try
+            e.Graphics.DrawString(Me.Text, Font, tb, mRect)
+        Finally
+            tb.Dispose()
+        End Try
 
     End Sub
 
@@ -150,6 +167,7 @@ Public Class GradientLabel
 
     End Property
     Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
+        MyBase.OnTextChanged(e)
         ' Force repaint to avoid seeing garbage on screen.
         Invalidate(ClientRectangle, False)
         Try
