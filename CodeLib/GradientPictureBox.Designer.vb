@@ -10,10 +10,10 @@ Partial Class GradientPictureBox
 				_UpdateTimer.Stop()
 			End If
 
+			If Not _Graphics Is Nothing Then
+				_Graphics.Dispose()
+			End If
 			If Not components Is Nothing Then
-				If Not _Graphics Is Nothing Then
-					_Graphics.Dispose()
-				End If
 				components.Dispose()
 			End If
 		End If
