@@ -17,6 +17,7 @@ Partial Public Class GradientPictureBox
 	Private _GradientSize As Single
 	Private _GradientSizeInProcent As Single
 	Private _Graphics As Graphics
+	Private _PaintLock As New Object
 
 #End Region
 
@@ -42,7 +43,7 @@ Partial Public Class GradientPictureBox
 	Public Overridable Sub EndInit() Implements ISupportInitialize.EndInit
 		FixSize()
 		' Elapsed is raised on a thread-pool thread because no SynchronizingObject is set, so
-		' OnTick and PaintGradient run off the UI thread.
+		' OnTick and PaintGradient run off the UI thread, one at a time under _PaintLock.
 		AddHandler _UpdateTimer.Elapsed, AddressOf OnTick
 		' This Graphics is created once and its clip is fixed to the strip rectangle as it is
 		' now. Later changes to GradientHeight or the control size do not move it.
@@ -123,9 +124,11 @@ Partial Public Class GradientPictureBox
 	End Property
 
 	Public Sub ResetPosition()
-		' Set position to the middle of the control.
-		_GradientPosition = _GradientRectF.Width / 2
-		PaintGradient()
+		SyncLock _PaintLock
+			' Set position to the middle of the control.
+			_GradientPosition = _GradientRectF.Width / 2
+			PaintGradient()
+		End SyncLock
 	End Sub
 
 	<Category("Gradient"), DefaultValue(30I), BrowsableAttribute(True)> _
@@ -168,7 +171,9 @@ Partial Public Class GradientPictureBox
 
 
 	Private Sub PictureBox1_PaintAfter(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
-		PaintGradient()
+		SyncLock _PaintLock
+			PaintGradient()
+		End SyncLock
 	End Sub
 
 	Protected Overridable Sub PaintGradient()
@@ -236,14 +241,15 @@ Partial Public Class GradientPictureBox
 		BrFrame = New LinearGradientBrush(RectBrush, _GradientColor2, _GradientColor1, 0, True)
 		BrFrame2 = New LinearGradientBrush(RectBrushBottomFrame, Me._GradientColor1, _GradientColor2, 0, True)
 		BrBottomFrame = New LinearGradientBrush(RectBrushFrame2, Me._GradientColor2, _GradientColor1, 0, True)
+		Dim fillBr As New SolidBrush(_GradientColor1)
 
 		Try
 			With _Graphics
 				'draw first
-				.FillRectangle(New SolidBrush(_GradientColor1), RectBrushFrame)
+				.FillRectangle(fillBr, RectBrushFrame)
 				.FillRectangle(br, RectBrush1)
 				.FillRectangle(BrFrame, RectBrush)
-				.FillRectangle(New SolidBrush(_GradientColor1), RectBrushEnd)
+				.FillRectangle(fillBr, RectBrushEnd)
 
 				If firstPaint Then
 					.FillRectangle(BrBottomFrame, RectBrushFrame2)
@@ -262,6 +268,7 @@ Partial Public Class GradientPictureBox
 		BrFrame.Dispose()
 		BrFrame2.Dispose()
 		BrBottomFrame.Dispose()
+		fillBr.Dispose()
 	End Sub
 
 
@@ -270,12 +277,14 @@ Partial Public Class GradientPictureBox
 		' Increments the gradient position by the _GradientStepNum property value. 
 		'       Also, if it is position is greater than the area it is painted on, then 
 		'       set the position to zero, creating the illusion of an infinite gradient.
-		_GradientPosition += _GradientStepNum
-		' With StepNum 5 and width 411 the position goes 410, 415, then 0, which is about 83
-		' ticks per pass. At a 20 ms interval one pass takes about 1.7 s.
-		If _GradientPosition > _GradientRectF.Width Then _GradientPosition = 0
+		SyncLock _PaintLock
+			_GradientPosition += _GradientStepNum
+			' With StepNum 5 and width 411 the position goes 410, 415, then 0, which is about 83
+			' ticks per pass. At a 20 ms interval one pass takes about 1.7 s.
+			If _GradientPosition > _GradientRectF.Width Then _GradientPosition = 0
 
-		PaintGradient()
+			PaintGradient()
+		End SyncLock
 	End Sub
 
 #End Region
