@@ -54,25 +54,28 @@ Public Class XmlExporter
             strSQL = "SELECT Description, Code, bChild, Notes, NotesText, Syntax FROM [Items" & LibraryConfig.ConnectionPrefix & "] WHERE ID = " & CodeID_ & ""
             LibraryConfig.Command = New SqlCommand(strSQL, LibraryConfig.Connection)
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+            Try
 
-            ' If no row matches, the fields keep their defaults and the export still goes ahead.
-            If LibraryConfig.Reader.Read Then
-                clsN.Description = LibraryConfig.Reader("Description").ToString
-                ' Text goes out as UTF-16 bytes, so "ab" becomes 4 bytes. Any importer must decode
-                ' it with UnicodeEncoding. A NULL column gives an empty array, because
-                ' DBNull.ToString returns "".
-                clsN.Code = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("Code").ToString)
-                ' A NULL in bChild or Syntax throws InvalidCastException.
-                clsN.bChild = (LibraryConfig.Reader("bChild"))
-                clsN.Notes = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("Notes").ToString)
-                clsN.NotesText = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("NotesText").ToString)
-                clsN.Syntax = (LibraryConfig.Reader("Syntax"))
-            End If
+                ' If no row matches, the fields keep their defaults and the export still goes ahead.
+                If LibraryConfig.Reader.Read Then
+                    clsN.Description = LibraryConfig.Reader("Description").ToString
+                    ' Text goes out as UTF-16 bytes, so "ab" becomes 4 bytes. Any importer must decode
+                    ' it with UnicodeEncoding. A NULL column gives an empty array, because
+                    ' DBNull.ToString returns "".
+                    clsN.Code = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("Code").ToString)
+                    ' A NULL in bChild or Syntax throws InvalidCastException.
+                    clsN.bChild = (LibraryConfig.Reader("bChild"))
+                    clsN.Notes = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("Notes").ToString)
+                    clsN.NotesText = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader("NotesText").ToString)
+                    clsN.Syntax = (LibraryConfig.Reader("Syntax"))
+                End If
 
-            If Not LibraryConfig.Reader Is Nothing Then
-                LibraryConfig.Reader.Close()
-                LibraryConfig.Reader = Nothing
-            End If
+            Finally
+                If Not LibraryConfig.Reader Is Nothing Then
+                    LibraryConfig.Reader.Close()
+                    LibraryConfig.Reader = Nothing
+                End If
+            End Try
 
         End If
 
@@ -80,40 +83,46 @@ Public Class XmlExporter
             strSQL = "SELECT * FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = " & CodeID_ & ""
             LibraryConfig.Command = New SqlCommand(strSQL, LibraryConfig.Connection)
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
-            While LibraryConfig.Reader.Read()
-                Dim F As String
-                F = LibraryConfig.Reader.Item("Description").ToString
-                ' When the description has a colon after its first character, only the
-                ' description, date and size are exported, with no file bytes.
-                If F.IndexOf(":"c) > 0 Then
-                    clsN.File.Add(New cFileItem(F, CType(Nothing, Byte()), (LibraryConfig.Reader("OrigDateTime")), LibraryConfig.Reader("Size").ToString))
-                Else
-                    clsN.File.Add(New cFileItem(F, _
-                                  LibraryConfig.Reader.Item("File"), _
-                                  LibraryConfig.Reader.Item("OrigDateTime"), _
-                                  LibraryConfig.Reader.Item("Size").ToString))
-                End If
-            End While
+            Try
+                While LibraryConfig.Reader.Read()
+                    Dim F As String
+                    F = LibraryConfig.Reader.Item("Description").ToString
+                    ' When the description has a colon after its first character, only the
+                    ' description, date and size are exported, with no file bytes.
+                    If F.IndexOf(":"c) > 0 Then
+                        clsN.File.Add(New cFileItem(F, CType(Nothing, Byte()), (LibraryConfig.Reader("OrigDateTime")), LibraryConfig.Reader("Size").ToString))
+                    Else
+                        clsN.File.Add(New cFileItem(F, _
+                                      LibraryConfig.Reader.Item("File"), _
+                                      LibraryConfig.Reader.Item("OrigDateTime"), _
+                                      LibraryConfig.Reader.Item("Size").ToString))
+                    End If
+                End While
 
-            If Not LibraryConfig.Reader Is Nothing Then
-                LibraryConfig.Reader.Close()
-                LibraryConfig.Reader = Nothing
-            End If
+            Finally
+                If Not LibraryConfig.Reader Is Nothing Then
+                    LibraryConfig.Reader.Close()
+                    LibraryConfig.Reader = Nothing
+                End If
+            End Try
         End If
 
         If _exportForm.cbPic.Checked Then
             strSQL = "SELECT * FROM [Pics" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = " & CodeID_ & ""
             LibraryConfig.Command = New SqlCommand(strSQL, LibraryConfig.Connection)
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
-            While LibraryConfig.Reader.Read()
-                clsN.Pic.Add(New cPicItem(LibraryConfig.Reader.Item("Description").ToString, _
-                              LibraryConfig.Reader.Item("File")))
-            End While
+            Try
+                While LibraryConfig.Reader.Read()
+                    clsN.Pic.Add(New cPicItem(LibraryConfig.Reader.Item("Description").ToString, _
+                                  LibraryConfig.Reader.Item("File")))
+                End While
 
-            If Not LibraryConfig.Reader Is Nothing Then
-                LibraryConfig.Reader.Close()
-                LibraryConfig.Reader = Nothing
-            End If
+            Finally
+                If Not LibraryConfig.Reader Is Nothing Then
+                    LibraryConfig.Reader.Close()
+                    LibraryConfig.Reader = Nothing
+                End If
+            End Try
         End If
 
         If _exportForm.cbWeb.Checked Then
@@ -124,16 +133,19 @@ Public Class XmlExporter
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
 
             ' Each row overwrites the last, so only the final web row is written.
-            While LibraryConfig.Reader.Read()
-                clsN.W_Description = LibraryConfig.Reader.Item("Description").ToString
+            Try
+                While LibraryConfig.Reader.Read()
+                    clsN.W_Description = LibraryConfig.Reader.Item("Description").ToString
 
-                clsN.W_File = LibraryConfig.Reader.Item("File")
-                clsN.W_TextBody = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader.Item("TextBody").ToString)
-            End While
+                    clsN.W_File = LibraryConfig.Reader.Item("File")
+                    clsN.W_TextBody = New System.Text.UnicodeEncoding().GetBytes(LibraryConfig.Reader.Item("TextBody").ToString)
+                End While
 
-            If Not LibraryConfig.Reader Is Nothing Then
-                LibraryConfig.Reader.Close()
-            End If
+            Finally
+                If Not LibraryConfig.Reader Is Nothing Then
+                    LibraryConfig.Reader.Close()
+                End If
+            End Try
         End If
 
         If Not LibraryConfig.Command Is Nothing Then
