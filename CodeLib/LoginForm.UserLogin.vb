@@ -33,7 +33,7 @@ Public Class LoginForm
 
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
 
-        Catch ex As Exception
+        Catch ex As SqlException When ex.Number = 208
             Dim Query As String
 
             Query = _
@@ -88,6 +88,9 @@ Public Class LoginForm
             End If
 
             tableCreated = True
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Code Library for .NET", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
         End Try
 
         If (Not tableCreated AndAlso LibraryConfig.Reader.Read()) Then

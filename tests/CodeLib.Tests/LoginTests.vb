@@ -43,6 +43,27 @@ Public Class LoginTests
         End Using
     End Sub
 
+    ' Any other error than the missing table (here a lost connection) is reported; the table is
+    ' not created again and the dialog stays.
+    <Fact>
+    Public Sub ALostConnectionIsReportedAndTheDialogStays()
+        Dim db = FreshDatabase()
+        TryLogIn("")
+        LibraryConfig.Connection.Close()
+        Dim messages As Integer = 0
+        Dim t = Answerer(Sub(f)
+                             If f.GetType().FullName.Contains("MessageBox") Then messages += 1 : f.DialogResult = DialogResult.OK
+                         End Sub)
+        Dim login = TryLogIn("")
+        t.Dispose()
+        Assert.Equal(1, messages)
+        Assert.True(login.Visible)
+        LibraryConfig.Connection = Connect(db)
+        SetField(login, "isUserFound", True)
+        SetField(login, "isLoggedIn", True)
+        login.Close()
+    End Sub
+
     <Fact>
     Public Sub PasswordChangedLogsInAsTypedAndAWrongOneIsRefused()
         FreshDatabase()
