@@ -41,6 +41,7 @@ Public Class LoginForm
         End If
 
         Try
+            If Not AppSettings.dbconn Is Nothing Then AppSettings.dbconn.Close()
             AppSettings.dbconn = New SqlConnection(mstrConnectionString)
             AppSettings.dbconn.Open()
         Catch ex As Exception
@@ -57,6 +58,8 @@ Public Class LoginForm
             mcmd.Parameters.AddWithValue("@Username", txtLogin.Text.Trim.ToLower)
             mdrUser = mcmd.ExecuteReader
         Catch ex As Exception
+            MessageBox.Show(ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
         End Try
 
         If mdrUser.Read Then
