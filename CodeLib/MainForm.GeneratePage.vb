@@ -36,6 +36,7 @@ Partial Public Class MainForm
         ' False overwrites any existing page. Encoding.Default is the system ANSI code page,
         ' not UTF-8.
         Dim writer As StreamWriter = New StreamWriter(pagePath, False, Encoding.Default)
+        Try
         With writer
             .WriteLine("<html>")
             .WriteLine("<head>")
@@ -316,6 +317,7 @@ Partial Public Class MainForm
                             .WriteLine("<tr>")
                         End If
 
+                        Dim hasImages As Boolean = False
                         'dependency images
                         If dlg.cbPic.Checked Then
                             _sqlText = "SELECT ID, Description FROM [Pics" & LibraryConfig.ConnectionPrefix & "] WHERE CodeID = " & CInt(lvDependencies.Items(depIndex).Tag) & ""
@@ -325,7 +327,6 @@ Partial Public Class MainForm
                             ' after this reader is closed, so no second command runs while it
                             ' is open.
                             Dim picTable As New Hashtable
-                            Dim hasImages As Boolean = False
                             While LibraryConfig.Reader.Read()
                                 If Not hasImages Then
                                     .WriteLine("<td bgcolor=fafafa valign=top nowrap>")
@@ -371,13 +372,13 @@ Partial Public Class MainForm
                         'dependency notes
                         If dlg.cbNotes.Checked AndAlso notesText.Length > 0 Then
                             .Write("<td")
-                            If Not dlg.cbPic.Checked OrElse PictureList.Items.Count = 0 Then
+                            If Not hasImages Then
                                 .Write(" colspan=2")
                             End If
                             .Write(" bgcolor=ffffff valign=top width='95%'>")
                             .WriteLine("<fieldset>")
                             .WriteLine("<legend>Notes</legend>")
-                            .WriteLine(notesText.Replace(vbLf, "<br>"))
+                            .WriteLine(notesText.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace(vbLf, "<br>"))
                             .WriteLine("</fieldset>")
                             .WriteLine("</td>")
                         End If
@@ -391,7 +392,7 @@ Partial Public Class MainForm
                             .WriteLine("<tr><td bgcolor=ffffff colspan=2>")
                             .WriteLine("<fieldset>")
                             .WriteLine("<legend>Code</legend>")
-                            .WriteLine(codeText.Replace(vbLf, "<br>"))
+                            .WriteLine(codeText.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace(vbLf, "<br>"))
                             .WriteLine("</fieldset>")
                             .WriteLine("</td></tr>")
                         End If
@@ -484,6 +485,12 @@ Partial Public Class MainForm
             .WriteLine("</html>")
             .Close()
         End With
+        Finally
+            writer.Close()
+            If LibraryConfig.Reader IsNot Nothing AndAlso Not LibraryConfig.Reader.IsClosed Then
+                LibraryConfig.Reader.Close()
+            End If
+        End Try
     End Sub
 #End Region
 
