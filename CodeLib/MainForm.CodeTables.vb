@@ -214,7 +214,11 @@ Partial Public Class MainForm
                 LibraryConfig.Command = New SqlCommand("SELECT TableName FROM [CodeTable] WHERE bCheck = 1", LibraryConfig.Connection)
                 LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader(CommandBehavior.Default)
             Catch createEx
+                LibraryConfig.Command.Dispose()
+                _mainToolBar.Enabled = True
+                _statusReporter.Closer()
                 MessageBox.Show(Me, createEx.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         End Try
         tableList = New ArrayList
