@@ -150,7 +150,7 @@ Public Class LoginForm
                 Query = "UPDATE [CodeUsers] SET [Accessed] = @Accessed, [Logged] = 1 WHERE [Username] = @Username"
 
                 LibraryConfig.Command = New SqlCommand(Query, LibraryConfig.Connection)
-                LibraryConfig.Command.Parameters.AddWithValue("@Accessed", DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                LibraryConfig.Command.Parameters.AddWithValue("@Accessed", DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
                 LibraryConfig.Command.Parameters.AddWithValue("@Username", LibraryConfig.LastError)
                 LibraryConfig.Command.ExecuteNonQuery()
 

@@ -38,7 +38,7 @@ Partial Public Class MainForm
                     End If
                     ' SCOPE_IDENTITY is passed back through the output parameter @Identity,
                     ' which is read after ExecuteNonQuery.
-                    _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fileString.Replace("'", "''") & "', '" & fi.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss") & "', " & fi.Length & ");SELECT @Identity = SCOPE_IDENTITY();"
+                    _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fileString.Replace("'", "''") & "', '" & fi.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', " & fi.Length & ");SELECT @Identity = SCOPE_IDENTITY();"
                     Try
                         LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)
                         param = LibraryConfig.Command.Parameters.Add("@Identity", SqlDbType.Int)
@@ -109,7 +109,7 @@ Partial Public Class MainForm
                 End If
                 ' The non-null 0x0 placeholder gives the new row a [FILE] value, so TEXTPTR
                 ' can return a pointer to it in the same batch as the insert.
-                _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fi.Name.ToString.Replace("'", "''") & "', 0x0, '" & fi.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss") & "', " & fi.Length & ");SELECT @Identity = SCOPE_IDENTITY();SELECT @Pointer = TEXTPTR([FILE]) FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE [ID] = @Identity"
+                _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fi.Name.ToString.Replace("'", "''") & "', 0x0, '" & fi.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', " & fi.Length & ");SELECT @Identity = SCOPE_IDENTITY();SELECT @Pointer = TEXTPTR([FILE]) FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE [ID] = @Identity"
                 newId = UploadFileChunks(_sqlText, fileString, LibraryConfig.Connection)
                 If newId > -1 Then
                     AddFileItem(fi.Name.ToString, newId, fi.LastWriteTime.ToString, Now.ToString, CInt(fi.Length))
@@ -131,7 +131,7 @@ Partial Public Class MainForm
                             LibraryConfig.Command.Dispose()
                         End If
                         ' Directories are stored with Size 0 and no content.
-                        _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fileString.Replace("'", "''") & "', '" & di.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss") & "', 0);SELECT @Identity = SCOPE_IDENTITY();"
+                        _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, OrigDateTime, [Size]) VALUES (" & CInt(_currentNode.Tag) & ", '" & fileString.Replace("'", "''") & "', '" & di.LastWriteTime.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', 0);SELECT @Identity = SCOPE_IDENTITY();"
                         Try
                             LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)
                             dirParam = LibraryConfig.Command.Parameters.Add("@Identity", SqlDbType.Int)
@@ -209,7 +209,7 @@ Partial Public Class MainForm
                     _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & _
                                          CInt(_currentNode.Tag) & ", '" & _
                                          filenameString.Replace("'", "''") & "', @FILE, '" & _
-                                         Now.ToString("yyyy/MM/dd HH:mm:ss") & "', " & _
+                                         Now.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "', " & _
                                          bytSource.Length & ")"
                     TempCint = -1
                     LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)

@@ -61,7 +61,7 @@ Partial Public Class MainForm
             sNewID = LibraryConfig.Command.ExecuteScalar().ToString()
             If Not LibraryConfig.Command Is Nothing Then LibraryConfig.Command.Dispose()
 
-            _sqlText = "UPDATE [Items" & LibraryConfig.ConnectionPrefix & "] SET ParentID = " & sNewID & " WHERE ID = " & CStr(CInt(nSource.Tag)) & ";"
+            _sqlText = "UPDATE [Items" & LibraryConfig.ConnectionPrefix & "] SET iSort = " & sNewID & " WHERE ID = " & sNewID & ";"
             LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)
             LibraryConfig.Command.ExecuteNonQuery()
             If Not LibraryConfig.Command Is Nothing Then LibraryConfig.Command.Dispose()
@@ -71,17 +71,21 @@ Partial Public Class MainForm
             _sqlText = "SELECT * FROM [Files" & sBase & "] WHERE CodeID = " & CStr(CInt(nSource.Tag))
             LibraryConfig.Command = New SqlCommand(_sqlText, conn)
             LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
-            While LibraryConfig.Reader.Read()
-                ' A NULL date or File value fails the conversion and throws.
-                dt = CDate(LibraryConfig.Reader("OrigDateTime"))
-                _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & sNewID & ", @Description, @FILE, '" & dt.ToString("yyyy/MM/dd HH:mm:ss") & "', " & LibraryConfig.Reader("Size").ToString() & ")"
-                LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)
-                LibraryConfig.Command.Parameters.AddWithValue("@Description", LibraryConfig.Reader("Description").ToString())
-                LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image, CType(LibraryConfig.Reader("File"), Byte()).Length).Value = CType(LibraryConfig.Reader("File"), Byte())
-                LibraryConfig.Command.ExecuteNonQuery()
-                If Not LibraryConfig.Command Is Nothing Then LibraryConfig.Command.Dispose()
-            End While
-            If Not LibraryConfig.Reader Is Nothing Then LibraryConfig.Reader.Close()
+            Try
+                While LibraryConfig.Reader.Read()
+                    ' A NULL date or File value fails the conversion and throws.
+                    dt = CDate(LibraryConfig.Reader("OrigDateTime"))
+                    _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & sNewID & ", @Description, @FILE, @OrigDateTime, " & LibraryConfig.Reader("Size").ToString() & ")"
+                    LibraryConfig.Command = New SqlCommand(_sqlText, LibraryConfig.Connection)
+                    LibraryConfig.Command.Parameters.AddWithValue("@Description", LibraryConfig.Reader("Description").ToString())
+                    LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image, CType(LibraryConfig.Reader("File"), Byte()).Length).Value = CType(LibraryConfig.Reader("File"), Byte())
+                    LibraryConfig.Command.Parameters.Add("@OrigDateTime", SqlDbType.DateTime).Value = dt
+                    LibraryConfig.Command.ExecuteNonQuery()
+                    If Not LibraryConfig.Command Is Nothing Then LibraryConfig.Command.Dispose()
+                End While
+            Finally
+                If Not LibraryConfig.Reader Is Nothing Then LibraryConfig.Reader.Close()
+            End Try
 
             ' Pictures
             _sqlText = "SELECT * FROM [Pics" & sBase & "] WHERE CodeID = " & CStr(CInt(nSource.Tag))

@@ -117,7 +117,7 @@ Partial Public Class MainForm
             LibraryConfig.Command = New SqlCommand(sql, LibraryConfig.Connection)
             ' The timestamp is sent as a formatted string, for example "2020/01/31 14:05:09",
             ' not as a date value.
-            LibraryConfig.Command.Parameters.AddWithValue("@Accessed", Now.ToString("yyyy/MM/dd HH:mm:ss"))
+            LibraryConfig.Command.Parameters.AddWithValue("@Accessed", Now.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
             LibraryConfig.Command.Parameters.AddWithValue("@Username", LibraryConfig.LastError)
             LibraryConfig.Command.ExecuteNonQuery()
         Catch ex As Exception

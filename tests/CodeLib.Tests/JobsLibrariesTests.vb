@@ -83,6 +83,41 @@ Public Class JobsLibrariesTests
         Assert.Equal("qsort(a)", form.tacCode.Text)
     End Sub
 
+    ' Copy Here on the Move/Copy popup, with date and time separators other than "/" and ":".
+    <Fact>
+    Public Sub CopyToAnotherLibraryKeepsTheAttachedFilesDate()
+        Dim source As String = NewName()
+        Dim target As String = NewName()
+        CreateLibrary(source)
+        CreateLibrary(target)
+        Dim id As Integer = CInt(Scalar("INSERT INTO [Items" & source & "] (Description, Code, bChild, iSort, ParentID) VALUES ('Quick sort', 'qsort(a)', 1, 1, 0);SELECT CAST(SCOPE_IDENTITY() AS int)"))
+        Scalar("INSERT INTO [Files" & source & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & id & ", 'a.txt', 0x41, '2021-03-04 05:06:07', 1)")
+        Run("OpenDatabase", source, True)
+        Run("OpenDatabase", target, True)
+        Dim libraries As List(Of TreeNode) = form.tvCodeItems.Nodes(0).Nodes.Cast(Of TreeNode)().ToList()
+        Dim item As TreeNode = libraries.First(Function(n) n.Text = source).Nodes(0)
+        Dim targetLibrary As TreeNode = libraries.First(Function(n) n.Text = target)
+        Dim culture As Globalization.CultureInfo = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        culture.DateTimeFormat.DateSeparator = "."
+        culture.DateTimeFormat.TimeSeparator = "."
+        ' CopyNodes reads the source through a pooled connection; the pool may still hold the failed open from the start.
+        SqlConnection.ClearAllPools()
+        Dim before As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        Try
+            Using popup As Timer = MainViewTests.WhenPopupOpens(Sub(strip)
+                                                                   strip.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Copy Here").PerformClick()
+                                                                   strip.Close()
+                                                               End Sub), answer As Timer = Answerer(AddressOf AnswerLoginAndMessages)
+                Run("CopyNodes", item, targetLibrary)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = before
+        End Try
+        Assert.Equal(New String() {"Quick sort"}, targetLibrary.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
+        Assert.Equal(New DateTime(2021, 3, 4, 5, 6, 7), CDate(Scalar("SELECT OrigDateTime FROM [Files" & target & "]")))
+    End Sub
+
     <Fact>
     Public Sub WindowMenuSwitchesAndTheTabCloseButtonClosesTheLibrary()
         Dim first As String = NewName()
