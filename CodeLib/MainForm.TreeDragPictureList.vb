@@ -31,10 +31,10 @@ Partial Public Class MainForm
                     Exit Sub
                 End If
 
-                ' Compares the second FullPath segment, so both nodes must sit at least one level
-                ' below a root or index 1 does not exist. Equal segments mean source and target
-                ' share a top-level branch.
-                If Split(_currentNode.FullPath, "\")(1) = Split(targetNode.FullPath, "\")(1) Then
+                ' Compares the second FullPath segment. A node without one (the top node) counts
+                ' as another branch. Equal segments mean source and target share a top-level
+                ' branch.
+                If UBound(Split(_currentNode.FullPath, "\")) >= 1 AndAlso UBound(Split(targetNode.FullPath, "\")) >= 1 AndAlso Split(_currentNode.FullPath, "\")(1) = Split(targetNode.FullPath, "\")(1) Then
                     ' _dragItemNode still holds the node highlighted on the previous tick, so this
                     ' is true only while the pointer stays on the same node.
                     If CInt(targetNode.Tag) = CInt(_dragItemNode.Tag) AndAlso Not targetNode.LastNode Is Nothing AndAlso Not targetNode.IsExpanded Then
@@ -209,17 +209,20 @@ Partial Public Class MainForm
                 _sqlText = "SELECT [Description], [FILE] FROM [Pics" & LibraryConfig.ConnectionPrefix & "] WHERE ID = " & CStr(CInt(PictureList.SelectedItems(0).Tag)) & ""
                 LibraryConfig.Command = New System.Data.SqlClient.SqlCommand(_sqlText, LibraryConfig.Connection)
                 LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader(CommandBehavior.Default)
-                If LibraryConfig.Reader.Read() Then
-                    SetImageFromBytes(PictureBox1, CType(LibraryConfig.Reader("FILE"), Byte()), LibraryConfig.Reader("Description").ToString(), PictureBoxEx.SizeModeEx.KeepRatio)
-                End If
-                ' The reader is closed before the command is disposed. The shared connection can
-                ' only serve the next command once no reader is open on it.
-                If Not LibraryConfig.Reader Is Nothing Then
-                    LibraryConfig.Reader.Close()
-                End If
-                If Not LibraryConfig.Command Is Nothing Then
-                    LibraryConfig.Command.Dispose()
-                End If
+                Try
+                    If LibraryConfig.Reader.Read() Then
+                        SetImageFromBytes(PictureBox1, CType(LibraryConfig.Reader("FILE"), Byte()), LibraryConfig.Reader("Description").ToString(), PictureBoxEx.SizeModeEx.KeepRatio)
+                    End If
+                Finally
+                    ' The reader is closed before the command is disposed. The shared connection can
+                    ' only serve the next command once no reader is open on it.
+                    If Not LibraryConfig.Reader Is Nothing Then
+                        LibraryConfig.Reader.Close()
+                    End If
+                    If Not LibraryConfig.Command Is Nothing Then
+                        LibraryConfig.Command.Dispose()
+                    End If
+                End Try
             End If
         End If
 
@@ -289,6 +292,7 @@ Partial Public Class MainForm
                 ' The list text changes only after the UPDATE succeeds.
                 PictureList.SelectedItems(0).Text = frm.txtName.Text.Trim()
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "Picture Properties", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 LibraryConfig.Command.Dispose()
             End Try
