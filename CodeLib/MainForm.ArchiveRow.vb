@@ -23,13 +23,14 @@ Partial Public Class MainForm
         Else
             iSubItem.SubItems.Add("?")
         End If
-        If OriginalSize > 0 Then
+        If OriginalSize > 0 AndAlso CompressedSize <> -1 Then
             MaxValue = CompressedSize : Value = OriginalSize
             ' Percent saved, e.g. 1,000 original and 250 compressed give 75.00%.
             bfb = 100.0F - (MaxValue / Value * 100.0F)
             iSubItem.SubItems.Add(bfb.ToString("F") & "%")
         Else
-            ' A zero original size shows 0%; a negative one shows "?".
+            ' A zero original size shows 0%; otherwise a negative original size or an unknown
+            ' (-1) compressed size shows "?".
             Select Case OriginalSize
                 Case 0
                     iSubItem.SubItems.Add("0%")

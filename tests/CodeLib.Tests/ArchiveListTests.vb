@@ -35,8 +35,7 @@ Public Class ArchiveListTests
         Assert.Equal({"a.txt", "src\b.vb"}, Listed(file))
     End Sub
 
-    <Fact>
-    Public Sub TarGzEntriesAreListed()
+    Private Shared Function TarGzFile() As String
         Dim file = TempFile(".tar.gz")
         Using tar As New TarOutputStream(New GZipOutputStream(System.IO.File.Create(file)), System.Text.Encoding.ASCII)
             For Each name In {"a.txt", "src/b.vb"}
@@ -48,7 +47,25 @@ Public Class ArchiveListTests
                 tar.CloseEntry()
             Next
         End Using
-        Assert.Equal({"a.txt", "src\b.vb"}, Listed(file))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub TarGzEntriesAreListed()
+        Assert.Equal({"a.txt", "src\b.vb"}, Listed(TarGzFile()))
+    End Sub
+
+    ' A tar entry has no compressed size: its percent cell shows "?" like its size cell.
+    <Fact>
+    Public Sub TarGzEntriesShowNoSavedPercent()
+        Dim form = StartProgram()
+        Try
+            OpenLibraryWithItem(form)
+            Invoke(form, "PreviewItem", StoreFile(form, TarGzFile()))
+            Assert.Equal({"??", "??"}, form.FileList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text & i.SubItems(4).Text).ToArray())
+        Finally
+            CloseProgram(form)
+        End Try
     End Sub
 
     <Fact>
