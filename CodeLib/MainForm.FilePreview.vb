@@ -32,6 +32,7 @@ Partial Public Class MainForm
         ' throws here, before any query is sent.
         LibraryConfig.Command = New SqlCommand("SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = " & CStr(CInt(_pendingItem.Tag)) & "", LibraryConfig.Connection)
         LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+        Try
         ' When there is no row, the method goes straight to the cleanup at the end and shows
         ' no viewer.
         If LibraryConfig.Reader.Read() Then
@@ -93,7 +94,7 @@ Partial Public Class MainForm
                         End If
                         Try
                             tarEntry = tarStream.GetNextEntry()
-                        Catch ex As ZipException
+                        Catch ex As Exception
                             errorMessage = ex.Message.ToString()
                             Exit Do
                         End Try
@@ -158,9 +159,9 @@ Partial Public Class MainForm
                 _statusReporter.Closer()
 
             Else
-                ' The extension, including its dot, selects ViewMode. A name with no dot makes
-                ' LastIndexOf return -1, and Substring then throws.
-                viewer = New ViewerForm(item.SubItems(0).Text.Substring(item.SubItems(0).Text.LastIndexOf(".")).ToLower())
+                ' The extension, including its dot, selects ViewMode. A name with no dot gives
+                ' an empty extension.
+                viewer = New ViewerForm(Path.GetExtension(item.SubItems(0).Text).ToLower())
                 viewer.Text = "View: " & item.SubItems(0).Text
 
                 ' A non-null Tag marks a row read straight from the database. The branches
@@ -216,10 +217,10 @@ Partial Public Class MainForm
                             ' whole readBuffer, so fileBytes is first grown to length
                             ' totalBytes+2049 and then trimmed to totalBytes. For example,
                             ' reads of 2049 and then 100 bytes grow it to 2049, then to 4098,
-                            ' and finally trim it to 2149. A zero-length file leaves the
-                            ' initial 2049 zero bytes.
+                            ' and finally trim it to 2149. A zero-length file leaves
+                            ' fileBytes empty.
                             Dim readBuffer(2048) As Byte
-                            Dim fileBytes(2048) As Byte
+                            Dim fileBytes(-1) As Byte
                             Dim totalBytes As Integer = 0
 
                             Do
@@ -305,9 +306,9 @@ Partial Public Class MainForm
 
                         tarRead = 2048
                         ' The same 2049-element buffer arithmetic is used as in the rar branch
-                        ' above.
+                        ' above, so an empty entry leaves tarBytes empty.
                         tarBuffer = New Byte(2048) {}
-                        tarBytes = New Byte(2048) {}
+                        tarBytes = New Byte(-1) {}
                         tarTotal = 0
                         Do
                             tarRead = tarExtractStream.Read(tarBuffer, 0, tarBuffer.Length)
@@ -389,7 +390,7 @@ Partial Public Class MainForm
 
                         zipRead = 2048
                         zipBuffer = New Byte(2048) {}
-                        zipBytes = New Byte(2048) {}
+                        zipBytes = New Byte(-1) {}
                         zipTotal = 0
                         Do
                             zipRead = zipExtractStream.Read(zipBuffer, 0, zipBuffer.Length)
@@ -435,6 +436,7 @@ Partial Public Class MainForm
             MessageBox.Show("It is not exist!")
         End If
 
+        Finally
         ' The reader must be closed before another command runs on the shared
         ' LibraryConfig.Connection, because a connection without MARS allows only one open
         ' reader.
@@ -445,6 +447,7 @@ Partial Public Class MainForm
             LibraryConfig.Command.Dispose()
         End If
         Me.Cursor = Cursors.Default
+        End Try
         GC.Collect()
     End Sub
 End Class

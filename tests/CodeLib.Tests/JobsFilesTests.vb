@@ -1,5 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Net
+Imports ICSharpCode.SharpZipLib.GZip
+Imports ICSharpCode.SharpZipLib.Tar
 Imports ICSharpCode.SharpZipLib.Zip
 
 ' The Files tab (attached files, links and URLs), archive contents and pictures, run
@@ -203,6 +205,19 @@ Public Class JobsFilesTests
         Assert.Equal(data, shown)
     End Sub
 
+    ' Job: view a stored file whose name has no dot: the viewer shows its bytes.
+    <Fact>
+    Public Sub ViewingAStoredFileWithoutExtensionShowsItsBytes()
+        Dim data() As Byte = {3, 4, 5}
+        StoreFile("Makefile", data)
+        Dim shown() As Byte = Nothing
+        Using AnswerDialogs(DialogResult.OK, Sub(f) If TypeOf f Is ViewerForm Then shown = CType(f, ViewerForm).bvViewer.GetBytes())
+            CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        End Using
+
+        Assert.Equal(data, shown)
+    End Sub
+
     ' Job: delete an entry from a stored .zip, by the popup's Delete and by the Delete key; the
     ' archive is written back without it.
     <Fact>
@@ -234,6 +249,55 @@ Public Class JobsFilesTests
 
         Assert.Equal("text of src/deep/b.vb", IO.File.ReadAllText(Path.Combine(folder, "src", "deep", "b.vb")))
         Assert.Equal(Path.Combine(folder, "src", "deep", "b.vb"), written)
+    End Sub
+
+    ' Job: view an empty file listed in a stored .zip: the viewer shows no bytes.
+    <Fact>
+    Public Sub ViewingAnEmptyZipEntryShowsNoBytes()
+        Dim buffer As New MemoryStream()
+        Using zip As New ZipOutputStream(buffer)
+            zip.PutNextEntry(New ZipEntry("empty.bin"))
+        End Using
+        StoreFile("code.zip", buffer.ToArray())
+        CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        Dim shown() As Byte = Nothing
+        Using AnswerDialogs(DialogResult.OK, Sub(f) If TypeOf f Is ViewerForm Then shown = CType(f, ViewerForm).bvViewer.GetBytes())
+            CallForm("PreviewItem", form.FileList.Items(0))
+        End Using
+
+        Assert.Empty(shown)
+    End Sub
+
+    ' Job: list a stored .tar.gz whose second header is damaged: the entry before it is listed
+    ' and the error is shown.
+    <Fact>
+    Public Sub DamagedTarGzListsTheEntryBeforeTheDamage()
+        Dim tarData As New MemoryStream()
+        Using tar As New TarOutputStream(tarData, Text.Encoding.ASCII)
+            For Each name As String In New String() {"a.txt", "b.txt"}
+                Dim data() As Byte = Text.Encoding.ASCII.GetBytes("text of " & name)
+                Dim entry As TarEntry = TarEntry.CreateTarEntry(name)
+                entry.Size = data.Length
+                tar.PutNextEntry(entry)
+                tar.Write(data, 0, data.Length)
+                tar.CloseEntry()
+            Next
+        End Using
+        Dim raw() As Byte = tarData.ToArray()
+        ' The second header starts after the first header and its one data block.
+        raw(1024) = CByte(AscW("c"))
+        Dim gz As New MemoryStream()
+        Using zip As New GZipOutputStream(gz)
+            zip.Write(raw, 0, raw.Length)
+        End Using
+        StoreFile("code.tar.gz", gz.ToArray())
+        Dim asked As New List(Of String)
+        Using AnswerDialogs(DialogResult.OK, Sub(f) asked.Add(f.Text))
+            CallForm("lvFile_DoubleClick", form.lvFile, EventArgs.Empty)
+        End Using
+
+        Assert.Equal(New String() {"a.txt"}, form.FileList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.Equal(New String() {"Error"}, asked.ToArray())
     End Sub
 
     ' Job: add picture files; Delete removes the selected picture after confirmation.
