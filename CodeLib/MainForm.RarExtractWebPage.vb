@@ -65,6 +65,7 @@ Partial Public Class MainForm
 
         If Convert.ToInt32(archiveData.OpenResult) <> 0 Then
             ReportOpenError(Convert.ToInt32(archiveData.OpenResult), FileName)
+            Return Nothing
         End If
 
         ' The password has to be set before the first header is read, or encrypted entries cannot
@@ -77,6 +78,7 @@ Partial Public Class MainForm
 
         ' Rows added in list mode are batched and shown once at EndUpdate.
         FileList.BeginUpdate()
+        Try
 
         ' RARReadHeader returns 0 for each entry and non-zero at the end. Code 12 means a broken
         ' header and is reported after the loop.
@@ -161,13 +163,15 @@ Partial Public Class MainForm
             readResult = Unrar.RARReadHeader(hArcData, headerData)
         End While
 
-        FileList.EndUpdate()
+        Finally
+            FileList.EndUpdate()
+            Unrar.RARCloseArchive(hArcData)
+        End Try
 
         If readResult = 12 Then
             ShowError("File header broken")
         End If
 
-        Unrar.RARCloseArchive(hArcData)
         ' Holds the archive-folder path built for the last header read. After a move, this is the
         ' old location, not targetPath.
         Return extractedFilePath
