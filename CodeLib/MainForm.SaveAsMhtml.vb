@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Web
 Imports CodeLib.Win32
 Imports CodeLib.Html
@@ -116,6 +117,7 @@ Partial Public Class MainForm
                 If pageUrl.LastIndexOf("?") <> -1 Then
                     pageUrl = pageUrl.Substring(0, pageUrl.LastIndexOf("/"c, pageUrl.LastIndexOf("?"c)) + 1)
                     If relativePath.IndexOf("/"c) > 0 Then
+                        url = "http://" & _htmlDocument.domain & "/" & relativePath
                         Dim segments As String() = relativePath.Split("/"c)
                         For j As Integer = 0 To segments.Length - 1
                             If pageUrl.IndexOf("/" & segments(j)) > 0 Then
@@ -124,12 +126,12 @@ Partial Public Class MainForm
                                 Exit For
                             End If
                         Next
-                        url = "http://" & _htmlDocument.domain & "/" & relativePath
                     Else
                         url = pageUrl & relativePath
                     End If
                 Else
                     If relativePath.IndexOf("/"c) > 0 Then
+                        url = "http://" & _htmlDocument.domain & "/" & relativePath
                         Dim folders As String() = relativePath.Split("/"c)
                         For index As Integer = 0 To folders.Length - 1
                             If pageUrl.IndexOf("/" & folders(index)) > 0 Then
@@ -138,7 +140,6 @@ Partial Public Class MainForm
                                 Exit For
                             End If
                         Next
-                        url = "http://" & _htmlDocument.domain & "/" & relativePath
                     Else
                         url = pageUrl.Substring(0, pageUrl.LastIndexOf("/"c) + 1) & relativePath
                     End If
@@ -192,7 +193,7 @@ Partial Public Class MainForm
                 SendKeys.Send("%(n)")
                 ' Braces are escaped first so the braces added for the other SendKeys special
                 ' characters are not escaped again.
-                Dim cc = File.Replace("{", "{{}").Replace("}", "{}}").Replace("(", "{(}").Replace(")", "{)}").Replace("+", "{+}")
+                Dim cc = Regex.Replace(File, "[{}]", "{$0}").Replace("(", "{(}").Replace(")", "{)}").Replace("+", "{+}")
                 SendKeys.Send(cc.Replace("^", "{^}").Replace("%", "{%}").Replace("~", "{~}").Replace("[", "{[}").Replace("]", "{]}"))
                 SendKeys.Send("%(t)")
                 SendKeys.Send("{HOME}")
@@ -206,6 +207,7 @@ Partial Public Class MainForm
                 ' The dialog saves beside the page, so the file is then moved to _filePath.
                 System.IO.File.Move(File, _filePath)
             Catch ex2 As Exception
+                System.Windows.Forms.MessageBox.Show(Me, ex2.Message)
             End Try
         End Try
     End Function

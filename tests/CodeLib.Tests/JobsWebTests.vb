@@ -152,6 +152,46 @@ Public Class JobsWebTests
         Assert.Contains("A red picture.", ShownText())
     End Sub
 
+    ' A page read over HTTP keeps a picture given under a folder that its address names
+    ' ("docs/pic.png" on /app/docs/page.html is fetched from /app/docs/pic.png).
+    <Fact>
+    Public Sub SavedHttpPageKeepsItsPictureFromTheFolderOfItsAddress()
+        Dim bodies As New Dictionary(Of String, Byte()) From {
+            {"/app/docs/page.html", Text.Encoding.ASCII.GetBytes("<html><body><p>Served page.</p><img src=""docs/pic.png""></body></html>")},
+            {"/app/docs/pic.png", File.ReadAllBytes(Path.Combine(site, "pic.png"))}}
+        Dim listener As New System.Net.HttpListener()
+        Dim port As Integer = 18900 + New Random().Next(800)
+        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        listener.Start()
+        Dim serve As AsyncCallback = Nothing
+        serve = Sub(ar)
+                    Dim context As System.Net.HttpListenerContext
+                    Try
+                        context = listener.EndGetContext(ar)
+                    Catch ex As Exception
+                        Return
+                    End Try
+                    listener.BeginGetContext(serve, Nothing)
+                    Dim body() As Byte = Nothing
+                    If bodies.TryGetValue(context.Request.Url.AbsolutePath, body) Then
+                        context.Response.OutputStream.Write(body, 0, body.Length)
+                    Else
+                        context.Response.StatusCode = 404
+                    End If
+                    context.Response.Close()
+                End Sub
+        listener.BeginGetContext(serve, Nothing)
+        Try
+            SetField("_currentUrl", "http://127.0.0.1:" & port & "/app/docs/page.html")
+            Invoke("NavigateToAddress", form, EventArgs.Empty)
+            SaveWith(0)
+        Finally
+            listener.Close()
+        End Try
+
+        Assert.Contains("Content-Type: image/png", CStr(StoredPage()(1)))
+    End Sub
+
     <Fact>
     Public Sub HtmlOnlySaveLeavesThePictureOut()
         OpenPage("pic.html")
