@@ -59,7 +59,7 @@ Partial Public Class MainForm
     Private Sub SelectPreviousNode(ByVal sender As Object, ByVal e As EventArgs)
         Dim lastNode As TreeNode = Nothing
         If LibraryConfig.IsLoaded Then Return
-        If Not tvCodeItems.SelectedNode.Tag Is Nothing Then
+        If Not tvCodeItems.SelectedNode Is Nothing AndAlso Not tvCodeItems.SelectedNode.PrevVisibleNode Is Nothing AndAlso Not tvCodeItems.SelectedNode.Tag Is Nothing Then
             _mainToolBar.Items(8).Enabled = False
             ' Stepping back into a collapsed branch expands it and picks its last leaf rather
             ' than the branch node, mirroring how SelectNextNode expands before moving down.
@@ -259,12 +259,14 @@ Partial Public Class MainForm
                             If Directory.Exists(lvFile.SelectedItems(0).Text) Then
                                 dResult = MessageBox.Show("Are you sure you want to delete " & lvFile.SelectedItems(0).Text & " directory on actual media?", "(DIRECTORY) Confirm directory delete", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
                                 If dResult = DialogResult.Yes Then
-                                    ' A failed disk delete is ignored, and the database record
-                                    ' below is still removed.
+                                    ' A failed disk delete is reported, and the entry is
+                                    ' deselected and its database record kept.
                                     Try
                                         Directory.Delete(lvFile.SelectedItems(0).Text, True)
                                     Catch ex As Exception
-
+                                        MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                        lvFile.SelectedItems(0).Selected = False
+                                        Continue For
                                     End Try
                                 End If
                             Else
@@ -273,13 +275,15 @@ Partial Public Class MainForm
                                     Try
                                         File.Delete(lvFile.SelectedItems(0).Text)
                                     Catch ex As Exception
-
+                                        MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                        lvFile.SelectedItems(0).Selected = False
+                                        Continue For
                                     End Try
                                 End If
                             End If
                         End If
-                        ' Runs for every selected entry, whether or not it was deleted on
-                        ' disk.
+                        ' Runs for every selected entry unless its confirmed disk delete
+                        ' failed.
                         DeleteFileRecord(0)
                     Next
                     If Not LibraryConfig.Command Is Nothing Then
