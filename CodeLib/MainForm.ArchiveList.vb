@@ -164,6 +164,7 @@ Partial Public Class MainForm
         Dim sql As String = "SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = " & CStr(CInt(_pendingItem.Tag)) & ""
         LibraryConfig.Command = New System.Data.SqlClient.SqlCommand(sql, LibraryConfig.Connection)
         LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+        Try
         If LibraryConfig.Reader.Read() Then
             ' Passing Nothing as the buffer returns the field's total length without copying any
             ' data.
@@ -197,6 +198,7 @@ Partial Public Class MainForm
                     ' warning.
                     If File.Exists(ZipDirPath & strCurrZipDir & currFileName) And overWrite Or Not File.Exists(ZipDirPath & strCurrZipDir & currFileName) Then
                         fout = File.Create(ZipDirPath & strCurrZipDir & currFileName)
+                        Try
                         Dim iLen As Int32 = 2048
                         ' The upper bound is 2048, so the buffer holds 2049 bytes.
                         Dim data(iLen) As Byte
@@ -207,7 +209,9 @@ Partial Public Class MainForm
                                 fout.Write(data, 0, iLen)
                             End If
                         Loop
+                        Finally
                         fout.Close()
+                        End Try
                     Else
                         Cursor.Current = Cursors.Default
                         MessageBox.Show(Me, "File Already Exists: " & vbCr & vbCr & ZipDirPath & strCurrZipDir & currFileName & vbCr & vbCr & "Ignoring File. . .", "Existing File Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -229,6 +233,7 @@ Partial Public Class MainForm
         Else
             Dim result As DialogResult = MessageBox.Show("It is not exist!")
         End If
+        Finally
 
         ' A SqlConnection allows only one open reader unless MARS is enabled, so the reader must
         ' be closed before the shared connection is used again.
@@ -238,6 +243,7 @@ Partial Public Class MainForm
         If Not LibraryConfig.Command Is Nothing Then
             LibraryConfig.Command.Dispose()
         End If
+        End Try
         System.GC.Collect()
         Cursor.Current = Cursors.Default
     End Sub
