@@ -43,6 +43,7 @@ Partial Public Class MainForm
         ' the ConnectionPrefix suffix.
         LibraryConfig.Command = New SqlClient.SqlCommand("SELECT [FILE] FROM [Files" & LibraryConfig.ConnectionPrefix & "] WHERE ID = " & CStr(CInt(_pendingItem.Tag)) & "", LibraryConfig.Connection)
         LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader()
+        Try
 
         If LibraryConfig.Reader.Read() Then
             ' Calling GetBytes with a Nothing buffer returns the field's total length. ReDim takes
@@ -92,6 +93,7 @@ Partial Public Class MainForm
                         ' already exist.
                         System.IO.Directory.CreateDirectory(strFolder & ArchiveFileName)
                         s = System.IO.File.Create(strFolder & ArchiveFileName & tf)
+                        Try
 
                         Dim bytesRead As Integer = 2048
                         Dim data(2048) As Byte
@@ -104,7 +106,9 @@ Partial Public Class MainForm
                             End If
                         End While
 
-                        s.Close()
+                        Finally
+                            s.Close()
+                        End Try
                         s = Nothing
                         ' Collapses the doubled separator left by a root-level entry, so
                         ' "C:\out\\a.vb" is returned as "C:\out\a.vb".
@@ -149,6 +153,7 @@ Partial Public Class MainForm
                     ElseIf System.IO.File.Exists(strFolder & FileName & ArchiveFileName) And bolOverwrite Or Not System.IO.File.Exists(strFolder & FileName & ArchiveFileName) Then
                         System.IO.Directory.CreateDirectory(strFolder & FileName)
                         tfile = System.IO.File.Create(strFolder & FileName & ArchiveFileName)
+                        Try
 
                         Dim bytesRead As Integer = 2048
                         Dim data(2048) As Byte
@@ -160,7 +165,9 @@ Partial Public Class MainForm
                                 Exit While
                             End If
                         End While
-                        tfile.Close()
+                        Finally
+                            tfile.Close()
+                        End Try
                         tfile = Nothing
                         ReturnFileName = (strFolder & FileName & ArchiveFileName).Replace("\\", "\")
                     Else
@@ -182,8 +189,10 @@ Partial Public Class MainForm
 
         ' Reader and Command are shared fields on one connection. The reader must be closed before
         ' that connection runs another command, unless MARS is enabled.
+        Finally
         If Not LibraryConfig.Reader Is Nothing Then LibraryConfig.Reader.Close()
         If Not LibraryConfig.Command Is Nothing Then LibraryConfig.Command.Dispose()
+        End Try
         GC.Collect()
         Cursor.Current = Cursors.Default
         ' This stays Nothing unless a file was actually written: not found, skipped, outside the

@@ -251,6 +251,20 @@ Public Class JobsFilesTests
         Assert.Equal(Path.Combine(folder, "src", "deep", "b.vb"), written)
     End Sub
 
+    ' Job: extract a damaged entry of a stored .zip: the error leaves the library usable.
+    <Fact>
+    Public Sub ExtractingADamagedZipEntryLeavesTheLibraryUsable()
+        Dim data() As Byte = ZipOf("a.txt")
+        ' The entry's data follows its 30-byte local header and its name.
+        data(30 + 5 + 2) = CByte(data(30 + 5 + 2) Xor &HFF)
+        StoreFile("code.zip", data)
+        form.lvFile.Items(0).Selected = True
+        SetField("_pendingItem", form.lvFile.Items(0))
+        Assert.ThrowsAny(Of Exception)(Sub() CallForm("ExtractArchive", "a.txt", folder, False, True, "Zip"))
+
+        Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "] WHERE CodeID = " & codeId)))
+    End Sub
+
     ' Job: view an empty file listed in a stored .zip: the viewer shows no bytes.
     <Fact>
     Public Sub ViewingAnEmptyZipEntryShowsNoBytes()
