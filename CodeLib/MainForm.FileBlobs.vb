@@ -23,10 +23,13 @@ Partial Public Class MainForm
         Try
             ' Stream the file to the server.
             Dim oFileStream As New FileStream(sFile, FileMode.Open, FileAccess.Read)
-            ' CInt fails for files over Int32.MaxValue bytes; the Catch then returns -1.
-            ReDim fileData(CInt(oFileStream.Length) - 1)
-            oFileStream.Read(fileData, 0, fileData.Length)
-            oFileStream.Close()
+            Try
+                ' CInt fails for files over Int32.MaxValue bytes; the Catch then returns -1.
+                ReDim fileData(CInt(oFileStream.Length) - 1)
+                oFileStream.Read(fileData, 0, fileData.Length)
+            Finally
+                oFileStream.Close()
+            End Try
             LibraryConfig.Command.Parameters.Add("@FILE", SqlDbType.Image, fileData.Length).Value = fileData
 
             ' @TextBody is added only for non-empty text, so the statement may name it only
@@ -150,6 +153,13 @@ Partial Public Class MainForm
         Catch ex As Exception
             iRetVal = -1
             MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not reader Is Nothing Then
+                reader.Close()
+            End If
+            If Not oFileStream Is Nothing Then
+                oFileStream.Close()
+            End If
         End Try
 
         If Not LibraryConfig.Command Is Nothing Then
@@ -295,6 +305,7 @@ Partial Public Class MainForm
             oOffset.Value = iByteCount
             fileContent = New Byte(BufferSize - 1) {}
 
+            Try
             Do
                 oReadPointer.Value = oPointer.Value
                 ' The last read takes only what is left. For a length of 2,300,000 the sizes
@@ -314,7 +325,12 @@ Partial Public Class MainForm
                 iByteCount = iByteCount + CInt(oSize.Value)
                 oOffset.Value = iByteCount
             Loop While iByteCount < CInt(oLength.Value)
-            oStream.Close()
+            Finally
+                If Not fileReader Is Nothing AndAlso Not fileReader.IsClosed Then
+                    fileReader.Close()
+                End If
+                oStream.Close()
+            End Try
 
             DownloadFileBlob = sFileName
         End If
