@@ -31,6 +31,7 @@ Partial Public Class PackageBuilder
 
         'Create an instance of the DTS package.
         Dim p As New DTS.Package2
+        Try
         p.Name = "SQLserver2Access"
         ' Event-log and SQL Server logging are both off, so the message boxes from ShowFailedSteps
         ' are the only failure report.
@@ -68,9 +69,9 @@ Partial Public Class PackageBuilder
         For i As Integer = 0 To cSource.Length - 1
             vSplit = Split(cSource(i), "=")
             If vSplit.Length > 1 Then
-                ' Keys are stored exactly as written, including case and spaces. The lookups below
+                ' Keys are stored trimmed and in lowercase, to match the lookups below, which
                 ' use lowercase names such as "user id" and "data source".
-                hsConn.Add(vSplit(0), vSplit(1))
+                hsConn.Add(vSplit(0).Trim().ToLower(), vSplit(1))
             End If
         Next
 
@@ -309,12 +310,15 @@ Partial Public Class PackageBuilder
         p.Execute()
 
         Me.ShowFailedSteps(p)
-        p = Nothing
 
         hsConn.Clear()
         hsConn = Nothing
         hsConnO.Clear()
         hsConnO = Nothing
+        Finally
+            p.UnInitialize()
+            p = Nothing
+        End Try
     End Sub
 
     ''' <summary>
@@ -380,8 +384,8 @@ Partial Public Class PackageBuilder
         AddSourceColumn(trans, "Notes", 7, 232, 0, 130, 0, 0, True)
         AddSourceColumn(trans, "NotesText", 8, 232, 0, 130, 0, 0, True)
         AddSourceColumn(trans, "Bookmark", 9, 24, 0, 11, 0, 0, False)
-        AddSourceColumn(trans, "DateAdded", 6, 120, 0, 135, 0, 0, True)
-        AddSourceColumn(trans, "Syntax", 6, 24, 0, 3, 0, 0, False)
+        AddSourceColumn(trans, "DateAdded", 10, 120, 0, 135, 0, 0, True)
+        AddSourceColumn(trans, "Syntax", 11, 24, 0, 3, 0, 0, False)
 
         AddDestinationColumn(trans, "ID", 1, 90, 0, 3, 0, 0, False)
         AddDestinationColumn(trans, "Description", 2, 70, 255, 130, 0, 0, False)
@@ -392,8 +396,8 @@ Partial Public Class PackageBuilder
         AddDestinationColumn(trans, "Notes", 7, 230, 0, 130, 0, 0, True)
         AddDestinationColumn(trans, "NotesText", 8, 230, 0, 130, 0, 0, True)
         AddDestinationColumn(trans, "Bookmark", 9, 86, 0, 11, 0, 0, False)
-        AddDestinationColumn(trans, "DateAdded", 6, 118, 0, 7, 0, 0, True)
-        AddDestinationColumn(trans, "Syntax", 6, 118, 0, 3, 0, 0, True)
+        AddDestinationColumn(trans, "DateAdded", 10, 118, 0, 7, 0, 0, True)
+        AddDestinationColumn(trans, "Syntax", 11, 118, 0, 3, 0, 0, True)
         Dim prProps As DTS.Properties
         prProps = trans.TransformServerProperties
         prProps = Nothing
