@@ -251,6 +251,9 @@ Partial Public Class PictureBoxEx
 		' The handler is wired here, so DoubleClicked fires with the inner PictureBox1 as Sender
 		' and a fresh EventArgs.
 		AddHandler Me.PictureBox1.DoubleClick, AddressOf si_DoubleClick
+		AddHandler Me.PictureBox1.MouseDown, AddressOf PictureBox1_MouseDown
+		AddHandler Me.PictureBox1.MouseUp, AddressOf PictureBox1_MouseUp
+		AddHandler Me.PictureBox1.Paint, AddressOf PictureBox1_Paint
 	End Sub
 
 	Dim bmpEx As Drawing.Bitmap
@@ -265,7 +268,8 @@ Partial Public Class PictureBoxEx
 		End If
 	End Sub
 	Private Sub PictureBox1_MouseUp(ByVal Sender As System.Object, ByVal [Event] As System.Windows.Forms.MouseEventArgs)
-		If [Event].Button = MouseButtons.Left Then
+		' Marks are recorded only in edit mode; a plain click or double-click leaves the picture as it is.
+		If [Event].Button = MouseButtons.Left And Me.bEditMode Then
 			Try
 				' A zero-length line records only the release point, not the path the mouse took.
 				Me.gpEx.AddLine([Event].X, [Event].Y, [Event].X, [Event].Y)
@@ -286,11 +290,14 @@ Partial Public Class PictureBoxEx
 			Me.cDraw = Color.Black
 			Me.nAlpha = 100
 			Dim dPen As New Drawing.Pen(Color.FromArgb(Me.nAlpha, Me.cDraw), Me.nWidth)
-
-			' The screen is drawn first, so the marks still show if drawing into gEx throws, and
-			' the catch swallows that.
-			e.Graphics.DrawPath(dPen, Me.gpEx)
-			Me.gEx.DrawPath(dPen, Me.gpEx)
+			Try
+				' The screen is drawn first, so the marks still show if drawing into gEx throws, and
+				' the catch swallows that.
+				e.Graphics.DrawPath(dPen, Me.gpEx)
+				Me.gEx.DrawPath(dPen, Me.gpEx)
+			Finally
+				dPen.Dispose()
+			End Try
 		Catch
 		End Try
 
