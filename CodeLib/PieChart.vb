@@ -46,7 +46,7 @@ Friend Class PieChart
             ' Halfway between the chart centre and the rim point at the mid-angle, e.g. centre
             ' 50 and rim 100 give 75.
             CenterPoint.X = CType(((TotalRectangle.Right - TotalRectangle.Left) / 2 + CenterPoint.X) / 2, Integer) + TotalRectangle.Left
-            CenterPoint.Y = CType(((TotalRectangle.Bottom - TotalRectangle.Top) / 2 + CenterPoint.Y) / 2, Integer)
+            CenterPoint.Y = CType(((TotalRectangle.Bottom - TotalRectangle.Top) / 2 + CenterPoint.Y) / 2, Integer) + TotalRectangle.Top
             curSlice.CenterPoint = CenterPoint
             curSlice.StartPos = StartValue
             curSlice.SweepSize = SweepValue
@@ -67,7 +67,12 @@ Friend Class PieChart
     End Sub
     Public Overrides Sub DrawEmptyChart(ByVal g As Graphics, ByVal TotalRectangle As Rectangle)
         If TotalRectangle.Width > 1 And TotalRectangle.Height > 1 Then
-            g.DrawEllipse(New Pen(Color.DarkGray), TotalRectangle)
+            Dim objPen As New Pen(Color.DarkGray)
+            Try
+                g.DrawEllipse(objPen, TotalRectangle)
+            Finally
+                objPen.Dispose()
+            End Try
         End If
     End Sub
 
