@@ -144,6 +144,7 @@ Public Class SearchForm
 
         If starttime > finishtime Then
             MessageBox.Show("The interval for the Created Date filter is not valid", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            LibraryConfig.IsLoaded = False
             Return
         End If
 

@@ -275,6 +275,29 @@ Public Class JobsDependenciesSearchExportTests
     End Sub
 
     <Fact>
+    Public Sub EnterInTheSearchDialogSearchesAgainAfterAnInvalidInterval()
+        form.tcbSearch.Text = "QuickSort"
+        Dim said As New List(Of String)
+        Using box As Timer = AnswerMessageBox(DialogResult.OK, said), dialogTimer As Timer = WhenFormOpens(Function(f) TypeOf f Is SearchForm,
+                            Sub(f)
+                                Dim dialog As SearchForm = CType(f, SearchForm)
+                                dialog.cbCreate.Checked = True
+                                dialog.DateTimePicker1.Value = Today
+                                dialog.DateTimePicker2.Value = Today.AddDays(-1)
+                                Invoke(dialog, "tcbSearch_KeyDown", dialog.tcbSearch, New KeyEventArgs(Keys.Enter))
+                                ' The interval put right, Enter searches.
+                                dialog.DateTimePicker1.Value = Today
+                                dialog.DateTimePicker2.Value = Today
+                                Invoke(dialog, "tcbSearch_KeyDown", dialog.tcbSearch, New KeyEventArgs(Keys.Enter))
+                                If dialog.Visible Then dialog.Close()
+                            End Sub)
+            Run("InitializeSearch", form, EventArgs.Empty)
+        End Using
+        Assert.Contains("not valid", said.Single())
+        Assert.Equal(New String() {"Alpha sort"}, Titles(form.lvSearch))
+    End Sub
+
+    <Fact>
     Public Sub BookmarksAreAddedListedOpenedAndDeleted()
         Dim deleteAll As Crownwood.Magic.Menus.MenuCommand = form._menuControl.MenuCommands(1).MenuCommands(9)
         Assert.False(deleteAll.Enabled)
