@@ -163,8 +163,13 @@ Public Class OwnerDrawPanel
         'Write text
         Dim rc As New RectangleF(pnt.X + textOffset, drawEventArgs.Bounds.Y + 2, _
             drawEventArgs.Bounds.Width - textOffset - 2, sz.Height)
-        drawEventArgs.Graphics.DrawString(Text, drawEventArgs.Font, _
-            New SolidBrush(drawEventArgs.ForeColor), rc, m_format)
+        Dim textBrush As New SolidBrush(drawEventArgs.ForeColor)
+        Try
+            drawEventArgs.Graphics.DrawString(Text, drawEventArgs.Font, _
+                textBrush, rc, m_format)
+        Finally
+            textBrush.Dispose()
+        End Try
 
         'Draw border
         DrawBorder(drawEventArgs)
