@@ -265,7 +265,7 @@ Partial Public Class MainForm
     Private Function DefaultSyntax(ByVal title As String) As String
         Dim node As System.Xml.XmlNode = Nothing
         Try
-            node = LibraryConfig.ConfigDocument.SelectSingleNode("/CodeLib/DB[@name='" & title & "']/Syntax")
+            node = LibraryConfig.ConfigDocument.SelectSingleNode("/CodeLib/DB[@name=" & LibraryConfig.XPathLiteral(title) & "]/Syntax")
         Catch ex As Exception
         End Try
         If Not node Is Nothing Then Return node.InnerText

@@ -22,14 +22,13 @@ Partial Class MainForm
       With LibraryConfig.ConfigDocument
         Dim oChildElem As XmlElement
         LibraryConfig.ConfigNode = .DocumentElement
-        ' The prefix sits inside a quoted XPath literal and must not contain an apostrophe.
-        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name='" & LibraryConfig.ConnectionPrefix & "']")
+        LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name=" & LibraryConfig.XPathLiteral(LibraryConfig.ConnectionPrefix) & "]")
         ' A library without an entry gets one: <DB name="..."><Syntax/></DB>.
         If LibraryConfig.ConfigNodes.Count = 0 Then
           oChildElem = .CreateElement("DB")
           oChildElem.SetAttribute("name", LibraryConfig.ConnectionPrefix)
           LibraryConfig.ConfigNode.AppendChild(oChildElem).AppendChild(.CreateElement("Syntax"))
-          LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name='" & LibraryConfig.ConnectionPrefix & "']")
+          LibraryConfig.ConfigNodes = LibraryConfig.ConfigNode.SelectNodes("/CodeLib/DB[@name=" & LibraryConfig.XPathLiteral(LibraryConfig.ConnectionPrefix) & "]")
         End If
         If LibraryConfig.ConfigNodes.Count > 0 Then
           ' A matched DB element needs a Syntax child, or the next line fails on Nothing.

@@ -88,7 +88,7 @@ Partial Public Class MainForm
 
                     With LibraryConfig.ConfigNode
 
-                        LibraryConfig.ConfigNodes = .SelectNodes("/CodeLib/DB[@name='" & sSectionList & "']")
+                        LibraryConfig.ConfigNodes = .SelectNodes("/CodeLib/DB[@name=" & LibraryConfig.XPathLiteral(sSectionList) & "]")
 
                         For i = 0 To LibraryConfig.ConfigNodes.Count - 1
                             LibraryConfig.ConfigNodes.Item(i).ParentNode.RemoveChild(LibraryConfig.ConfigNodes(i))

@@ -44,7 +44,7 @@ Public Class SyntaxSettingsForm
         ' Reloads the file so only Syntax changes against its current contents.
         AppState.objDOC.Load(AppState.xmlPath)
         AppState.objNode = AppState.objDOC.DocumentElement
-        AppState.objNodeList = AppState.objNode.SelectNodes("/CodeLib/DB[@name='" & AppState.strMDB & "']")
+        AppState.objNodeList = AppState.objNode.SelectNodes("/CodeLib/DB[@name=" & XPathLiteral(AppState.strMDB) & "]")
         ' With no DB entry for strMDB, nothing is saved or mirrored back.
         If AppState.objNodeList.Count > 0 Then
             AppState.objNodeList(0)("Syntax").InnerText = CType(TextComboBox1, System.Windows.Forms.ComboBox).Text
@@ -53,4 +53,9 @@ Public Class SyntaxSettingsForm
             AppState.objDOC.Save(AppState.xmlPath)
         End If
     End Sub
+    Private Shared Function XPathLiteral(ByVal s As String) As String
+        If s.IndexOf("'"c) < 0 Then Return "'" & s & "'"
+        If s.IndexOf(""""c) < 0 Then Return """" & s & """"
+        Return "concat('" & s.Replace("'", "',""'"",'") & "')"
+    End Function
 End Class
