@@ -61,7 +61,12 @@ Friend Module TextHelpers
         Dim gfx As Drawing.Graphics = Drawing.Graphics.FromImage(output)
         ' The black fill is turned transparent afterwards, so black pixels in the icon also become
         ' transparent.
-        gfx.FillRectangle(New Drawing.SolidBrush(Color.Black), New Rectangle(0, 0, output.Width, output.Height))
+        Dim fillBrush As New Drawing.SolidBrush(Color.Black)
+        Try
+            gfx.FillRectangle(fillBrush, New Rectangle(0, 0, output.Width, output.Height))
+        Finally
+            fillBrush.Dispose()
+        End Try
         gfx.DrawIcon(sourceIcon, 0, 0)
         gfx.Dispose()
         output.MakeTransparent(Color.Black)
