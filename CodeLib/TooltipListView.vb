@@ -31,6 +31,8 @@ Public Class TooltipListView
             Dim item As ListViewItem = MyBase.GetItemAt(e.X, e.Y)
             If Not item Is Nothing Then
                 mTooltip.ShowTooltipText(item)
+            Else
+                mTooltip.ShowTooltipText(Nothing)
             End If
         End If
     End Sub
@@ -135,7 +137,6 @@ Public Class TooltipListView
             Dim textBrush As New SolidBrush(Me.ForeColor)
             g.DrawString(mText, Me.Font, textBrush, New RectangleF(4, 1, Me.ClientSize.Width - 5, Me.ClientSize.Height - 3), mStringFormat)
             textBrush.Dispose()
-            g.Dispose()
 
         End Sub
 
