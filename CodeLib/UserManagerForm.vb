@@ -113,6 +113,7 @@ Partial Public Class UserManagerForm
         LibraryConfig.Command = New SqlCommand(str, LibraryConfig.Connection)
         LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader
 
+        Try
         While LibraryConfig.Reader.Read()
             lvItem = lvUsers.Items.Add(LibraryConfig.Reader("Username").ToString)
             rights = CInt(LibraryConfig.Reader("Rights"))
@@ -136,9 +137,11 @@ Partial Public Class UserManagerForm
             lvItem = Nothing
         End While
         StatusBarPanel1.Text = lvUsers.Items.Count.ToString + " Users"
+        Finally
         ' The reader must be closed before the shared connection can run another command, such as
         ' the DELETE.
         If Not LibraryConfig.Reader Is Nothing Then LibraryConfig.Reader.Close()
+        End Try
     End Sub
 
     Private Sub resetPwd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
