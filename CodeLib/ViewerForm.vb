@@ -131,7 +131,7 @@ Public Class ViewerForm
 
                     ShowRecord(CInt(lvPics.Items(SelectedItem).Tag))
                 Catch ex As Exception
-                    SelectedItem = 1
+                    SelectedItem = 0
                     PositionPanel.Text = "1/1"
                     ' The title is expected as "name: details", so this keeps the text after
                     ' ": ". For "a.png: 12 KB" the result is "12 KB".
@@ -413,8 +413,11 @@ Public Class ViewerForm
         LibraryConfig.Command = New SqlCommand(sSql, LibraryConfig.Connection)
         ' ExecuteScalar returns the first column of the first row. The ID must exist, because
         ' D.Length is read below.
-        D = CType(LibraryConfig.Command.ExecuteScalar(), Byte())
-        If Not (LibraryConfig.Command Is Nothing) Then LibraryConfig.Command.Dispose()
+        Try
+            D = CType(LibraryConfig.Command.ExecuteScalar(), Byte())
+        Finally
+            If Not (LibraryConfig.Command Is Nothing) Then LibraryConfig.Command.Dispose()
+        End Try
 
         With PositionPanel
             ' This uses SelectedItem rather than Index, so callers must point SelectedItem at

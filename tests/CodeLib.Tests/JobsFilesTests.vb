@@ -389,6 +389,37 @@ Public Class JobsFilesTests
         Assert.InRange(box.Width / box.Height, 3.9, 4.1)
     End Sub
 
+    ' Job: view a picture large whose record cannot be read: the viewer says "1/1" and ">" then
+    ' shows the second picture of the list, not the third.
+    <Fact>
+    Public Sub ViewLargePagesOnFromTheFirstPictureWhenItFailsToLoad()
+        For Each name As String In New String() {"e.png", "f.png", "g.png"}
+            Using picture As New Bitmap(4, 4)
+                picture.Save(Path.Combine(folder, name), Imaging.ImageFormat.Png)
+            End Using
+            form.ImportPicture(Path.Combine(folder, name))
+        Next
+        form.LoadPictures(0)
+        For Each item As ListViewItem In form.PictureList.Items
+            item.Selected = False
+        Next
+        form.PictureList.Items(0).Selected = True
+        Scalar("DELETE FROM [Pics" & prefix & "] WHERE ID = " & CInt(form.PictureList.Items(0).Tag))
+        Dim position As String = Nothing
+        Dim paged As String = Nothing
+        Using AnswerDialogs(DialogResult.OK, Sub(f)
+                                                 Dim viewer As ViewerForm = CType(f, ViewerForm)
+                                                 position = viewer.PositionPanel.Text
+                                                 MainViewTests.ClickToolBarItem(viewer, "tbbNext")
+                                                 paged = viewer.Text
+                                             End Sub)
+            CallForm("ViewPictureClick", form, EventArgs.Empty)
+        End Using
+
+        Assert.Equal("1/1", position)
+        Assert.Equal(form.PictureList.Items(1).Text, paged)
+    End Sub
+
     ' Job: rename an entry from its properties dialog; a stored file keeps its body.
     <Fact>
     Public Sub RenamedEntryKeepsItsStoredBody()
