@@ -197,6 +197,7 @@ Public Class PathEditor
         ByVal provider As IServiceProvider, ByVal value As Object) As Object
 
         Dim form As FolderBrowserDialog = New FolderBrowserDialog
+        Try
         form.Description = "The path to the Backup Database files."
         ' Starts the dialog at the current path so the user sees the folder already chosen.
         form.SelectedPath = CType(value, String)
@@ -205,6 +206,9 @@ Public Class PathEditor
         End If
         ' Returning the incoming value on Cancel lets the grid see no change.
         Return value
+        Finally
+            form.Dispose()
+        End Try
     End Function
     Public Overloads Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
         ' Modal makes the grid show a "..." button. Without a context and an instance being
