@@ -41,7 +41,8 @@ Public Class BlogStore2
             Next
         Catch ex As Exception
             ' Any load failure, such as a missing file, writes a new file holding only an
-            ' empty CodeLib root.
+            ' empty CodeLib root, and the page starts with no entries.
+            Entries = New ArrayList
             Try
                 Dim X As New XmlTextWriter(XMLFile, System.Text.Encoding.UTF8)
                 X.WriteStartDocument()

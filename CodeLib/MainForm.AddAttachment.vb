@@ -172,7 +172,7 @@ Partial Public Class MainForm
                 e.Effect = DragDropEffects.Copy
             ElseIf e.Data.GetDataPresent(DataFormats.Dib) Then
                 e.Effect = DragDropEffects.Copy
-            ElseIf _urlMatcher.IsMatch(e.Data.GetData("System.String", True).ToString) Then
+            ElseIf e.Data.GetDataPresent("System.String", True) AndAlso _urlMatcher.IsMatch(e.Data.GetData("System.String", True).ToString) Then
                 e.Effect = DragDropEffects.Link
             Else
                 e.Effect = DragDropEffects.None
@@ -202,8 +202,15 @@ Partial Public Class MainForm
                     MessageBox.Show(currentUri & " This URL is can't download file!", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
                     Dim bytSource As Byte()
-                    ' The whole file is held in memory before it is inserted.
-                    bytSource = uriWebClient.DownloadData(currentUri)
+                    ' The whole file is held in memory before it is inserted. A link that fails
+                    ' is reported, and nothing is stored.
+                    Try
+                        bytSource = uriWebClient.DownloadData(currentUri)
+                    Catch ex As System.Net.WebException
+                        _statusReporter.Closer(Me)
+                        MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Exit Sub
+                    End Try
                     ' The content goes in as the @FILE parameter. OrigDateTime is the download
                     ' time, because no remote timestamp is read.
                     _sqlText = "INSERT INTO [Files" & LibraryConfig.ConnectionPrefix & "] (CodeID, Description, [FILE], OrigDateTime, [Size]) VALUES (" & _

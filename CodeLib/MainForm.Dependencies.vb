@@ -198,12 +198,14 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandleDependencyKeyDown(ByVal sender As System.Object, ByVal e As KeyEventArgs)
-        ' Navigation keys refresh pictures and notes from the first selected item and skip the
-        ' delete logic.
+        ' Navigation keys refresh pictures and notes from the first selected item, if any, and
+        ' skip the delete logic.
         If (e.KeyCode = Keys.Up) OrElse (e.KeyCode = Keys.Down) OrElse (e.KeyCode = Keys.PageUp) OrElse (e.KeyCode = Keys.PageDown) _
             OrElse (e.KeyCode = Keys.Home) OrElse (e.KeyCode = Keys.End) Then
-            Me.LoadPictures(CInt(CType(sender, ListViewEx).SelectedItems.Item(0).Tag))
-            Me.LoadNotes(CInt(CType(sender, ListViewEx).SelectedItems.Item(0).Tag))
+            If CType(sender, ListViewEx).SelectedItems.Count > 0 Then
+                Me.LoadPictures(CInt(CType(sender, ListViewEx).SelectedItems.Item(0).Tag))
+                Me.LoadNotes(CInt(CType(sender, ListViewEx).SelectedItems.Item(0).Tag))
+            End If
             Return
         End If
         If e.KeyCode <> Keys.Delete Then

@@ -97,9 +97,10 @@ Partial Public Class MainForm
                 ' when that row is found.
                 LibraryConfig.Reader = LibraryConfig.Command.ExecuteReader(CommandBehavior.SingleRow)
             Catch ex As Exception
+                LibraryConfig.Reader = Nothing
                 MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
-            If LibraryConfig.Reader.Read Then
+            If LibraryConfig.Reader IsNot Nothing AndAlso LibraryConfig.Reader.Read Then
                 .lblSize.Text = LibraryConfig.Reader("db_size").ToString.Trim
                 .lblOwner.Text = LibraryConfig.Reader("owner").ToString.Trim
                 .lblDate.Text = LibraryConfig.Reader("created").ToString.Trim

@@ -36,14 +36,17 @@ Partial Public Class MainForm
 
                 Dim sObjects() As String
 
-                sObjects = Directory.GetFiles(BasePath, LibraryConfig.ConnectionPrefix & "-*.mht")
+                ' CloseDocument has moved the current prefix off this section, so the kept name is
+                ' used. Page files are named with the cleaned prefix, "-", the item ID and "-", so
+                ' those of a section whose name starts with this one's and a hyphen are kept.
+                sObjects = Directory.GetFiles(BasePath, InvalidCharPattern.Replace(sSectionList, "_") & "-*.mht")
 
                 For Each sObject As String In sObjects
 
                     ' Each failed file delete is ignored, so one file that cannot be deleted does
                     ' not stop the rest.
                     Try
-                        File.Delete(sObject)
+                        If Regex.IsMatch(Path.GetFileName(sObject), "^" & Regex.Escape(InvalidCharPattern.Replace(sSectionList, "_")) & "-\d+-") Then File.Delete(sObject)
                     Catch ex As Exception
 
                     End Try

@@ -68,23 +68,23 @@ Partial Public Class WebBrowserHost
     ''' These handlers pass on the sender and arguments as received rather than replacing the sender
     ''' with Me.
     ''' </summary>
-    Private Sub OnTitleChange(ByVal sender As Object, ByVal e As BrowserTitleChangeEventArgs)
+    Private Sub OnTitleChange(ByVal sender As Object, ByVal e As BrowserTitleChangeEventArgs) Handles webBrowser.TitleChange
         RaiseEvent TitleChanged(sender, e)
     End Sub
 
-    Private Sub OnStatusBarChange(ByVal sender As Object, ByVal e As BrowserStatusChangeEventArgs)
+    Private Sub OnStatusBarChange(ByVal sender As Object, ByVal e As BrowserStatusChangeEventArgs) Handles webBrowser.StatusTextChange
         RaiseEvent StatusChanged(sender, e)
     End Sub
 
-    Private Sub NavigateComplete(ByVal sender As Object, ByVal e As CodeLib.Html.BrowserNavigateEventArgs)
+    Private Sub NavigateComplete(ByVal sender As Object, ByVal e As CodeLib.Html.BrowserNavigateEventArgs) Handles webBrowser.NavigateComplete
         RaiseEvent Navigated(sender, e)
     End Sub
 
-    Private Sub BeforeNavigateToUrl(ByVal sender As Object, ByVal e As CodeLib.Html.BrowserNavigateCancelEventArgs)
+    Private Sub BeforeNavigateToUrl(ByVal sender As Object, ByVal e As CodeLib.Html.BrowserNavigateCancelEventArgs) Handles webBrowser.BeforeNavigate
         RaiseEvent NavigationCanceled(sender, e)
     End Sub
 
-    Private Sub OnProgressChanged(ByVal sender As Object, ByVal e As BrowserProgressChangeEventArgs)
+    Private Sub OnProgressChanged(ByVal sender As Object, ByVal e As BrowserProgressChangeEventArgs) Handles webBrowser.ProgressChange
         RaiseEvent ProgressChanged(sender, e)
     End Sub
 End Class

@@ -181,16 +181,16 @@ namespace CodeLib.ADODB {
     #region ADORecordCOnst
 
     /// <summary>
-    /// Dual interfaces are called through the DispIds given below, so each DispId must stay paired
-    /// with its own member.
+    /// Managed code calls dual interfaces through the vtable, so the members stand in their
+    /// native order, which their DispIds follow.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FRestricted | TypeLibTypeFlags.FDispatchable), Guid("00000567-0000-0010-8000-00AA006D2EA4"), InterfaceType(ComInterfaceType.InterfaceIsDual)]
     public interface ADORecordConstruction
     {
-        [DispId(0x60020002)]
-        object ParentRow { set; }
         [DispId(0x60020000)]
         object Row { [return: MarshalAs(UnmanagedType.IUnknown)] get; set; }
+        [DispId(0x60020002)]
+        object ParentRow { set; }
     }
 
     #endregion
@@ -200,12 +200,12 @@ namespace CodeLib.ADODB {
     [ComImport, Guid("00000283-0000-0010-8000-00AA006D2EA4"), TypeLibType(TypeLibTypeFlags.FRestricted | TypeLibTypeFlags.FDispatchable), InterfaceType(ComInterfaceType.InterfaceIsDual)]
     public interface ADORecordsetConstruction
     {
+        [DispId(0x60020000)]
+        object Rowset { [return: MarshalAs(UnmanagedType.IUnknown)] get; set; }
         [DispId(0x60020002)]
         int Chapter { get; set; }
         [DispId(0x60020004)]
         object RowPosition { [return: MarshalAs(UnmanagedType.IUnknown)] get; set; }
-        [DispId(0x60020000)]
-        object Rowset { [return: MarshalAs(UnmanagedType.IUnknown)] get; set; }
     }
 
     #endregion

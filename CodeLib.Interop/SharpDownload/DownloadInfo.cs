@@ -28,8 +28,8 @@ namespace SharpDownload
 		public string LocalPathFile{
 			get{
 				// Adds a trailing backslash to the stored local path, so it changes the field on
-				// first read. The path must not be empty.
-				if (localPath.Substring(localPath.Length-1,1)!="\\")
+				// first read. An empty path stays empty, so the file name alone is returned.
+				if (localPath.Length>0 && localPath.Substring(localPath.Length-1,1)!="\\")
 				{localPath +="\\";}
 				// Falls back to the remote file name when no local name is set.
 				if (localFileName.Length==0)

@@ -294,7 +294,7 @@ namespace SharpDownload {
                         // there are written, and the loop then ends.
                         if(!isLastPart && !stop && byteStopDownload != 0 && localFileStream.Length + bytes >= byteStopDownload) {
                             // Function to make sure to only get set amount of bytes - no overlapping
-                            byte[] tempBuffer = this.CopyToSmallArray(buffer, (int)(byteStopDownload - localFileStream.Length + 1));
+                            byte[] tempBuffer = this.CopyToSmallArray(buffer, (int)(byteStopDownload - localFileStream.Length));
                             localFileStream.Write(tempBuffer, 0, tempBuffer.Length);
 
                             // Buffer is copied, and written fully to file

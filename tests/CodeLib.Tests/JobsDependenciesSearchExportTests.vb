@@ -182,6 +182,8 @@ Public Class JobsDependenciesSearchExportTests
         Sql("INSERT INTO [Depend" & library & "] (CodeID, DepCodeID) VALUES (@a, " & beta & ")", alpha)
         SelectItem(alpha)
         Run("LoadDependencyList", "")
+        ' An arrow key with no dependency selected shows nothing and goes on.
+        Run("HandleDependencyKeyDown", form.lvDependencies, New KeyEventArgs(Keys.Down))
         Dim item As ListViewItem = form.lvDependencies.Items(0)
         item.Selected = True
         Run("OnDependencyDoubleClick", form.lvDependencies, New MouseEventArgs(MouseButtons.Left, 2, item.Bounds.X + 2, item.Bounds.Y + 2, 0))

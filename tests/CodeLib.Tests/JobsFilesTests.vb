@@ -105,6 +105,7 @@ Public Class JobsFilesTests
     End Function
 
     ' Job: drop a URL on the file list; the file is fetched over HTTP and stored in the item.
+    ' A link the server refuses is reported and stores nothing; data with no text is not taken.
     <Fact>
     Public Sub DroppedUrlIsDownloadedIntoTheItem()
         Dim body() As Byte = Text.Encoding.ASCII.GetBytes("Sub Downloaded()" & vbCrLf & "End Sub")
@@ -112,20 +113,38 @@ Public Class JobsFilesTests
         Dim port As Integer = 18100 + New Random().Next(800)
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
         listener.Start()
-        listener.BeginGetContext(Sub(ar)
-                                     Dim context As HttpListenerContext = listener.EndGetContext(ar)
-                                     context.Response.OutputStream.Write(body, 0, body.Length)
-                                     context.Response.Close()
-                                 End Sub, Nothing)
+        For i As Integer = 1 To 2
+            listener.BeginGetContext(Sub(ar)
+                                         Dim context As HttpListenerContext = listener.EndGetContext(ar)
+                                         If context.Request.Url.AbsolutePath.EndsWith("Gone.vb") Then
+                                             context.Response.StatusCode = 404
+                                         Else
+                                             context.Response.OutputStream.Write(body, 0, body.Length)
+                                         End If
+                                         context.Response.Close()
+                                     End Sub, Nothing)
+        Next
+        Dim enter As New DragEventArgs(New DataObject("Custom", 1), 0, 0, 0, DragDropEffects.All, DragDropEffects.Copy)
+        CallForm("FilesDragEnter", form.lvFile, enter)
+        Assert.Equal(DragDropEffects.None, enter.Effect)
+        Dim messages As New List(Of String)
         Try
-            Dim data As New DataObject("System.String", "http://127.0.0.1:" & port & "/lib/Module.VB")
-            CallForm("FilesDragDrop", form.lvFile, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link))
+            Dim drop As New DragEventArgs(New DataObject("System.String", "http://127.0.0.1:" & port & "/lib/Module.VB"), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
+            CallForm("FilesDragEnter", form.lvFile, drop)
+            CallForm("FilesDragDrop", form.lvFile, drop)
+            drop = New DragEventArgs(New DataObject("System.String", "http://127.0.0.1:" & port & "/lib/Gone.vb"), 0, 0, 0, DragDropEffects.All, DragDropEffects.Link)
+            Using AnswerDialogs(DialogResult.OK, Sub(f) messages.Add(f.Text))
+                CallForm("FilesDragDrop", form.lvFile, drop)
+            End Using
         Finally
             listener.Close()
         End Try
 
         Assert.Equal("module.vb", form.lvFile.Items(0).Text)
         Assert.Equal(body.Length, CInt(Scalar("SELECT DataLength([FILE]) FROM [Files" & prefix & "] WHERE Description = 'module.vb' AND CodeID = " & codeId)))
+        Assert.Equal(New String() {"Error"}, messages.ToArray())
+        Assert.Equal(1, CInt(Scalar("SELECT COUNT(*) FROM [Files" & prefix & "]")))
+        Assert.False(Application.OpenForms.OfType(Of WaitForm)().Any(Function(w) w.Visible))
     End Sub
 
     ' Job: drop files; a second file of a name already attached asks before replacing: No keeps

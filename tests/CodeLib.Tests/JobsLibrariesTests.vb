@@ -206,6 +206,56 @@ Public Class JobsLibrariesTests
         Assert.True(nameReadOnly)
     End Sub
 
+    ' Library popup > Database Properties: the size sp_helpdb gives; when it cannot be asked (the
+    ' connection is closed) the error is shown and the dialog still opens.
+    <Fact>
+    Public Sub DatabasePropertiesShowTheSizeOrSayWhyNot()
+        Dim name As String = NewName()
+        CreateLibrary(name)
+        Run("OpenDatabase", name, True)
+        SetField(form, "SelectedNode", form.tvCodeItems.SelectedNode)
+        Dim sizes As New List(Of String)
+        Dim messages As Integer
+        Using Answerer(Sub(f)
+                           If f.DialogResult <> DialogResult.None Then Return
+                           If f.GetType().FullName.Contains("MessageBox") Then messages += 1
+                           If TypeOf f Is DatabasePropertiesDialog Then sizes.Add(CType(f, DatabasePropertiesDialog).lblSize.Text)
+                           f.DialogResult = DialogResult.OK
+                       End Sub)
+            Run("ShowDatabasePropertiesClick", form, EventArgs.Empty)
+            LibraryConfig.Connection.Close()
+            Try
+                Run("ShowDatabasePropertiesClick", form, EventArgs.Empty)
+            Finally
+                LibraryConfig.Connection.Open()
+            End Try
+        End Using
+        Assert.Equal(2, sizes.Count)
+        Assert.EndsWith(" MB", sizes(0))
+        Assert.Contains(" bytes (", sizes(1))
+        Assert.Equal(1, messages)
+    End Sub
+
+    ' Library popup > Delete, answered Yes: the library's CodeTable row and its page files go;
+    ' the pages of a library whose name starts with this one's and a hyphen stay.
+    <Fact>
+    Public Sub DeletingALibraryRemovesItsRowAndOnlyItsPages()
+        Dim name As String = NewName()
+        CreateLibrary(name & "-Old")
+        CreateLibrary(name)
+        Run("OpenDatabase", name, True)
+        Dim pages As String = Field(Of String)("BasePath")
+        File.WriteAllText(pages & name & "-1-Sort.mht", "")
+        File.WriteAllText(pages & name & "-Old-2-Sort.mht", "")
+        Using Answerer(Sub(f) If f.Modal Then f.DialogResult = DialogResult.Yes)
+            Run("DeleteSelectedNode", form, EventArgs.Empty)
+        End Using
+        Assert.False(File.Exists(pages & name & "-1-Sort.mht"))
+        Assert.True(File.Exists(pages & name & "-Old-2-Sort.mht"))
+        Assert.Null(Scalar("SELECT bCheck FROM [CodeTable] WHERE TableName = '" & name & "'"))
+        File.Delete(pages & name & "-Old-2-Sort.mht")
+    End Sub
+
     ' File > Open, Recent: the ten libraries opened last, the newest first.
     <Fact>
     Public Sub ThePickersRecentListStartsWithTheLibraryOpenedLast()

@@ -474,12 +474,27 @@ Public Class JobsSessionTests
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
         listener.Start()
         Dim busy = True
+        ' A file over 20000 bytes from a server that takes ranges comes in four parts.
+        Dim large(49999) As Byte
+        Call New Random(7).NextBytes(large)
+        Dim parts = False
         Dim server As New Threading.Thread(Sub()
                                                Try
                                                    While listener.IsListening
                                                        Dim ctx = listener.GetContext()
                                                        ctx.Response.ContentLength64 = content.Length
-                                                       If busy AndAlso ctx.Request.HttpMethod = "GET" Then
+                                                       Dim range = ctx.Request.Headers("Range")
+                                                       If parts Then
+                                                           Dim first = 0
+                                                           Dim last = large.Length - 1
+                                                           If range IsNot Nothing Then
+                                                               ctx.Response.StatusCode = 206
+                                                               first = CInt(range.Substring(6).Split("-"c)(0))
+                                                               If Not range.EndsWith("-") Then last = CInt(range.Substring(6).Split("-"c)(1))
+                                                           End If
+                                                           ctx.Response.ContentLength64 = last - first + 1
+                                                           If ctx.Request.HttpMethod = "GET" Then ctx.Response.OutputStream.Write(large, first, last - first + 1)
+                                                       ElseIf busy AndAlso ctx.Request.HttpMethod = "GET" Then
                                                            ctx.Response.StatusCode = 503
                                                            ctx.Response.ContentLength64 = 0
                                                        ElseIf ctx.Request.HttpMethod <> "HEAD" Then
@@ -508,6 +523,14 @@ Public Class JobsSessionTests
                 dlg.btnDownload.PerformClick()
                 Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download")
                 Assert.Equal(content, File.ReadAllBytes(helpFile))
+                parts = True
+                ' Part 0 of an earlier try that stopped resumes where it stopped.
+                File.WriteAllBytes(helpFile & ".0", large.Take(100).ToArray())
+                dlg = New UpdateHelpForm()
+                dlg.Show()
+                dlg.btnDownload.PerformClick()
+                Pump(Function() dlg.DialogResult = DialogResult.OK, 30, "help download in parts")
+                Assert.Equal(large, File.ReadAllBytes(helpFile))
             End Sub)
         listener.Stop()
         File.Delete(helpFile)

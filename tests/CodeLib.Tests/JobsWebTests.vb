@@ -113,6 +113,10 @@ Public Class JobsWebTests
 
     <Fact>
     Public Sub OpenAddressShowsThePageAndOffersToSaveIt()
+        ' The browser host passes the browser's events on.
+        Dim told As New List(Of String)
+        AddHandler form.AxWebBrowser1.TitleChanged, Sub(sender, e) told.Add(e.Title)
+        AddHandler form.AxWebBrowser1.Navigated, Sub(sender, e) told.Add(Path.GetFileName(e.Url))
         Using WhenFormOpens(Of OpenWebForm)(Sub(dialog)
                                                 Assert.False(dialog.btnOK.Enabled)
                                                 dialog.txtAddress.Text = Path.Combine(site, "pic.html")
@@ -123,6 +127,7 @@ Public Class JobsWebTests
         End Using
         Assert.Contains("A red picture.", ShownText())
         Assert.True(CType(GetField("_webToolBar"), UtilityLibrary.CommandBars.ToolBarEx).Items(1).Enabled)
+        Assert.Equal(New String() {"Picture", "pic.html"}, told.ToArray())
     End Sub
 
     <Fact>

@@ -131,11 +131,12 @@ namespace CodeLib.ADODB
 		void MoveLast();
 
 		/// <summary>
-		/// Every argument is optional. Omitted ones arrive as missing, so the component falls back
-		/// to Source, ActiveConnection, CursorType and LockType already set on the recordset.
+		/// Every argument is optional. Omitted objects arrive as missing and omitted enums and ints
+		/// as -1 (unspecified), so the component falls back to Source, ActiveConnection, CursorType
+		/// and LockType already set on the recordset.
 		/// </summary>
 		[DispId(1022)]
-		void Open([Optional] object Source, [Optional] object ActiveConnection, [Optional] CursorTypeEnum CursorType, [Optional] LockTypeEnum LockType, [Optional] int Options);
+		void Open([Optional] object Source, [Optional] object ActiveConnection, CursorTypeEnum CursorType = (CursorTypeEnum)(-1), LockTypeEnum LockType = (LockTypeEnum)(-1), int Options = -1);
 
 		[DispId(1023)]
 		void Requery(int Options);

@@ -13,21 +13,21 @@ namespace CodeLib.CDO
     {
         [DispId(0)]
         IMessage Item(int Index);
+        [DispId(1)]
+        int Count { get; }
         [DispId(2)]
         void Delete(int Index);
         [DispId(3)]
         void DeleteAll();
         /// <summary>
-        /// The parameter is a variant, and the resulting file name is returned as a BStr.
-        /// </summary>
-        [DispId(5)][return: MarshalAs(UnmanagedType.BStr)]
-        string FileName(object var);
-        /// <summary>
         /// DispId -4 is the standard enumerator slot that IEnumerable iteration relies on.
         /// </summary>
         [DispId(-4)]
         object _NewEnum { [return: MarshalAs(UnmanagedType.IUnknown)] get; }
-        [DispId(1)]
-        int Count { get; }
+        /// <summary>
+        /// The parameter is a variant, and the resulting file name is returned as a BStr.
+        /// </summary>
+        [DispId(5)][return: MarshalAs(UnmanagedType.BStr)]
+        string FileName(object var);
     }
 }
