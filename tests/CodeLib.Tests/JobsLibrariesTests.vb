@@ -206,14 +206,12 @@ Public Class JobsLibrariesTests
         Assert.True(nameReadOnly)
     End Sub
 
-    ' Library popup > Database Properties: the size sp_helpdb gives; when it cannot be asked (the
+    ' Root popup > Properties...: the size sp_helpdb gives; when it cannot be asked (the
     ' connection is closed) the error is shown and the dialog still opens.
     <Fact>
     Public Sub DatabasePropertiesShowTheSizeOrSayWhyNot()
-        Dim name As String = NewName()
-        CreateLibrary(name)
-        Run("OpenDatabase", name, True)
-        SetField(form, "SelectedNode", form.tvCodeItems.SelectedNode)
+        form.tvCodeItems.SelectedNode = form.tvCodeItems.Nodes(0)
+        SetField(form, "SelectedNode", form.tvCodeItems.Nodes(0))
         Dim sizes As New List(Of String)
         Dim messages As Integer
         Using Answerer(Sub(f)
