@@ -77,7 +77,10 @@ Partial Public Class UpdateHelpForm
         PostToForm(AddressOf ShowStarted)
     End Sub
 
+    ' FileDownload reports the start after it has started every part, so a part that failed or
+    ' stopped at once has already turned Download back on: its message stays.
     Private Sub ShowStarted()
+        If btnDownload.Enabled Then Return
         ProgressBar1.Maximum = CInt(Math.Max(1, Math.Min(_fileSize, Integer.MaxValue)))
         lblStatus.Text = "Downloading " & FormatNumber(_fileSize, 0) & " bytes..."
     End Sub
