@@ -253,9 +253,9 @@ Partial Public Class MainForm
     Private Sub OnDependencyKeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyCode
             Case Keys.Enter
-                If CType(sender, ListViewEx).Focused Then
+                If CType(sender, ListViewEx).Focused AndAlso CType(sender, ListViewEx).SelectedItems.Count > 0 Then
                     ' The event argument is not read by SelectCodeFromDependency, so Nothing is
-                    ' passed.
+                    ' passed. With no dependency selected, Enter does nothing.
                     Me.SelectCodeFromDependency(sender, Nothing)
                 End If
         End Select

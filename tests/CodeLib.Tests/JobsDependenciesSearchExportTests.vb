@@ -191,6 +191,15 @@ Public Class JobsDependenciesSearchExportTests
         Assert.Equal(New String() {"pic2.png"}, Titles(form.PictureList))
         Run("SelectCodeFromDependency", form.lvDependencies, EventArgs.Empty)
         Assert.Equal("Beta search", form.tvCodeItems.SelectedNode.Text)
+        ' Enter in the focused list with nothing selected stays where it is.
+        item.Selected = False
+        Using host As New Form()
+            host.Controls.Add(form.lvDependencies)
+            host.Show()
+            Assert.True(form.lvDependencies.Focus())
+            Run("OnDependencyKeyUp", form.lvDependencies, New KeyEventArgs(Keys.Enter))
+        End Using
+        Assert.Equal("Beta search", form.tvCodeItems.SelectedNode.Text)
     End Sub
 
     <Fact>
