@@ -449,19 +449,20 @@ Public Class JobsSessionTests
     <Fact>
     Public Sub DialogsOfTheMenusAreDisposedOnceClosed()
         Dim form = StartProgram()
+        ' The library opens before and closes after the count: its WaitForm is no dialog of a menu.
+        OpenLibraryWithItem(form)
         Dim shown As New HashSet(Of String)
         Dim t = Answerer(Sub(f)
                              If Not IsMessageBox(f) Then shown.Add(f.GetType().Name)
                              f.DialogResult = IIf(IsMessageBox(f), DialogResult.OK, DialogResult.Cancel)
                          End Sub)
         Try
-            OpenLibraryWithItem(form)
             For Each handler In {"ShowUsersClick", "ShowOptionsDialog", "ReportBugClick", "ShowHelpFile", "NewLibraryClick", "EditItemPropertiesClick", "ShowDatabasePropertiesClick", "SetDefaultSyntax", "InitializeSearch"}
                 Invoke(form, handler, form, EventArgs.Empty)
             Next
         Finally
-            CloseProgram(form)
             t.Dispose()
+            CloseProgram(form)
         End Try
         Assert.Equal(9, shown.Count)
     End Sub
